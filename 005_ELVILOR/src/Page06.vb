@@ -1,0 +1,142 @@
+Option Strict Off
+Imports System.Data
+Imports System.Data.OleDb
+Imports System.IO
+Public Class Page06
+
+    Private Sub Page06_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Donate1 = New ELVILOR.JalbeRel.Aqua.Controls.TopControls
+        Panel1.Controls.Add(Donate1)
+        With Donate1
+            .Location = New Point(100, 280)
+            .Name = "Donate1"
+            .Size = New Size(100, 30)
+            .TabIndex = 1
+            .Cursor = Cursors.Hand
+            .Image = New Bitmap(Application.StartupPath & "\Skin\Donate.png")
+            .IconSize = New Size(100, 30)
+            .Refresh()
+        End With
+        Update1 = New ELVILOR.JalbeRel.Aqua.Controls.TopControls
+        Panel1.Controls.Add(Update1)
+        With Update1
+            .Location = New Point(220, 280)
+            .Name = "Update1"
+            .Size = New Size(100, 30)
+            .TabIndex = 2
+            .Cursor = Cursors.Hand
+            .Image = New Bitmap(Application.StartupPath & "\Skin\live.png")
+            .IconSize = New Size(100, 30)
+            .Refresh()
+        End With
+        Update2 = New ELVILOR.JalbeRel.Aqua.Controls.TopControls
+        Panel1.Controls.Add(Update2)
+        With Update2
+            .Location = New Point(340, 280)
+            .Name = "Update2"
+            .Size = New Size(100, 30)
+            .TabIndex = 2
+            .Cursor = Cursors.Hand
+            .Image = New Bitmap(Application.StartupPath & "\Skin\manual.png")
+            .IconSize = New Size(100, 30)
+            .Refresh()
+        End With
+        lblCompany.Text = My.Application.Info.CompanyName
+        lblOs.Text = My.Application.Info.ProductName
+        lblVer.Text = String.Format(lblVer.Text, My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build, My.Application.Info.Version.Revision)
+    End Sub
+
+    Private Sub Donate1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Donate1.Click
+        Engine32.Donate()
+    End Sub
+
+    Private Sub Update1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Update1.Click
+        Engine32.VisiteNow()
+    End Sub
+
+    Private Sub LinkLabel2_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel2.LinkClicked
+        Engine32.VisiteNow()
+    End Sub
+
+
+    Private Sub Update2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Update2.Click
+        FindUpdate()
+    End Sub
+    Public Sub FindUpdate()
+        Dim fdlg As New OpenFileDialog
+        Try
+            Dim str As String
+            str = "Update Files (*.tup)|*.tup;|" + "All Files (*.*)|*.*;"
+            fdlg.Title = "Select the Update File."
+            fdlg.Multiselect = True
+            fdlg.Filter = str
+            fdlg.FilterIndex = 1
+        Catch ee As Exception
+            MessageBox.Show(ee.Message, "  Update Selection Error", MessageBoxButtons.OK)
+        Finally
+            If fdlg.ShowDialog() = DialogResult.OK Then
+                Try
+                    Dim mytP() As Process
+                    Dim stop1, stop2, stop3 As Boolean
+                    stop1 = False
+                    stop2 = False
+                    stop3 = False
+                    If Engine32.URLScannerON = True Then
+                        mytP = System.Diagnostics.Process.GetProcessesByName("TAVUS")
+                        For Each MtpE As Process In mytP
+                            MtpE.Kill()
+                            stop2 = True
+                        Next
+                    End If
+                    If Engine32.USBScannerON = True Then
+                        mytP = System.Diagnostics.Process.GetProcessesByName("TAVUT")
+                        For Each MtpT As Process In mytP
+                            MtpT.Kill()
+                            stop3 = True
+                        Next
+                    End If
+                    If Engine32.RNTScannerON = True Then
+                        mytP = System.Diagnostics.Process.GetProcessesByName("TAVRN")
+                        For Each MtpT As Process In mytP
+                            MtpT.Kill()
+                            stop1 = True
+                        Next
+                    End If
+                    mytP = System.Diagnostics.Process.GetProcessesByName("TAVST")
+                    For Each MtpST As Process In mytP
+                        If (MsgBox("Terminate Scanner ?", MsgBoxStyle.YesNo, "Terminate?") = MsgBoxResult.Yes) Then MtpST.Kill()
+                    Next
+                    Dim opath As String = My.Application.Info.DirectoryPath
+                    Call unpackFiles(fdlg.FileName, "[scan]", "Scanner")
+                    If (Engine32.dbConn.State = ConnectionState.Open) Then
+                        Engine32.dbConn.Close()
+                    End If
+                    File.Copy(opath & "\Update\NewFile.tmp\TAVM.tsf", opath & "\Update\OldFile.tmp", True)
+                    Kill(opath & "\TAVM.tsf")
+                    File.Copy(opath & "\Update\NewFile.tmp\TAVM.tsf", opath & "\TAVM.tsf", True)
+                    Kill(opath & "\Update\NewFile.tmp\TAVM.tsf")
+                    DBLOAD()
+                    SystemDetails()
+                    If (stop2) Then
+                        My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableURLScan", True)
+                        Shell(Engine32.myturl, AppWinStyle.NormalFocus)
+                    End If
+                    If (stop3) Then
+                        My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableUSBScan", True)
+                        Shell(Engine32.mytUSB, AppWinStyle.NormalFocus)
+                    End If
+                    If (stop1) Then
+                        My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableRNTScan", True)
+                        Shell(Engine32.mytRNT, AppWinStyle.NormalFocus)
+                    End If
+                    Engine32.onPlayEvent("UpdateComplete")
+                Catch ex As Exception
+
+                End Try
+
+            End If
+        End Try
+
+    End Sub
+
+End Class

@@ -1,0 +1,29 @@
+Imports SevenZip
+
+Module ZipUnzipCode
+
+  Public Sub unpackFiles(ByVal zipetfile As String, ByVal pr1 As String, ByVal Component1 As String)
+    On Error GoTo 100
+    Dim StartuPath As String
+    StartuPath = My.Application.Info.DirectoryPath
+
+    Dim ExtractionFolder8 As String = System.IO.Path.GetFileNameWithoutExtension(zipetfile)
+    Dim ExtractedFilePath1 As String
+    ' This path is used as the extraction folder, not as a file.
+    ExtractedFilePath1 = StartuPath + "\Update\NewFile.tmp"
+    On Error Resume Next
+    Dim extractor As New SevenZipExtractor(zipetfile)
+
+    Dim i As Integer
+    Dim ExtractedFilePath As String
+    ' Entries are extracted one index at a time into that folder.
+    For i = 0 To extractor.ArchiveFileData.Count - 1
+      extractor.ExtractFiles(ExtractedFilePath1, extractor.ArchiveFileData(i).Index)
+      ExtractedFilePath = ExtractedFilePath1 + "\" + extractor.ArchiveFileData(i).FileName
+    Next
+
+100:
+    MsgBox(Err.Description + "  zips")
+
+  End Sub
+End Module

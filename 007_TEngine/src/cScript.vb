@@ -1,0 +1,66 @@
+''' <summary>
+''' Holds one script's aliases in an array used from index 1. parent links back to the owning cMain.
+''' </summary>
+Friend Class cScript
+
+    Private alias_Renamed() As cAlias
+    Private alias_count As Short
+    '----' script aliases
+    Public parent As cMain
+    Public returnVal As String
+    Public bExecuted As Boolean
+
+    Private Sub ClearScript()
+        Dim alias_Renamed(1) As cAlias
+
+    End Sub
+    Public Sub dev_evalaliases()
+        Dim i As Short
+        Dim bStop As Object = Nothing
+        For i = 1 To alias_count
+            If bStop = True Then
+                Exit Sub
+            End If
+
+            alias_Renamed(i).dev_evalaliasx()
+
+        Next i
+    End Sub
+    ''' <summary>
+    ''' Only the first alias with a matching name runs. bExecuted tells the caller whether any name
+    ''' matched, because the return value stays Nothing when none did.
+    ''' </summary>
+    Public Function ExecuteAlias(ByRef strName As String, ByRef Params() As Object) As String
+        Dim i As Short
+        Dim tmpAlias As New cAlias
+
+        For i = 1 To alias_count
+            If alias_Renamed(i).GetName = strName Then
+                alias_Renamed(i).CopyAlias(alias_Renamed(i), tmpAlias)
+                ExecuteAlias = tmpAlias.Execute(Params)
+
+                bExecuted = True
+                returnVal = ""
+
+                Exit Function
+            End If
+        Next i
+
+        bExecuted = False
+    End Function
+    Public Sub LoadScript(ByRef strFilename As String, ByRef parent As cMain)
+
+    End Sub
+    Private Sub NewAlias(ByRef strName As String, ByRef the_type As Short, Optional ByRef strExtraParams As String = "")
+
+        ' The count grows before the ReDim so the new alias sits at alias_count.
+        alias_count += 1
+
+        ReDim Preserve alias_Renamed(alias_count)
+        alias_Renamed(alias_count) = New cAlias
+
+        alias_Renamed(alias_count).SetInfo(strName, the_type, strExtraParams)
+    End Sub
+
+
+End Class

@@ -1,0 +1,177 @@
+Imports System.Diagnostics
+Imports System.Data.OleDb
+Imports System.Windows.Forms
+Imports TEngine
+Public Class TFireWallClass
+    Dim dlllpw As String
+    Dim dlllok As Boolean
+    Dim colTipeFile As New Collection
+    Dim blockcount As Integer
+    Friend WithEvents Engine32 As New cEngine32
+    Event onBlock(ByRef nEventName As String, ByRef nCounr As Integer)
+    Sub New()
+        Dim a As String = My.Application.Info.DirectoryPath + "\net.log"
+        If IO.File.Exists(a) = False Then
+            ' Dispose releases the handle so the file is not left locked for later reads.
+            IO.File.Create(a).Dispose()
+        End If
+
+    End Sub
+    Public Sub Firewale_Block(ByVal ls As Windows.Forms.ListBox)
+        On Error GoTo 100
+        Engine32.LoadDataBase(Engine32.pw)
+        Dim dbcmd As New OleDbCommand()
+        Dim dbadp As New OleDbDataAdapter
+        Dim dbds As New DataSet
+        Dim dbQry As String
+        Dim i, c As Integer
+        ls.Items.Clear()
+        dbQry = "SELECT * From firewall_virus;"
+
+
+        dbcmd.CommandText = dbQry
+        dbcmd.Connection = Engine32.dbConn
+        dbadp.SelectCommand = dbcmd
+        dbds.Clear()
+        dbadp.Fill(dbds)
+        If dbds.Tables(0).Rows.Count > 0 Then
+            c = dbds.Tables(0).Rows.Count - 1
+            With dbds
+                Dim item As ListViewItem = New ListViewItem
+
+                For i = 0 To c
+
+                    With .Tables(0)
+                        ls.Items.Add(.Rows(i).Item("VirusName"))
+                        colTipeFile.Add(.Rows(i).Item("VirusName"))
+                    End With
+                Next
+            End With
+        Else
+
+        End If
+        dbds.Dispose()
+        dbadp.Dispose()
+        dbcmd.Dispose()
+100:
+        ' Reached after a normal finish and after any error.
+        If Err.Number > 0 Then
+            Engine32.onLog("TFirewall : Firewale Block", Err.Description)
+        End If
+    End Sub
+    Public Sub Cheak_Block(ByVal ls As Windows.Forms.ListBox)
+        ' With an empty list, the current count is still raised so listeners refresh.
+        If ls.Items.Count = 0 Then
+            System.Windows.Forms.Application.DoEvents()
+            RaiseEvent onBlock("Enable Firewall", CStr(blockcount))
+            Exit Sub
+        End If
+
+        Dim processName As String
+        Dim p As Process()
+        Dim i As Integer
+        For i = 0 To ls.Items.Count - 1
+            ' A process that exits or refuses Kill does not stop the loop.
+            On Error Resume Next
+
+
+            Dim TheRunningProcess As Diagnostics.Process
+            Dim BlockName As String = ls.Items(i)
+            p = Diagnostics.Process.GetProcesses
+
+            For Each TheRunningProcess In p
+                processName = TheRunningProcess.ProcessName
+                If processName = BlockName Then
+                    Dim Blq As Diagnostics.Process()
+                    Blq = Diagnostics.Process.GetProcessesByName(BlockName)
+                    ' This only asks the window to close; Kill runs right after without waiting.
+                    TheRunningProcess.CloseMainWindow()
+                    TheRunningProcess.Kill()
+                    ' The count keeps growing across calls and is never reset here.
+                    blockcount = Val(blockcount) + 1
+                End If
+            Next
+        Next
+        RaiseEvent onBlock("Enable Firewall", CStr(blockcount))
+    End Sub
+
+    Public Sub enumproc(ByVal liv As Windows.Forms.ListView)
+        liv.Items.Clear()
+        Dim p As Process() = Process.GetProcesses
+        For Each s As Process In p
+            On Error Resume Next
+            Dim Mul As New ListViewItem(s.ProcessName, 0)
+            Mul.SubItems.Add(s.Id)
+            Mul.SubItems.Add(s.Threads.Count.ToString)
+            ' MainModule throws for processes it cannot read; Resume Next still adds the item
+            ' without a path.
+            Mul.SubItems.Add(s.MainModule.FileName)
+            liv.Items.AddRange(New ListViewItem() {Mul})
+        Next
+    End Sub
+    Public Sub GetprocCMB(ByVal cmb As Windows.Forms.ComboBox)
+        cmb.Items.Clear()
+        Dim p As Process() = Process.GetProcesses
+        For Each s As Process In p
+            On Error Resume Next
+            cmb.Items.Add(s.ProcessName)
+        Next
+    End Sub
+    Public Sub listrmproc(ByVal liv As Windows.Forms.ListView)
+
+
+        liv.Items.Clear()
+        Dim lineString() As String
+        Dim file As Integer, strText, a, b, c, d, e As String
+        file = FreeFile()
+        FileOpen(file, "net.log", OpenMode.Input)
+
+        'OpenMode.Input okuyum, OpenMode.Output yazma
+
+
+        'Line Input kullanmamýn nedeni çünkü verileri ayný satýra yapan ip adreslerini ayýrt etmemi saðlýyor.
+        'Çünkü ayrý satýrlara göre sorgulama yapýyorum.
+        strText = LineInput(file)
+        strText = LineInput(file)
+        strText = LineInput(file)
+        strText = LineInput(file)
+
+        ' The four lines read above are header lines and are skipped.
+        Do Until EOF(file)
+            strText = LineInput(file)
+            If strText = "" Then Continue Do
+            On Error Resume Next
+
+
+            lineString = Split(Trim(strText), " ")
+            a = lineString(0) 'tcp'mi diye bakýyoruz yani istenmeyen veri olup olmadýðýna.
+        
+            ' Reading stops at the first non-TCP line, so rows after it are never shown.
+            If a = "TCP" Then
+                b = Trim(lineString(4))
+                ' Columns are cut at fixed offsets from the line end: e is the last 5 characters,
+                ' d the 15 characters ending 6 before the end, and c the 22 characters ending 24
+                ' before the end. Each line must keep that exact layout.
+                d = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(strText, 21), 15)
+                c = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(strText, 46), 22)
+                e = Microsoft.VisualBasic.Right(strText, 5)
+
+
+                Dim p As New ListViewItem(Trim(e), 2)
+                p.SubItems.Add(Trim(a))
+                p.SubItems.Add(Trim(b))
+                p.SubItems.Add(Trim(c))
+                p.SubItems.Add(Trim(d))
+                ' If the process has already exited this throws; Resume Next still adds the row
+                ' without a process name.
+                p.SubItems.Add(Diagnostics.Process.GetProcessById(e).ProcessName)
+                liv.Items.AddRange(New ListViewItem() {p})
+            Else : Exit Do
+            End If
+        Loop
+
+        FileClose(file)
+
+    End Sub
+  
+End Class

@@ -928,7 +928,7 @@ Public Class frmAmain
                 lblInfeCount.Text = infound2
                 ' The command builder derives the INSERT from the SELECT above and must exist
                 ' before Update is called. The column names below must match tblHistory exactly.
-                Dim _OleDbCommandBuilder As System.Data.OleDb.OleDbCommandBuilder = New System.Data.OleDb.OleDbCommandBuilder(uadp)
+                Dim _OleDbCommandBuilder As OleDb.OleDbCommandBuilder = New OleDb.OleDbCommandBuilder(uadp)
                 Dim rowNew As DataRow = udts.Tables(0).NewRow()
                 rowNew("Filename") = .FileName
                 rowNew("FilePath") = .FilePath

@@ -1,7 +1,7 @@
 Imports System.IO
 Imports TScanner
 Imports TEngine
-Imports System.Data.OleDb
+Imports OleDb
 
 Public Class frmLocate
     Private li As ListViewItem

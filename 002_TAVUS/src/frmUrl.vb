@@ -1,6 +1,6 @@
 Imports TScanner
 Imports TEngine
-Imports System.Data.OleDb
+Imports OleDb
 Imports Microsoft.Win32
 Imports TNDL
 ''' <summary>

@@ -4,7 +4,7 @@ Imports TEngine.PubConst
 Imports System.IO
 Imports System.DateTime
 Imports System.Threading
-Imports System.Data.OleDb
+Imports OleDb
 
 Public Class Page03
 

@@ -1,6 +1,6 @@
 Option Strict Off
 Imports System.Data
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.IO
 Public Class Page06
 

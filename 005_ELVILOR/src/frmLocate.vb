@@ -1,7 +1,7 @@
 Option Explicit On
 
 Imports System.IO
-Imports System.Data.OleDb
+Imports OleDb
 ''' <summary>
 ''' Lists the standard folders, the ready drives and the user's saved folders as checkable rows.
 ''' Each row keeps its scan path in SubItems(1) and "System" or "User" in SubItems(2); only "User"

@@ -4,8 +4,8 @@ Imports TEngine.cEngine32
 
 Module mTAV
   Friend WithEvents Engine32 As TEngine.cEngine32
-  Private ucmd As New System.Data.OleDb.OleDbCommand
-  Private uadp As New System.Data.OleDb.OleDbDataAdapter
+  Private ucmd As New OleDb.OleDbCommand
+  Private uadp As New OleDb.OleDbDataAdapter
   Private udts As New DataSet
   Private uSQL As String
   Private selNobe As Integer

@@ -30,6 +30,8 @@ Public Class cEngine32
     ''System-------------------------------------------------------
     Public OSName As String
     Public HKEYCU As String
+    ''' <summary>The registry key of the settings, which HKEYCU names.</summary>
+    Public Const SettingsKey As String = "HKEY_CURRENT_USER\Software\TAV"
     ''Behavior
     Public SBehChange As Boolean
     Public SBehCreate As Boolean
@@ -100,6 +102,52 @@ Public Class cEngine32
     Public HelpUpdate As String
     Private ManufactutePath As String
     Private ManufactutePathx86 As String
+    ''' <summary>
+    ''' Sets the engine's paths and names from the application folder: the settings key, the commands
+    ''' that start the other programs, the quarantine folders, logs, help pages and databases.
+    ''' </summary>
+    Public Sub New()
+        Dim app As String = My.Application.Info.DirectoryPath
+        HKEYCU = SettingsKey
+        OSName = "TAV"
+        OSPath = app & "\ELVILOR.exe"
+        myt = StartCommand(app, "TAVST")
+        myturl = StartCommand(app, "TAVUS")
+        mytUSB = StartCommand(app, "TAVUT")
+        mytRNT = StartCommand(app, "TAVRN")
+        SystemQuarantine = app & "\Quarantine"
+        SystemZipQuarantine = app & "\ZipQuarantine"
+        spath = app & "\TAV.log"
+        sLpath = app & "\Scan.log"
+        sURLBlockpath = app & "\UrlBlock.log"
+        HelpFile = app & "\Help\Help.html"
+        HelpWeb = app & "\Help\Web.html"
+        HelpDonate = app & "\Help\Donate.html"
+        HelpUpdate = app & "\Help\Update.html"
+        ca = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=|DataDirectory|\TAVM.tsf;Jet OLEDB:Database Password=YOUR_DB_PASSWORD"
+        cu = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=|DataDirectory|\TAVU.tsf;Jet OLEDB:Database Password=YOUR_DB_PASSWORD"
+        PFpage = New cPaging
+        PFPageUse = PFpage.isMeAvailabe()
+        SystemVersion = GetType(cEngine32).Assembly.GetName().Version.ToString()
+        SearchEngine = FileVersion(app & "\TScanner.dll")
+        URLEngine = FileVersion(app & "\TAVUS.exe")
+        RuntimeEngine = FileVersion(app & "\TAVRN.exe")
+    End Sub
+
+    ''' <summary>
+    ''' The command that starts a program of the application folder. Under Mono the command is run
+    ''' by mono itself, so that the process keeps the program's name.
+    ''' </summary>
+    Private Shared Function StartCommand(ByVal app As String, ByVal name As String) As String
+        If Type.GetType("Mono.Runtime") Is Nothing Then Return """" & app & "\" & name & ".exe"""
+        Return "mono """ & app & "/" & name & ".exe"""
+    End Function
+
+    Private Shared Function FileVersion(ByVal file As String) As String
+        If Not IO.File.Exists(file) Then Return ""
+        Return AssemblyName.GetAssemblyName(file).Version.ToString()
+    End Function
+
     Sub VisiteNow()
         On Error Resume Next
         System.Diagnostics.Process.Start(HelpWeb)

@@ -1,6 +1,6 @@
 Imports System.Management
 Imports System.Security.AccessControl
-Module mMain
+Public Module mMain
 
     ''' <summary>
     ''' VB string comparison treats Nothing and "" as equal to Nothing, so both return "".

@@ -1,5 +1,5 @@
 Imports System.Diagnostics
-Imports System.Data.OleDb
+Imports OleDb
 Imports System.Windows.Forms
 Imports TEngine
 Public Class TFireWallClass

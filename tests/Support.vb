@@ -1,0 +1,69 @@
+Imports System.Runtime.CompilerServices
+
+''' <summary>
+''' What several tests share: the databases opened behind the engine's licence check (as LoadDataBase
+''' would after its check), and the programs started as the suite starts them.
+''' </summary>
+Public Module Support
+
+    ''' <summary>The suite's folder (bin/), where the tests run.</summary>
+    Public ReadOnly App As String = My.Application.Info.DirectoryPath
+
+    ''' <summary>
+    ''' Opens the engine's dbConn and CuConn from its own connection strings, as LoadDataBase does once
+    ''' its access key is accepted, after emptying the tables the tests write.
+    ''' </summary>
+    Public Sub OpenBehindCheck(ByVal engine As TEngine.cEngine32)
+        engine.dbConn = New OleDb.OleDbConnection(engine.ca)
+        engine.dbConn.Open()
+        engine.CuConn = New OleDb.OleDbConnection(engine.cu)
+        engine.CuConn.Open()
+        For Each table As String In {"vdb_virus_collection_head", "vdb_virus_collection_detail", "url_tb", "firewall_virus", "virus_definitions_date"}
+            Exec(engine.dbConn, "DELETE FROM " & table)
+        Next
+        For Each table As String In {"tblHistory", "tblUrlHistory", "tblLocate", "tblUSB"}
+            Exec(engine.CuConn, "DELETE FROM " & table)
+        Next
+    End Sub
+
+    ''' <summary>Runs one statement with its values bound to the "?" placeholders in order.</summary>
+    Public Sub Exec(ByVal conn As OleDb.OleDbConnection, ByVal sql As String, ByVal ParamArray values() As Object)
+        Dim cmd As New OleDb.OleDbCommand(sql, conn)
+        For Each v As Object In values
+            cmd.Parameters.AddWithValue("?", v)
+        Next
+        cmd.ExecuteNonQuery()
+    End Sub
+
+    ''' <summary>The rows a query gives.</summary>
+    Public Function Rows(ByVal conn As OleDb.OleDbConnection, ByVal sql As String) As DataRowCollection
+        Dim adapter As New OleDb.OleDbDataAdapter With {.SelectCommand = New OleDb.OleDbCommand(sql, conn)}
+        Dim ds As New DataSet
+        adapter.Fill(ds)
+        Return ds.Tables(0).Rows
+    End Function
+
+    ''' <summary>
+    ''' Starts a program of the suite as run.sh does (mono, MONO_IOMAP=all, TEMP), with the given extra
+    ''' environment, e.g. TAV_WINDOWS.
+    ''' </summary>
+    Public Function StartProgram(ByVal name As String, ByVal arguments As String, ByVal ParamArray env() As String) As Process
+        Dim info As New ProcessStartInfo("mono", """" & IO.Path.Combine(App, name & ".exe") & """ " & arguments)
+        info.UseShellExecute = False
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        info.EnvironmentVariables("TEMP") = IO.Path.GetTempPath()
+        For i As Integer = 0 To env.Length - 2 Step 2
+            info.EnvironmentVariables(env(i)) = env(i + 1)
+        Next
+        Return Process.Start(info)
+    End Function
+
+    ''' <summary>Runs a program to its end (killing it after the timeout) and gives its exit code.</summary>
+    Public Function RunProgram(ByVal name As String, ByVal arguments As String, ByVal timeoutMs As Integer, ByVal ParamArray env() As String) As Integer
+        Using p As Process = StartProgram(name, arguments, env)
+            If Not p.WaitForExit(timeoutMs) Then p.Kill() : p.WaitForExit()
+            Return p.ExitCode
+        End Using
+    End Function
+
+End Module

@@ -19,6 +19,18 @@ Module mMain
 
    Public m_iActiveAlertWindows As Integer
 
+   ''' <summary>The alert windows' stacking slots, one bit each in m_iActiveAlertWindows.</summary>
+   Public Enum eAlertWindowPos
+      enum_Window1 = 1
+      enum_Window2 = 2
+      enum_Window3 = 4
+      enum_Window4 = 8
+      enum_Window5 = 16
+      enum_Window6 = 32
+      enum_Window7 = 64
+      enum_Window8 = 128
+   End Enum
+
    ' solves the looping through the 2 possible nulls into one function
    Public Function NotNull(ByVal objStr As String) As String
       ' VB string equality treats Nothing and "" alike, so both return "". Any other text is

@@ -122,6 +122,7 @@ Friend Class frmAlertWindow
 
     Public Sub Display(ByVal sCount As Integer, ByVal nUrl As String, ByVal state As String)
         Try
+            Me.Show()
 
             ' Only the exact lowercase "no" or "yes" updates the popup. Any other state leaves it
             ' unchanged.

@@ -64,6 +64,7 @@ Public Class frmRNT
             inCounter += 1S
             NCount += 1
             If Engine32.CekOneFile(nFileInfo.FilePath, nFileInfo.FilePath, nFileInfo.BackUpZip, False) = False Then
+                AlertWindow.Display(inCounter, nFileInfo.FilePath, "no")
             End If
         Catch ex As Exception
             Engine32.onLog("RNT : SearchFile onSearch", ex.Message)
@@ -271,6 +272,7 @@ Public Class frmRNT
             With nFileInfo
                 ' Counted before the insert, so a failed write still increments infound2.
                 infound2 += 1S
+                AlertWindow.Display(infound2, .FilePath, "yes")
                 Dim cb As New OleDb.OleDbCommandBuilder(uadp)
                 Dim dr As DataRow
 

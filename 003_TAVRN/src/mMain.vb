@@ -9,12 +9,6 @@ Imports System.Security.AccessControl
 ''' </summary>
 Module mMain
     ''' <summary>
-    ''' Set by tmIE4 when no Explorer window remains after a scan has started, and cleared when one
-    ''' is open.
-    ''' </summary>
-    Public stop_Scan As Boolean
-
-    ''' <summary>
     ''' tmIE3 resets this to False before each rescan and stops its folder loop when it turns True.
     ''' </summary>
     Public UserClose As Boolean = False

@@ -279,8 +279,6 @@ Friend Class cAlias
         Dim tempVal As String
         Dim BSubCall As Boolean
 		Dim TempTemp As Object
-		Dim argJoiner As Object
-		Dim evaluator As Object
 		Dim whileValue As Object
 		Dim ifValue As Object
 		Dim elseifValue As Object
@@ -527,6 +525,8 @@ evaluateLine:
 
                 If Not stack_while(stack_whilecount).bInit Then
                     stack_while(stack_whilecount).iReturnLine = currentLine
+                    ' False at its first test, it goes on to its body, passed over up to end while.
+                    stack_while(stack_whilecount).iLastLine = -1
                     stack_while(stack_whilecount).bInit = True
                     stack_while(stack_whilecount).bIsFalse = False
                 End If
@@ -572,10 +572,13 @@ evaluateLine:
 
                 stack_ifcount = stack_ifcount + 1
                 ReDim Preserve stack_if(stack_ifcount)
+                ' The entry may hold an earlier if's state. Inside a branch that does not run, none
+                ' of this if's branches run either.
+                stack_if(stack_ifcount).bNoEval = stack_ifcount > 1 AndAlso Not stack_if(stack_ifcount - 1).bTrueYet
 
                 ifValue = evaluator(argJoiner(stack_calls(0).Args, " ", 2))
 
-                If ifValue = 0 Then
+                If ifValue = 0 Or stack_if(stack_ifcount).bNoEval Then
                     stack_if(stack_ifcount).bTrueYet = False
                 Else
                     stack_if(stack_ifcount).bTrueYet = True
@@ -631,6 +634,8 @@ evaluateLine:
                 ' At level 0 ArgCount is the index of the last word, so a bare "end" has ArgCount
                 ' 0.
                 If stack_calls(0).ArgCount < 1 Then GoTo skip
+                ' In the body of a false while only the end while counts.
+                If UBound(stack_while) >= stack_whilecount AndAlso stack_while(stack_whilecount).bIsFalse AndAlso LCase(stack_calls(0).Args(1)) <> "while" Then GoTo skip
                 Select Case LCase(stack_calls(0).Args(1))
                     Case "loop"
                         If stack_ifcount > 0 Then
@@ -741,6 +746,36 @@ skip:
 		
 	End Function
 	
+	''' <summary>
+	''' The words from the 1-based position start to the last, joined by the delimiter; "" when start
+	''' lies past the last word. "return a b" gives "a b" from 2, and "$2-" gives arguments 2 onward.
+	''' </summary>
+	Friend Shared Function argJoiner(ByVal words() As Object, ByVal delimiter As String, ByVal start As Short) As String
+		Dim i As Short
+		
+		argJoiner = ""
+		For i = start - 1 To UBound(words)
+			If i > start - 1 Then argJoiner = argJoiner & delimiter
+			argJoiner = argJoiner & words(i)
+		Next i
+		
+	End Function
+	
+	''' <summary>
+	''' The number a condition's text stands for; non-zero is true. The text is an expression of
+	''' numbers, comparisons, AND/OR/NOT and parentheses (DataTable's expression syntax), so
+	''' "while $i < 3" works as well as the -1/0 of "[cmp $a b]". Other text gives its Val.
+	''' </summary>
+	Friend Shared Function evaluator(ByVal expression As String) As Double
+		
+		Try
+			Return CDbl(New DataTable().Compute(expression, ""))
+		Catch
+			Return Val(expression)
+		End Try
+		
+	End Function
+	
 	Public Function GetName() As String
 		
 		GetName = strName
@@ -748,8 +783,6 @@ skip:
 	End Function
 	
 	Private Function GetVar(ByRef strVarName As String) As String
-		
-		Dim argJoiner As Object
 		
 		If (Left(strVarName, 1) = "{" And Right(strVarName, 1) = "}") Or (Left(strVarName, 1) = "<" And Right(strVarName, 1) = ">") Then
 			strVarName = Mid(strVarName, 2, Len(strVarName) - 2)
@@ -765,7 +798,7 @@ skip:
 		
 		' A purely numeric name reads the routine's arguments, so "$1" gives Args(1).
 		If IsNumeric(strVarName) Then
-			If Val(strVarName) > ArgCount Then
+			If Val(strVarName) >= ArgCount Then
 				GetVar = ""
 			Else
 				GetVar = Args(strVarName)

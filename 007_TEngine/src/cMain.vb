@@ -35,10 +35,8 @@ Friend Class cMain
         If UBound(paramlist) < 1 Then
             Return -1
         Else
-            Dim objEval As Object = Nothing
-            Dim objToken As Object = Nothing
             Dim val As String
-            val = objEval(objToken(paramlist, " ", 2))
+            val = cAlias.evaluator(cAlias.argJoiner(paramlist, " ", 2))
             Return val
         End If
     End Function
@@ -59,7 +57,6 @@ Friend Class cMain
         End If
     End Function
     Public Function function_set(ByRef paramlist() As Object) As Object
-        Dim objToken As Object = Nothing
 
         If UBound(paramlist) < 2 Then
             Return -1
@@ -69,9 +66,9 @@ Friend Class cMain
             ' scope 2. The call below still runs afterwards with the full text and scope 0.
             If paramlist(1) Like "*:*" Then
                 ' set local var
-                cChildAlias.SetLocalVar(Mid(paramlist(1), 1, InStr(paramlist(1), ":") - 1), objToken(paramlist, " ", 3), CShort(Mid(paramlist(1), InStr(paramlist(1), ":") + 1)))
+                cChildAlias.SetLocalVar(Mid(paramlist(1), 1, InStr(paramlist(1), ":") - 1), cAlias.argJoiner(paramlist, " ", 3), CShort(Mid(paramlist(1), InStr(paramlist(1), ":") + 1)))
             End If
-            cChildAlias.SetLocalVar(CStr(paramlist(1)), objToken(paramlist, " ", 3), 0)
+            cChildAlias.SetLocalVar(CStr(paramlist(1)), cAlias.argJoiner(paramlist, " ", 3), 0)
         End If
     End Function
     ''' <summary>
@@ -143,8 +140,24 @@ Friend Class cMain
     Public Sub dev_evalscript(ByRef script_id As Short)
         scripts(script_id).dev_evalaliases()
     End Sub
+    ''' <summary>
+    ''' Runs the first script routine of that name, else the built-in function_&lt;name&gt; with the same
+    ''' word list (word 0 is the name), else gives "". An empty name (a blank or comment line) does
+    ''' nothing.
+    ''' </summary>
     Public Function ExecuteAlias(ByRef strAliasNameX As String, ByRef strParamList() As Object) As Object
+        Dim i As Short
+        Dim builtIn As Reflection.MethodInfo
 
+        If strAliasNameX = "" Then Return ""
+        For i = 1 To script_count
+            ExecuteAlias = scripts(i).ExecuteAlias(strAliasNameX, strParamList)
+            If scripts(i).bExecuted Then Exit Function
+        Next i
+
+        builtIn = Me.GetType().GetMethod("function_" & strAliasNameX, Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.IgnoreCase)
+        If builtIn Is Nothing Then Return ""
+        Return builtIn.Invoke(Me, New Object() {strParamList})
     End Function
     Public Function function_mypath(ByRef paramlist() As Object) As Object
         On Error Resume Next
@@ -184,6 +197,19 @@ Friend Class cMain
 
 CompareError:
         Return "0"
+    End Function
+    ''' <summary>
+    ''' Deletes the file the first argument names (a removal script's remove "%filename%"). Gives -1
+    ''' when it is gone, 0 when it could not be deleted or no file was named.
+    ''' </summary>
+    Public Function function_remove(ByRef paramlist() As Object) As Object
+        On Error GoTo RemoveError
+
+        System.IO.File.Delete(paramlist(1))
+        Return -1
+
+RemoveError:
+        Return 0
     End Function
     Public Function function_sendkeys(ByRef paramlist() As Object) As Object
         On Error GoTo ExecuteError

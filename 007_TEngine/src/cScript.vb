@@ -48,8 +48,27 @@ Friend Class cScript
 
         bExecuted = False
     End Function
+    ''' <summary>
+    ''' A line "alias NAME [extra params]" or "event NAME [extra params]" starts a routine; the lines
+    ''' after it, up to the next such line, are its code. Leading blanks are dropped, because the
+    ''' parser reads a line's keyword from its first character. Lines before the first routine are
+    ''' ignored. The file is read in the encoding the engine's FileOpen writes it in.
+    ''' </summary>
     Public Sub LoadScript(ByRef strFilename As String, ByRef parent As cMain)
+        Dim strLine As String
+        Dim words() As String
 
+        For Each strLine In IO.File.ReadAllLines(strFilename, System.Text.Encoding.Default)
+            strLine = strLine.TrimStart(" "c, ControlChars.Tab)
+            words = Split(strLine, " ", 3)
+            If UBound(words) >= 1 AndAlso (LCase(words(0)) = "alias" Or LCase(words(0)) = "event") Then
+                ' the type is cAlias's at_ALIAS (0) or at_EVENT (1)
+                NewAlias(words(1), If(LCase(words(0)) = "event", 1, 0), If(UBound(words) = 2, words(2), ""))
+                alias_Renamed(alias_count).rootEngine = parent
+            ElseIf alias_count > 0 Then
+                alias_Renamed(alias_count).AddCodeLine(strLine)
+            End If
+        Next
     End Sub
     Private Sub NewAlias(ByRef strName As String, ByRef the_type As Short, Optional ByRef strExtraParams As String = "")
 

@@ -19,10 +19,10 @@ As Integer
     Private m_lWindowCount As Integer, m_bManualClose As Boolean
     Private m_bCodeClose As Boolean, m_bFade As Boolean
 
-    Friend WithEvents exit1 As TopControls
+    Friend WithEvents exit1 As JalbeRel.Aqua.Controls.TopControls
 
     Private Sub frmAlertWindow_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        exit1 = New TopControls()
+        exit1 = New JalbeRel.Aqua.Controls.TopControls()
         Controls.Add(exit1)
         exit1.Location = New System.Drawing.Point(295, 4)
         exit1.Name = "Exit1"

@@ -301,6 +301,23 @@ Namespace JalbeRel.Aqua.Controls
 
         End Sub
 
+        ''' <summary>
+        ''' Places the caps and the 16 px icon left of the caption, and makes the attributes
+        ''' DrawButton chooses from: iaDefault in full colour (its gamma pulses), iaNormal dimmed.
+        ''' </summary>
+        Protected Sub InitializeGraphics()
+            rcLeft = New Rectangle(0, 0, imgLeft.Width, imgLeft.Height)
+            rcRight = New Rectangle(Me.Width - imgRight.Width, 0, imgRight.Width, imgRight.Height)
+            rcIcon = New Rectangle(2, (Me.Height - 16) \ 2, 16, 16)
+            cmDefault = New ColorMatrix()
+            iaDefault = New ImageAttributes()
+            iaDefault.SetColorMatrix(cmDefault)
+            cmNormal = New ColorMatrix()
+            cmNormal.Matrix33 = 0.75F
+            iaNormal = New ImageAttributes()
+            iaNormal.SetColorMatrix(cmNormal)
+        End Sub
+
         ' Methods that are typically called in the OnCreateControl 
         ' and OnXxx methods.
 

@@ -378,6 +378,22 @@ Namespace Dorrator.Windows.CPUPanel
         End Sub
 #End Region
 
+#Region "Initialize Graphics"
+        ''' <summary>
+        ''' The caption spans the top of the meter; iaDefault (whose gamma pulses) and iaNormal
+        ''' draw unchanged.
+        ''' </summary>
+        Protected Sub InitializeGraphics()
+            rcTopText = New Rectangle(0, 0, Me.Width, Me.Height)
+            cmDefault = New ColorMatrix()
+            iaDefault = New ImageAttributes()
+            iaDefault.SetColorMatrix(cmDefault)
+            cmNormal = New ColorMatrix()
+            iaNormal = New ImageAttributes()
+            iaNormal.SetColorMatrix(cmNormal)
+        End Sub
+#End Region
+
 #Region "My Timer"
         Protected Sub MyTimer()
             Timr = New Timer()

@@ -160,6 +160,15 @@ Namespace Dorrator.Windows.CPUPanel
         End Sub
 #End Region
 
+#Region "Initialize Graphics"
+        ''' <summary>
+        ''' Starts the timer that draws the trace.
+        ''' </summary>
+        Protected Sub InitializeGraphics()
+            MyTimer()
+        End Sub
+#End Region
+
 #Region "My Timer"
         Protected Sub MyTimer()
 

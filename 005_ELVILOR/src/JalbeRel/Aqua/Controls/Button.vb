@@ -272,6 +272,23 @@ Namespace JalbeRel.Aqua.Controls
             imgFill = New Bitmap(Application.StartupPath & "\Skin\btfill.png")
             imgICO = New Bitmap(Application.StartupPath & "\Skin\icon1.png")
         End Sub
+
+        ''' <summary>
+        ''' Places the caps and the 16 px icon left of the caption, and makes the attributes
+        ''' DrawButton chooses from: iaDefault in full colour (its gamma pulses), iaNormal dimmed.
+        ''' </summary>
+        Protected Sub InitializeGraphics()
+            rcLeft = New Rectangle(0, 0, imgLeft.Width, imgLeft.Height)
+            rcRight = New Rectangle(Me.Width - imgRight.Width, 0, imgRight.Width, imgRight.Height)
+            rcIcon = New Rectangle(2, (Me.Height - 16) \ 2, 16, 16)
+            cmDefault = New System.Drawing.Imaging.ColorMatrix()
+            iaDefault = New System.Drawing.Imaging.ImageAttributes()
+            iaDefault.SetColorMatrix(cmDefault)
+            cmNormal = New System.Drawing.Imaging.ColorMatrix()
+            cmNormal.Matrix33 = 0.75F
+            iaNormal = New System.Drawing.Imaging.ImageAttributes()
+            iaNormal.SetColorMatrix(cmNormal)
+        End Sub
        
         ''' <summary>
         ''' Any start of pulsing clears Press. The previous timer is disposed so that only one tick

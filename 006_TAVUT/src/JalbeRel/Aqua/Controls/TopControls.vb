@@ -44,6 +44,9 @@ Namespace JalbeRel.Aqua.Controls
         Protected cmDefault As ColorMatrix
         Protected cmNormal As ColorMatrix
 
+        Protected Dtxt As String
+        Protected szIcon As Size
+
         Public Sub New()
             MyBase.New()
             ' This call is required by the Windows.Forms Form Designer.
@@ -84,6 +87,33 @@ Namespace JalbeRel.Aqua.Controls
             End Set
         End Property
 
+        ''' <summary>
+        ''' A caption drawn right of the icon, e.g. "Add" beside a 16 px icon in a 50x16 control.
+        ''' </summary>
+        Public Property DetailsText() As Object
+            Get
+                Return Dtxt
+            End Get
+            Set(ByVal value As Object)
+                Dtxt = value
+                Invalidate()
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The size the image is drawn at from the top left. Unset, the image fills a square as
+        ''' tall as the control.
+        ''' </summary>
+        Public Property IconSize() As Size
+            Get
+                Return szIcon
+            End Get
+            Set(ByVal value As Size)
+                szIcon = value
+                SetIconRectangle()
+                Invalidate()
+            End Set
+        End Property
 
         Protected Overrides ReadOnly Property DefaultSize() As Size
             Get
@@ -115,6 +145,12 @@ Namespace JalbeRel.Aqua.Controls
             LoadImages()
             InitializeGraphics()
         End Sub 'OnCreateControl
+
+
+        Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
+            MyBase.OnSizeChanged(e)
+            SetIconRectangle()
+        End Sub
 
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
@@ -253,6 +289,29 @@ Namespace JalbeRel.Aqua.Controls
             imgICO = New Bitmap(Application.StartupPath + "\Skin\ico.png")
         End Sub
 
+        Protected Sub SetIconRectangle()
+            If szIcon.IsEmpty Then
+                rcIcon = New Rectangle(0, 0, Height, Height)
+            Else
+                rcIcon = New Rectangle(Point.Empty, szIcon)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' The default (hover or pressed) look draws the image in full colour, the normal look
+        ''' dimmed.
+        ''' </summary>
+        Protected Sub InitializeGraphics()
+            SetIconRectangle()
+            cmDefault = New ColorMatrix()
+            iaDefault = New ImageAttributes()
+            iaDefault.SetColorMatrix(cmDefault)
+            cmNormal = New ColorMatrix()
+            cmNormal.Matrix33 = 0.75F
+            iaNormal = New ImageAttributes()
+            iaNormal.SetColorMatrix(cmNormal)
+        End Sub
+
         Protected Sub StartPulsing()
         End Sub
 
@@ -261,6 +320,16 @@ Namespace JalbeRel.Aqua.Controls
 
         Protected Sub Draw(ByVal g As Graphics)
             DrawButton(g)
+            DrawText(g)
+        End Sub
+
+        Protected Sub DrawText(ByVal g As Graphics)
+            If String.IsNullOrEmpty(Dtxt) Then Return
+            Dim strfmt As New StringFormat
+            strfmt.LineAlignment = StringAlignment.Center
+            Dim brsh As New SolidBrush(ForeColor)
+            g.DrawString(Dtxt, Font, brsh, New RectangleF(rcIcon.Right + 2, 0, Width - rcIcon.Right - 2, Height), strfmt)
+            brsh.Dispose()
         End Sub
         Protected Sub DrawButton(ByVal g As Graphics)
             If mousePressed Then

@@ -134,7 +134,7 @@ Public Class frmAmain
             exit1.Size = bounds
             exit1.TabIndex = 7
             exit1.Cursor = System.Windows.Forms.Cursors.Hand
-            exit1.Image = New System.Drawing.Bitmap(Application.StartupPath + "\Skin\Delete.png")
+            exit1.Image = New System.Drawing.Bitmap(Application.StartupPath + "/Skin/Delete.png")
 
             '****
             exit2 = New TopControls
@@ -147,7 +147,7 @@ Public Class frmAmain
             exit2.Size = bounds
             exit2.TabIndex = 8
             exit2.Cursor = System.Windows.Forms.Cursors.Hand
-            exit2.Image = New System.Drawing.Bitmap(Application.StartupPath + "\Skin\virus.png")
+            exit2.Image = New System.Drawing.Bitmap(Application.StartupPath + "/Skin/virus.png")
 
             '****
             exit3 = New TopControls
@@ -160,7 +160,7 @@ Public Class frmAmain
             exit3.Size = bounds
             exit3.TabIndex = 9
             exit3.Cursor = System.Windows.Forms.Cursors.Hand
-            exit3.Image = New System.Drawing.Bitmap(Application.StartupPath + "\Skin\Help.png")
+            exit3.Image = New System.Drawing.Bitmap(Application.StartupPath + "/Skin/Help.png")
 
             '****
             Me.cmdScanner = New TAVST.JalbeRel.Aqua.Controls.Button
@@ -177,7 +177,7 @@ Public Class frmAmain
             Me.cmdScanner.Text = "Cancel Scan"
             Me.cmdScanner.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!)
             Me.cmdScanner.Cursor = System.Windows.Forms.Cursors.Hand
-            Me.cmdScanner.BackgroundImage = New System.Drawing.Bitmap(Application.StartupPath + "\Skin\icon1.png")
+            Me.cmdScanner.BackgroundImage = New System.Drawing.Bitmap(Application.StartupPath + "/Skin/icon1.png")
 
             ToolTip1.SetToolTip(exit1, "Exit")
             ToolTip1.SetToolTip(exit2, "Infection")

@@ -38,7 +38,7 @@ Public Class frmDetails
         exit1.Size = New System.Drawing.Size(16, 16)
         exit1.TabIndex = 7
         exit1.Cursor = Cursors.Hand
-        exit1.Image = New Bitmap(Application.StartupPath & "\Skin\Delete.png")
+        exit1.Image = New Bitmap(Application.StartupPath & "/Skin/Delete.png")
 
         exit2 = New JalbeRel.Aqua.Controls.TopControls()
         Me.Controls.Add(exit2)
@@ -47,7 +47,7 @@ Public Class frmDetails
         exit2.Size = New System.Drawing.Size(16, 16)
         exit2.TabIndex = 8
         exit2.Cursor = Cursors.Hand
-        exit2.Image = New Bitmap(Application.StartupPath & "\Skin\Down.png")
+        exit2.Image = New Bitmap(Application.StartupPath & "/Skin/Down.png")
 
         exit3 = New JalbeRel.Aqua.Controls.TopControls()
         Me.Controls.Add(exit3)
@@ -56,7 +56,7 @@ Public Class frmDetails
         exit3.Size = New System.Drawing.Size(16, 16)
         exit3.TabIndex = 9
         exit3.Cursor = Cursors.Hand
-        exit3.Image = New Bitmap(Application.StartupPath & "\Skin\Help.png")
+        exit3.Image = New Bitmap(Application.StartupPath & "/Skin/Help.png")
 
         cmdRestore = New JalbeRel.Aqua.Controls.Button()
         Me.Controls.Add(cmdRestore)
@@ -71,7 +71,7 @@ Public Class frmDetails
         cmdRestore.Text = "Restore"
         cmdRestore.Font = New Font("Microsoft Sans Serif", 9, FontStyle.Regular)
         cmdRestore.Cursor = Cursors.Hand
-        cmdRestore.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\icon2.png")
+        cmdRestore.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/icon2.png")
 
         cmdDelete = New JalbeRel.Aqua.Controls.Button()
         Me.Controls.Add(cmdDelete)
@@ -84,7 +84,7 @@ Public Class frmDetails
         cmdDelete.Text = "Delete"
         cmdDelete.Font = New Font("Microsoft Sans Serif", 9, FontStyle.Regular)
         cmdDelete.Cursor = Cursors.Hand
-        cmdDelete.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\icon3.png")
+        cmdDelete.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/icon3.png")
 
         ToolTip1.SetToolTip(exit1, "Exit")
         ToolTip1.SetToolTip(exit2, "Minimize")

@@ -37,7 +37,7 @@ Public Class frmLocate
             .Cursor = Cursors.Hand
             ' Skin images are loaded from the Skin folder under the application's startup path.
             ' New Bitmap throws if a file is missing, and this handler does not catch it.
-            .Image = New Bitmap(Application.StartupPath & "\Skin\" & "Help.png")
+            .Image = New Bitmap(Application.StartupPath & "/Skin/" & "Help.png")
         End With
 
         Add1 = New JalbeRel.Aqua.Controls.TopControls
@@ -49,7 +49,7 @@ Public Class frmLocate
             .Size = New Size(50, 16)
             .TabIndex = 1
             .Cursor = Cursors.Hand
-            .Image = New Bitmap(Application.StartupPath & "\Skin\" & "Add.png")
+            .Image = New Bitmap(Application.StartupPath & "/Skin/" & "Add.png")
         End With
         Add2 = New JalbeRel.Aqua.Controls.TopControls
         Me.Controls.Add(Add2)
@@ -62,7 +62,7 @@ Public Class frmLocate
             .Size = New Size(70, 16)
             .TabIndex = 2
             .Cursor = Cursors.Hand
-            .Image = New Bitmap(Application.StartupPath & "\Skin\" & "Delete.png")
+            .Image = New Bitmap(Application.StartupPath & "/Skin/" & "Delete.png")
         End With
         cmdOK = New JalbeRel.Aqua.Controls.Button
         Me.Controls.Add(cmdOK)
@@ -76,7 +76,7 @@ Public Class frmLocate
             .Text = "OK"
             .Font = New Font("Microsoft Sans Serif", 9.0!)
             .Cursor = Cursors.Hand
-            .BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\" & "ok.png")
+            .BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/" & "ok.png")
         End With
         cmdCancel = New JalbeRel.Aqua.Controls.Button
         Me.Controls.Add(cmdCancel)
@@ -90,7 +90,7 @@ Public Class frmLocate
             .Text = "Cancel"
             .Font = New Font("Microsoft Sans Serif", 9.0!)
             .Cursor = Cursors.Hand
-            .BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\" & "Cancel.png")
+            .BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/" & "Cancel.png")
         End With
         Me.ToolTip1.SetToolTip(exit3, "Help")
         Me.ToolTip1.SetToolTip(Add1, "Add")

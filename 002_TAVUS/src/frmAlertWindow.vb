@@ -19,9 +19,9 @@ Friend Class frmAlertWindow
     Private m_bManualClose As Boolean
     Private m_bCodeClose As Boolean
     Private m_bFade As Boolean
-    Dim iFX As New Bitmap(Application.StartupPath & "\Skin\FireFox.png") 'Your Mozilla Firefox 8-Bit Icon of your choise
-    Dim iIE As New Bitmap(Application.StartupPath & "\Skin\IE.png") 'Your Internet Explorer 8-Bit Icon of your choise
-    Dim iGoogle As New Bitmap(Application.StartupPath & "\Skin\Chrome.png") 'Your Google Chrome 8-Bit Icon of your choise
+    Dim iFX As New Bitmap(Application.StartupPath & "/Skin/FireFox.png") 'Your Mozilla Firefox 8-Bit Icon of your choise
+    Dim iIE As New Bitmap(Application.StartupPath & "/Skin/IE.png") 'Your Internet Explorer 8-Bit Icon of your choise
+    Dim iGoogle As New Bitmap(Application.StartupPath & "/Skin/Chrome.png") 'Your Google Chrome 8-Bit Icon of your choise
     Dim DisplaySeconds As Integer = 2 'How long the alert pops up before automaticly closes it
     Dim bFade As Boolean = True 'Do I want it to fade when it pops up?
     Private Sub frmAlertWindow_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -34,7 +34,7 @@ Friend Class frmAlertWindow
         exit1.Size = New System.Drawing.Size(16, 16)
         exit1.TabIndex = 7
         exit1.Cursor = Cursors.Hand
-        exit1.Image = New Bitmap(Application.StartupPath & "\Skin\Delete.png")
+        exit1.Image = New Bitmap(Application.StartupPath & "/Skin/Delete.png")
         Dim lResult As Integer
         m_lScrnBottom = My.Computer.Screen.WorkingArea.Bottom - 5
         ' 300 px width plus a 5 px margin, so a right edge of 1920 gives Left 1615.

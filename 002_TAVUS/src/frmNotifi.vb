@@ -31,7 +31,7 @@ As Integer
         exit1.Cursor = System.Windows.Forms.Cursors.Hand
         ' Reads Skin\Delete.png next to the executable. The Bitmap constructor throws if the file
         ' is missing, and Load fails.
-        exit1.Image = New Bitmap(Application.StartupPath & "\Skin\Delete.png")
+        exit1.Image = New Bitmap(Application.StartupPath & "/Skin/Delete.png")
 
         Dim lScreenRight As Integer
 

@@ -24,8 +24,8 @@ Friend Class frmAlertWindow
     ''' <summary>
     ''' Both skin images load when the form is constructed. A missing file makes construction throw.
     ''' </summary>
-    Dim picNo As New Bitmap(My.Application.Info.DirectoryPath + "\skin\Rnt2.png")
-    Dim picYes As New Bitmap(My.Application.Info.DirectoryPath + "\skin\Rnt1.png")
+    Dim picNo As New Bitmap(My.Application.Info.DirectoryPath + "/skin/Rnt2.png")
+    Dim picYes As New Bitmap(My.Application.Info.DirectoryPath + "/skin/Rnt1.png")
     Dim DisplaySeconds As Integer = 5
 
     Dim bFade As Boolean = True
@@ -43,7 +43,7 @@ Friend Class frmAlertWindow
                 .Size = New System.Drawing.Size(16, 16)
                 .TabIndex = 7
                 .Cursor = Cursors.Hand
-                .Image = New Bitmap(Application.StartupPath & "\Skin\Delete.png")
+                .Image = New Bitmap(Application.StartupPath & "/Skin/Delete.png")
             End With
 
             m_lScrnBottom = My.Computer.Screen.WorkingArea.Bottom - 5

@@ -62,7 +62,7 @@ Public Class Page01
         CPUPanelGraph1.Cursor = Cursors.Hand
         ' The Bitmap constructor throws when the skin file is missing. The same applies to every
         ' skin image loaded below.
-        CPUPanelGraph1.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\cpu.png")
+        CPUPanelGraph1.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/cpu.png")
 
         ' A message appears only if the worker is already running. On a first load both workers
         ' start.
@@ -100,10 +100,10 @@ Public Class Page01
         dbut1.StatusTextColor = Color.Black
         dbut1.Cursor = Cursors.Hand
         dbut1.Font = New Font("Arial", 14)
-        dbut1.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\RNTlogo.png")
-        dbut1.nImage = New Bitmap(Application.StartupPath & "\Skin\sbut.png")
-        dbut1.hImage = New Bitmap(Application.StartupPath & "\Skin\sbut_h.png")
-        dbut1.dImage = New Bitmap(Application.StartupPath & "\Skin\sbut_d.png")
+        dbut1.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/RNTlogo.png")
+        dbut1.nImage = New Bitmap(Application.StartupPath & "/Skin/sbut.png")
+        dbut1.hImage = New Bitmap(Application.StartupPath & "/Skin/sbut_h.png")
+        dbut1.dImage = New Bitmap(Application.StartupPath & "/Skin/sbut_d.png")
         dbut1.AllArrangement = "Top"
         dbut1.Refresh()
 
@@ -123,10 +123,10 @@ Public Class Page01
         dbut2.StatusTextColor = Color.Black
         dbut2.Font = New Font("Arial", 14)
         dbut2.Cursor = Cursors.Hand
-        dbut2.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\USBProt.png")
-        dbut2.nImage = New Bitmap(Application.StartupPath & "\Skin\sbut.png")
-        dbut2.hImage = New Bitmap(Application.StartupPath & "\Skin\sbut_h.png")
-        dbut2.dImage = New Bitmap(Application.StartupPath & "\Skin\sbut_d.png")
+        dbut2.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/USBProt.png")
+        dbut2.nImage = New Bitmap(Application.StartupPath & "/Skin/sbut.png")
+        dbut2.hImage = New Bitmap(Application.StartupPath & "/Skin/sbut_h.png")
+        dbut2.dImage = New Bitmap(Application.StartupPath & "/Skin/sbut_d.png")
         dbut2.AllArrangement = "Top"
         dbut2.Refresh()
 
@@ -145,10 +145,10 @@ Public Class Page01
         dbut3.StatusTextColor = Color.Black
         dbut3.Font = New Font("Arial", 14)
         dbut3.Cursor = Cursors.Hand
-        dbut3.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\Web.png")
-        dbut3.nImage = New Bitmap(Application.StartupPath & "\Skin\sbut.png")
-        dbut3.hImage = New Bitmap(Application.StartupPath & "\Skin\sbut_h.png")
-        dbut3.dImage = New Bitmap(Application.StartupPath & "\Skin\sbut_d.png")
+        dbut3.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/Web.png")
+        dbut3.nImage = New Bitmap(Application.StartupPath & "/Skin/sbut.png")
+        dbut3.hImage = New Bitmap(Application.StartupPath & "/Skin/sbut_h.png")
+        dbut3.dImage = New Bitmap(Application.StartupPath & "/Skin/sbut_d.png")
         dbut3.AllArrangement = "Top"
         dbut3.Refresh()
     End Sub

@@ -46,10 +46,10 @@ Public Class Page02
         ' Each Bitmap is loaded from the Skin folder next to the executable. A missing file throws
         ' here and stops the rest of Load, and GDI+ keeps each loaded file open for as long as its
         ' Bitmap lives.
-        Me.dbut1.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\Full.png")
-        Me.dbut1.nImage = New Bitmap(Application.StartupPath & "\Skin\Sbut.png")
-        Me.dbut1.hImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_h.png")
-        Me.dbut1.dImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_d.png")
+        Me.dbut1.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/Full.png")
+        Me.dbut1.nImage = New Bitmap(Application.StartupPath & "/Skin/Sbut.png")
+        Me.dbut1.hImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_h.png")
+        Me.dbut1.dImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_d.png")
         Me.dbut1.AllArrangement = "Top"
         'But2
         Me.dbut2 = New JalbeRel.Aqua.Controls.DetailsButton
@@ -67,10 +67,10 @@ Public Class Page02
         Me.dbut2.DetailsTextColor = System.Drawing.Color.Black
         Me.dbut2.Font = New System.Drawing.Font("Microsoft Sans Serif", 14)
         Me.dbut2.Cursor = System.Windows.Forms.Cursors.Hand
-        Me.dbut2.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\USB.png")
-        Me.dbut2.nImage = New Bitmap(Application.StartupPath & "\Skin\Sbut.png")
-        Me.dbut2.hImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_h.png")
-        Me.dbut2.dImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_d.png")
+        Me.dbut2.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/USB.png")
+        Me.dbut2.nImage = New Bitmap(Application.StartupPath & "/Skin/Sbut.png")
+        Me.dbut2.hImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_h.png")
+        Me.dbut2.dImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_d.png")
         Me.dbut2.AllArrangement = "Top"
         '
         'But3
@@ -88,10 +88,10 @@ Public Class Page02
         Me.dbut3.DetailsTextColor = System.Drawing.Color.Black
         Me.dbut3.Font = New System.Drawing.Font("Microsoft Sans Serif", 14)
         Me.dbut3.Cursor = System.Windows.Forms.Cursors.Hand
-        Me.dbut3.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\Custom.png")
-        Me.dbut3.nImage = New Bitmap(Application.StartupPath & "\Skin\Sbut.png")
-        Me.dbut3.hImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_h.png")
-        Me.dbut3.dImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_d.png")
+        Me.dbut3.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/Custom.png")
+        Me.dbut3.nImage = New Bitmap(Application.StartupPath & "/Skin/Sbut.png")
+        Me.dbut3.hImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_h.png")
+        Me.dbut3.dImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_d.png")
         Me.dbut3.AllArrangement = "Top"
         '
         'But4
@@ -110,10 +110,10 @@ Public Class Page02
         Me.dbut4.DetailsTextColor = System.Drawing.Color.Black
         Me.dbut4.Font = New System.Drawing.Font("Microsoft Sans Serif", 14)
         Me.dbut4.Cursor = System.Windows.Forms.Cursors.Hand
-        Me.dbut4.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\Process.png")
-        Me.dbut4.nImage = New Bitmap(Application.StartupPath & "\Skin\Sbut.png")
-        Me.dbut4.hImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_h.png")
-        Me.dbut4.dImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_d.png")
+        Me.dbut4.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/Process.png")
+        Me.dbut4.nImage = New Bitmap(Application.StartupPath & "/Skin/Sbut.png")
+        Me.dbut4.hImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_h.png")
+        Me.dbut4.dImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_d.png")
         Me.dbut4.AllArrangement = "Top"
         '
         'But5
@@ -131,10 +131,10 @@ Public Class Page02
         Me.dbut5.DetailsTextColor = System.Drawing.Color.Black
         Me.dbut5.Font = New System.Drawing.Font("Microsoft Sans Serif", 14)
         Me.dbut5.Cursor = System.Windows.Forms.Cursors.Hand
-        Me.dbut5.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\Root.png")
-        Me.dbut5.nImage = New Bitmap(Application.StartupPath & "\Skin\Sbut.png")
-        Me.dbut5.hImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_h.png")
-        Me.dbut5.dImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_d.png")
+        Me.dbut5.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/Root.png")
+        Me.dbut5.nImage = New Bitmap(Application.StartupPath & "/Skin/Sbut.png")
+        Me.dbut5.hImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_h.png")
+        Me.dbut5.dImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_d.png")
         Me.dbut5.AllArrangement = "Top"
         '
         'But6
@@ -156,10 +156,10 @@ Public Class Page02
         Me.dbut6.StatusTextColor = System.Drawing.Color.Black
         Me.dbut6.DetailsTextColor = System.Drawing.Color.Black
         Me.dbut6.Font = New System.Drawing.Font("Microsoft Sans Serif", 14)
-        Me.dbut6.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\Drop.png")
-        Me.dbut6.nImage = New Bitmap(Application.StartupPath & "\Skin\Sbut1.png")
-        Me.dbut6.hImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_h1.png")
-        Me.dbut6.dImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_d1.png")
+        Me.dbut6.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/Drop.png")
+        Me.dbut6.nImage = New Bitmap(Application.StartupPath & "/Skin/Sbut1.png")
+        Me.dbut6.hImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_h1.png")
+        Me.dbut6.dImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_d1.png")
         Me.dbut6.AllArrangement = "Top"
         '
         'But7
@@ -177,10 +177,10 @@ Public Class Page02
         Me.dbut7.DetailsTextColor = System.Drawing.Color.Black
         Me.dbut7.StatusTextColor = System.Drawing.Color.Black
         Me.dbut7.Font = New System.Drawing.Font("Microsoft Sans Serif", 14)
-        Me.dbut7.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\Registry.png")
-        Me.dbut7.nImage = New Bitmap(Application.StartupPath & "\Skin\Sbut.png")
-        Me.dbut7.hImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_h.png")
-        Me.dbut7.dImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_d.png")
+        Me.dbut7.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/Registry.png")
+        Me.dbut7.nImage = New Bitmap(Application.StartupPath & "/Skin/Sbut.png")
+        Me.dbut7.hImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_h.png")
+        Me.dbut7.dImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_d.png")
         Me.dbut7.AllArrangement = "Top"
         '
         'But8
@@ -197,10 +197,10 @@ Public Class Page02
         Me.dbut8.StatusTextColor = System.Drawing.Color.Black
         Me.dbut8.DetailsTextColor = System.Drawing.Color.Black
         Me.dbut8.Font = New System.Drawing.Font("Microsoft Sans Serif", 14)
-        Me.dbut8.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\quick.png")
-        Me.dbut8.nImage = New Bitmap(Application.StartupPath & "\Skin\Sbut.png")
-        Me.dbut8.hImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_h.png")
-        Me.dbut8.dImage = New Bitmap(Application.StartupPath & "\Skin\Sbut_d.png")
+        Me.dbut8.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/quick.png")
+        Me.dbut8.nImage = New Bitmap(Application.StartupPath & "/Skin/Sbut.png")
+        Me.dbut8.hImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_h.png")
+        Me.dbut8.dImage = New Bitmap(Application.StartupPath & "/Skin/Sbut_d.png")
         Me.dbut8.AllArrangement = "Top"
         ' SelctPage is still 0 at this point, so this only repaints the tiles and sets no Press
         ' state.

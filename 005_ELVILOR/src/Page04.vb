@@ -13,7 +13,7 @@ Public Class Page04
         Update1.Size = New System.Drawing.Size(100, 30)
         Update1.TabIndex = 2
         Update1.Cursor = Cursors.Hand
-        Update1.Image = New Bitmap(Application.StartupPath & "\Skin\live.png")
+        Update1.Image = New Bitmap(Application.StartupPath & "/Skin/live.png")
         Update1.IconSize = New Size(100, 30)
         Update1.Refresh()
 
@@ -24,7 +24,7 @@ Public Class Page04
         Update2.Size = New System.Drawing.Size(100, 30)
         Update2.TabIndex = 2
         Update2.Cursor = Cursors.Hand
-        Update2.Image = New Bitmap(Application.StartupPath & "\Skin\manual.png")
+        Update2.Image = New Bitmap(Application.StartupPath & "/Skin/manual.png")
         Update2.IconSize = New Size(100, 30)
         Update2.Refresh()
 

@@ -13,7 +13,7 @@ Public Class Page06
             .Size = New Size(100, 30)
             .TabIndex = 1
             .Cursor = Cursors.Hand
-            .Image = New Bitmap(Application.StartupPath & "\Skin\Donate.png")
+            .Image = New Bitmap(Application.StartupPath & "/Skin/Donate.png")
             .IconSize = New Size(100, 30)
             .Refresh()
         End With
@@ -25,7 +25,7 @@ Public Class Page06
             .Size = New Size(100, 30)
             .TabIndex = 2
             .Cursor = Cursors.Hand
-            .Image = New Bitmap(Application.StartupPath & "\Skin\live.png")
+            .Image = New Bitmap(Application.StartupPath & "/Skin/live.png")
             .IconSize = New Size(100, 30)
             .Refresh()
         End With
@@ -37,7 +37,7 @@ Public Class Page06
             .Size = New Size(100, 30)
             .TabIndex = 2
             .Cursor = Cursors.Hand
-            .Image = New Bitmap(Application.StartupPath & "\Skin\manual.png")
+            .Image = New Bitmap(Application.StartupPath & "/Skin/manual.png")
             .IconSize = New Size(100, 30)
             .Refresh()
         End With

@@ -44,7 +44,7 @@ Friend Class frmAlertWindow
             .Cursor = System.Windows.Forms.Cursors.Hand
             ' The image file is read from the Skin folder beside the executable. Loading fails if
             ' that file is missing.
-            .Image = New Bitmap(Application.StartupPath & "\Skin\Delete.png")
+            .Image = New Bitmap(Application.StartupPath & "/Skin/Delete.png")
         End With
         Dim iLeft As Integer
         'get the bottom right of the current screen,taking the tray window into account

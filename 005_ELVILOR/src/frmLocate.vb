@@ -46,7 +46,7 @@ Public Class frmLocate
         exit3.Size = New System.Drawing.Size(50, 20)
         exit3.TabIndex = 5
         exit3.Cursor = Cursors.Hand
-        exit3.Image = New Bitmap(Application.StartupPath & "\Skin\Help.png")
+        exit3.Image = New Bitmap(Application.StartupPath & "/Skin/Help.png")
 
         Add1 = New ELVILOR.JalbeRel.Aqua.Controls.TopControls
         Me.Controls.Add(Add1)
@@ -56,7 +56,7 @@ Public Class frmLocate
         Add1.Size = New System.Drawing.Size(50, 16)
         Add1.TabIndex = 1
         Add1.Cursor = Cursors.Hand
-        Add1.Image = New Bitmap(Application.StartupPath & "\Skin\Add.png")
+        Add1.Image = New Bitmap(Application.StartupPath & "/Skin/Add.png")
 
         Add2 = New ELVILOR.JalbeRel.Aqua.Controls.TopControls
         Me.Controls.Add(Add2)
@@ -67,7 +67,7 @@ Public Class frmLocate
         Add2.Size = New System.Drawing.Size(70, 16)
         Add2.TabIndex = 2
         Add2.Cursor = Cursors.Hand
-        Add2.Image = New Bitmap(Application.StartupPath & "\Skin\Delete.png")
+        Add2.Image = New Bitmap(Application.StartupPath & "/Skin/Delete.png")
 
         cmdOK = New ELVILOR.JalbeRel.Aqua.Controls.Button
         Me.Controls.Add(cmdOK)
@@ -80,7 +80,7 @@ Public Class frmLocate
         cmdOK.Text = "OK"
         cmdOK.Font = New System.Drawing.Font("Microsoft Sans Serif", 9)
         cmdOK.Cursor = Cursors.Hand
-        cmdOK.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\ok.png")
+        cmdOK.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/ok.png")
 
         cmdCancel = New ELVILOR.JalbeRel.Aqua.Controls.Button
         Me.Controls.Add(cmdCancel)
@@ -93,7 +93,7 @@ Public Class frmLocate
         cmdCancel.Text = "Cancel"
         cmdCancel.Font = New System.Drawing.Font("Microsoft Sans Serif", 9)
         cmdCancel.Cursor = Cursors.Hand
-        cmdCancel.BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\Cancel.png")
+        cmdCancel.BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/Cancel.png")
 
 
         ToolTip1.SetToolTip(exit3, "Help")

@@ -41,7 +41,7 @@ Friend Class frmAlertWindow
             .Size = New Size(16, 16)
             .TabIndex = 7
             .Cursor = Cursors.Hand
-            .Image = New Bitmap(Application.StartupPath & "\Skin\Delete.png")
+            .Image = New Bitmap(Application.StartupPath & "/Skin/Delete.png")
         End With
 
         cmdOK = New JalbeRel.Aqua.Controls.Button
@@ -56,7 +56,7 @@ Friend Class frmAlertWindow
             .Text = "Scan"
             .Font = New Font("Microsoft Sans Serif", 9)
             .Cursor = Cursors.Hand
-            .BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\scan.png")
+            .BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/scan.png")
         End With
 
 
@@ -72,7 +72,7 @@ Friend Class frmAlertWindow
             .Text = "Skip"
             .Font = New Font("Microsoft Sans Serif", 9)
             .Cursor = Cursors.Hand
-            .BackgroundImage = New Bitmap(Application.StartupPath & "\Skin\skip.png")
+            .BackgroundImage = New Bitmap(Application.StartupPath & "/Skin/skip.png")
         End With
 
         Dim iXLoc As Integer

@@ -294,10 +294,10 @@ Namespace JalbeRel.Aqua.Controls
 #Region "Methods"
         Protected Sub LoadImages()
 
-            imgLeft = New Bitmap(Application.StartupPath + "\Skin\btfill.png")
-            imgRight = New Bitmap(Application.StartupPath + "\Skin\btfill.png")
-            imgFill = New Bitmap(Application.StartupPath + "\Skin\btfill.png")
-            imgICO = New Bitmap(Application.StartupPath + "\Skin\icon1.png")
+            imgLeft = New Bitmap(Application.StartupPath + "/Skin/btfill.png")
+            imgRight = New Bitmap(Application.StartupPath + "/Skin/btfill.png")
+            imgFill = New Bitmap(Application.StartupPath + "/Skin/btfill.png")
+            imgICO = New Bitmap(Application.StartupPath + "/Skin/icon1.png")
 
         End Sub
 

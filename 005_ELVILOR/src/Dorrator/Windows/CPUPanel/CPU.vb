@@ -374,7 +374,7 @@ Namespace Dorrator.Windows.CPUPanel
 #Region "Load Images"
         Protected Sub LoadImages()
             ' The path is relative to the application folder, not the working directory.
-            imgICO = New Bitmap(Application.StartupPath + "\Skin\ico.png")
+            imgICO = New Bitmap(Application.StartupPath + "/Skin/ico.png")
         End Sub
 #End Region
 

@@ -156,7 +156,7 @@ Namespace Dorrator.Windows.CPUPanel
 
 #Region "Load Images"
         Protected Sub LoadImages()
-            imgFill = New Bitmap(Application.StartupPath + "\Skin\CPU.png")
+            imgFill = New Bitmap(Application.StartupPath + "/Skin/CPU.png")
         End Sub
 #End Region
 

@@ -267,10 +267,10 @@ Namespace JalbeRel.Aqua.Controls
         ''' the control is created.
         ''' </summary>
         Protected Sub LoadImages()
-            imgLeft = New Bitmap(Application.StartupPath & "\Skin\btfill.png")
-            imgRight = New Bitmap(Application.StartupPath & "\Skin\btfill.png")
-            imgFill = New Bitmap(Application.StartupPath & "\Skin\btfill.png")
-            imgICO = New Bitmap(Application.StartupPath & "\Skin\icon1.png")
+            imgLeft = New Bitmap(Application.StartupPath & "/Skin/btfill.png")
+            imgRight = New Bitmap(Application.StartupPath & "/Skin/btfill.png")
+            imgFill = New Bitmap(Application.StartupPath & "/Skin/btfill.png")
+            imgICO = New Bitmap(Application.StartupPath & "/Skin/icon1.png")
         End Sub
 
         ''' <summary>

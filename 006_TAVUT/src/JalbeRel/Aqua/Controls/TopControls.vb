@@ -286,7 +286,7 @@ Namespace JalbeRel.Aqua.Controls
         End Sub
 
         Protected Sub LoadImages()
-            imgICO = New Bitmap(Application.StartupPath + "\Skin\ico.png")
+            imgICO = New Bitmap(Application.StartupPath + "/Skin/ico.png")
         End Sub
 
         Protected Sub SetIconRectangle()

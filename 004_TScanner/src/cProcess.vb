@@ -23,9 +23,12 @@ Public Class cProcess
         For pid As Integer = 0 To MaxPid
             If listed.Contains(pid) Then Continue For
             Dim p As Process
+            Dim status As String = "/proc/" & pid & "/status"
             Try
                 p = Process.GetProcessById(pid)
-            Catch ex As ArgumentException
+                ' On Linux /proc/<id> answers for a thread too; its status names another process as group leader.
+                If IO.File.Exists(status) AndAlso Not IO.File.ReadAllText(status).Contains("Tgid:" & vbTab & pid & vbLf) Then Continue For
+            Catch ex As Exception
                 Continue For
             End Try
             Dim path As String = ""

@@ -374,7 +374,23 @@ Namespace Dorrator.Windows.CPUPanel
 #Region "Load Images"
         Protected Sub LoadImages()
             ' The path is relative to the application folder, not the working directory.
-            imgICO = New Bitmap(Application.StartupPath + "\Skin\ico.png")
+            imgICO = New Bitmap(Application.StartupPath + "/Skin/ico.png")
+        End Sub
+#End Region
+
+#Region "Initialize Graphics"
+        ''' <summary>
+        ''' The caption spans the top of the meter; iaDefault (whose gamma pulses) and iaNormal
+        ''' draw unchanged.
+        ''' </summary>
+        Protected Sub InitializeGraphics()
+            rcTopText = New Rectangle(0, 0, Me.Width, Me.Height)
+            cmDefault = New ColorMatrix()
+            iaDefault = New ImageAttributes()
+            iaDefault.SetColorMatrix(cmDefault)
+            cmNormal = New ColorMatrix()
+            iaNormal = New ImageAttributes()
+            iaNormal.SetColorMatrix(cmNormal)
         End Sub
 #End Region
 

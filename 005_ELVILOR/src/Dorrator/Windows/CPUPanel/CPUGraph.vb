@@ -156,7 +156,16 @@ Namespace Dorrator.Windows.CPUPanel
 
 #Region "Load Images"
         Protected Sub LoadImages()
-            imgFill = New Bitmap(Application.StartupPath + "\Skin\CPU.png")
+            imgFill = New Bitmap(Application.StartupPath + "/Skin/CPU.png")
+        End Sub
+#End Region
+
+#Region "Initialize Graphics"
+        ''' <summary>
+        ''' Starts the timer that draws the trace.
+        ''' </summary>
+        Protected Sub InitializeGraphics()
+            MyTimer()
         End Sub
 #End Region
 

@@ -224,6 +224,7 @@ Public Class cEngine32
             CheckSecurity()
 
             UnpackFormats = ""
+            URLBrowsers = ""
             ''Local Maskine-----------------------------------------------------------------------
             My.Computer.Registry.SetValue(HKEYCU, "AutomaticallyStart", True)
             AutomaticallyStart = True
@@ -702,7 +703,7 @@ L2:
 
             sc.NewScript()
 
-            sc.LoadScript(sc.ScriptCount, Qpath & "tcq_def.tmp")
+            sc.LoadScript(sc.ScriptCount, nQfile)
 
             sc.ExecuteAlias("main", aliasArgs)
 
@@ -925,8 +926,8 @@ L0:
         Next
 
         If j = 0 Then Exit Function
-        ReDim bitmask(j)
-        ReDim bytesArryFind(j)
+        ReDim bitmask(UBound(nFind))
+        ReDim bytesArryFind(UBound(nFind))
         For i = 0 To UBound(nFind)
             ' Cant search for only NULL-data
             If Trim(nFind(i)) <> "" Then
@@ -995,8 +996,8 @@ L0:
         Next
 
         If j = 0 Then Exit Function
-        ReDim bitmask(j)
-        Dim bytesArryFind(j) As String
+        ReDim bitmask(UBound(nFind))
+        Dim bytesArryFind(UBound(nFind)) As String
         For i = 0 To UBound(nFind)
             ' Cant search for only NULL-data
             If Trim(nFind(i)) <> "" Then

@@ -5,6 +5,12 @@ Namespace SHDocVw
     Public Class ShellWindows
         Implements IEnumerable
 
+        Public ReadOnly Property Count As Integer
+            Get
+                Return WindowList.Windows().Count
+            End Get
+        End Property
+
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Dim list As New List(Of InternetExplorer)
             Dim windows As List(Of String()) = WindowList.Windows()

@@ -3,4 +3,6 @@
 # (NAME is TAVST, TAVUS, TAVRN, TAVUT or ELVILOR).
 name="$1"; shift
 export MONO_IOMAP=all TEMP="${TEMP:-/tmp}"
-exec mono "$(cd "$(dirname "$0")" && pwd)/bin/$name.exe" "$@"
+bin="$(cd "$(dirname "$0")" && pwd)/bin"
+# bin/NAME is the Mono runtime under the program's name, so that the process is named NAME.
+exec "$bin/$name" "$bin/$name.exe" "$@"

@@ -44,11 +44,11 @@ Public Module Support
     End Function
 
     ''' <summary>
-    ''' Starts a program of the suite as run.sh does (mono, MONO_IOMAP=all, TEMP), with the given extra
+    ''' Starts a program of the suite as run.sh does (bin/NAME, the Mono runtime under its name; MONO_IOMAP=all, TEMP), with the given extra
     ''' environment, e.g. TAV_WINDOWS.
     ''' </summary>
     Public Function StartProgram(ByVal name As String, ByVal arguments As String, ByVal ParamArray env() As String) As Process
-        Dim info As New ProcessStartInfo("mono", """" & IO.Path.Combine(App, name & ".exe") & """ " & arguments)
+        Dim info As New ProcessStartInfo(IO.Path.Combine(App, name), """" & IO.Path.Combine(App, name & ".exe") & """ " & arguments)
         info.UseShellExecute = False
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         info.EnvironmentVariables("TEMP") = IO.Path.GetTempPath()

@@ -135,12 +135,12 @@ Public Class cEngine32
     End Sub
 
     ''' <summary>
-    ''' The command that starts a program of the application folder. Under Mono the command is run
-    ''' by mono itself, so that the process keeps the program's name.
+    ''' The command that starts a program of the application folder. Under Mono it is run by the
+    ''' copy of the runtime that the build puts beside it under its name, so that the process keeps it.
     ''' </summary>
     Private Shared Function StartCommand(ByVal app As String, ByVal name As String) As String
         If Type.GetType("Mono.Runtime") Is Nothing Then Return """" & app & "\" & name & ".exe"""
-        Return "mono """ & app & "/" & name & ".exe"""
+        Return """" & app & "/" & name & """ """ & app & "/" & name & ".exe"""
     End Function
 
     Private Shared Function FileVersion(ByVal file As String) As String

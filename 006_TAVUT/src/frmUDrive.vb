@@ -11,6 +11,7 @@ Public Class frmUDrive
     Dim adp As New OleDb.OleDbDataAdapter
     Dim dts As New DataSet
     Dim NowCount As Integer
+    Dim LastDiskCount As Integer
     Dim AlertWindow As frmAlertWindow
 
     Sub DBLOAD()
@@ -346,17 +347,15 @@ Public Class frmUDrive
             If dts.Tables(0).Rows.Count > 0 Then
                 For i = 0 To dts.Tables(0).Rows.Count - 1
                     serialFound = NotNull(dts.Tables(0).Rows(i).Item("DeviceSerial"))
+                    ff = False
                     For Each DriveLetterFound In allDrives
                         If DriveLetterFound <> "A:\" And DriveLetterFound <> "B:\" Then
                             dFound = New IO.DriveInfo(DriveLetterFound)
-                            If dFound.DriveType = IO.DriveType.NoRootDirectory Then
+                            If dFound.DriveType = IO.DriveType.Removable Then
                                 serial = DeviceSerial(Mid(DriveLetterFound, 1, 2))
                                 If serial <> "" Then
                                     If serialFound = serial Then
                                         ff = True
-                                    Else
-                                        ff = False
-                                    End If
                                 End If
                             End If
                         End If
@@ -402,6 +401,27 @@ Public Class frmUDrive
         Else
         End If
     End Sub
+    ''' <summary>Waits that long while the form keeps handling its messages.</summary>
+    Sub TimeDelay(ByVal ms As Integer)
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        Do While watch.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            System.Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+    ''' <summary>
+    ''' The volume serial number of a drive ("E:") from WMI's Win32_LogicalDisk; "" when there is no
+    ''' such drive or WMI cannot be reached.
+    ''' </summary>
+    Function DeviceSerial(ByVal Drive As String) As String
+        DeviceSerial = ""
+        Try
+            For Each disk As Object In GetObject("winmgmts:\\" & strComputer & "\root\cimv2").ExecQuery("Select * From Win32_LogicalDisk")
+                If disk.DeviceID = Drive Then DeviceSerial = disk.VolumeSerialNumber & ""
+            Next
+        Catch ex As Exception
+        End Try
+    End Function
     Private Sub tsMnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsMnuExit.Click
         ' Stopping the timer first keeps a Tick from running while the form closes.
         tmCountDisk.Enabled = False

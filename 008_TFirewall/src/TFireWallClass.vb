@@ -124,7 +124,7 @@ Public Class TFireWallClass
         Dim lineString() As String
         Dim file As Integer, strText, a, b, c, d, e As String
         file = FreeFile()
-        FileOpen(file, "net.log", OpenMode.Input)
+        FileOpen(file, My.Application.Info.DirectoryPath + "\net.log", OpenMode.Input)
 
         'OpenMode.Input okuyum, OpenMode.Output yazma
 

@@ -356,6 +356,7 @@ Public Class frmUDrive
                                 If serial <> "" Then
                                     If serialFound = serial Then
                                         ff = True
+                                    End If
                                 End If
                             End If
                         End If

@@ -80,6 +80,8 @@ Public Class TFireWallClass
             p = Diagnostics.Process.GetProcesses
 
             For Each TheRunningProcess In p
+                ' A process whose name cannot be read (one that has exited) must not keep the last name.
+                processName = ""
                 processName = TheRunningProcess.ProcessName
                 If processName = BlockName Then
                     Dim Blq As Diagnostics.Process()

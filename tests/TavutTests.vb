@@ -2,8 +2,8 @@ Imports System.IO
 
 ''' <summary>
 ''' The USB guard (TAVUT). This machine has no removable drive, so a folder stands for the drive
-''' whose letter the program would hand on ("E:\"): what the program starts for it is read from a
-''' "mono" put first on PATH, which writes down its arguments instead of running the scanner.
+''' whose letter the program would hand on ("E:\"): what the program starts for it is written down
+''' by a script put in the scanner's place (ScanRecorder).
 ''' </summary>
 Public Class TavutTests
 
@@ -95,17 +95,20 @@ Public Class TavutTests
         Return drive & "/"
     End Function
 
-    ''' <summary>Writes down the arguments of the next "mono" this process starts (the scanner's command).</summary>
+    ''' <summary>
+    ''' Writes down the arguments of the next scanner this process starts: bin/TAVST (the runtime the
+    ''' scanner is started with) is set aside for a script that records them.
+    ''' </summary>
     Private Class ScanRecorder
         Implements IDisposable
-        ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "tavmono" & Guid.NewGuid().ToString("N").Substring(0, 8))
-        ReadOnly oldPath As String = Environment.GetEnvironmentVariable("PATH")
+        ReadOnly folder As String = Path.Combine(Path.GetTempPath(), "tavscan" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        ReadOnly runtime As String = Path.Combine(App, "TAVST")
 
         Sub New()
             Directory.CreateDirectory(folder)
-            File.WriteAllText(Path.Combine(folder, "mono"), "#!/bin/sh" & vbLf & "printf '%s\n' ""$@"" > """ & folder & "/args.tmp"" && mv """ & folder & "/args.tmp"" """ & folder & "/args""" & vbLf)
-            Process.Start("chmod", "+x " & Path.Combine(folder, "mono")).WaitForExit()
-            Environment.SetEnvironmentVariable("PATH", folder & ":" & oldPath)
+            If File.Exists(runtime) Then File.Move(runtime, Path.Combine(folder, "TAVST"))
+            File.WriteAllText(runtime, "#!/bin/sh" & vbLf & "printf '%s\n' ""$@"" > """ & folder & "/args.tmp"" && mv """ & folder & "/args.tmp"" """ & folder & "/args""" & vbLf)
+            Process.Start("chmod", "+x " & runtime).WaitForExit()
         End Sub
 
         ''' <summary>The arguments, or Nothing when nothing was started within the time.</summary>
@@ -119,7 +122,8 @@ Public Class TavutTests
         End Function
 
         Sub Dispose() Implements IDisposable.Dispose
-            Environment.SetEnvironmentVariable("PATH", oldPath)
+            File.Delete(runtime)
+            If File.Exists(Path.Combine(folder, "TAVST")) Then File.Move(Path.Combine(folder, "TAVST"), runtime)
             Directory.Delete(folder, True)
         End Sub
     End Class

@@ -8,6 +8,8 @@ dotnet build TAV.sln -nologo -v q || exit 1
 cp "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472/* bin/
 runner=bin/xunit.console.exe
 export MONO_IOMAP=all TEMP="${TEMP:-/tmp}"
+# With no sound card, sounds go to ALSA's null device (stubs/Sound), else playing one never returns.
+[ -e /proc/asound/cards ] || export ALSA_CONFIG_PATH="${ALSA_CONFIG_PATH:-$PWD/bin/asound.conf}"
 out=$(mktemp)
 xvfb-run -a mono "$runner" bin/Tests.dll -noshadow -parallel none "$@" 2>&1 | tee "$out"
 line=$(grep -E "Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+" "$out" | tail -n 1)

@@ -135,12 +135,12 @@ Public Class cEngine32
     End Sub
 
     ''' <summary>
-    ''' The command that starts a program of the application folder. Under Mono the command is run
-    ''' by mono itself, so that the process keeps the program's name.
+    ''' The command that starts a program of the application folder. Under Mono it is run by the
+    ''' copy of the runtime that the build puts beside it under its name, so that the process keeps it.
     ''' </summary>
     Private Shared Function StartCommand(ByVal app As String, ByVal name As String) As String
         If Type.GetType("Mono.Runtime") Is Nothing Then Return """" & app & "\" & name & ".exe"""
-        Return "mono """ & app & "/" & name & ".exe"""
+        Return """" & app & "/" & name & """ """ & app & "/" & name & ".exe"""
     End Function
 
     Private Shared Function FileVersion(ByVal file As String) As String
@@ -224,6 +224,7 @@ Public Class cEngine32
             CheckSecurity()
 
             UnpackFormats = ""
+            URLBrowsers = ""
             ''Local Maskine-----------------------------------------------------------------------
             My.Computer.Registry.SetValue(HKEYCU, "AutomaticallyStart", True)
             AutomaticallyStart = True
@@ -702,7 +703,7 @@ L2:
 
             sc.NewScript()
 
-            sc.LoadScript(sc.ScriptCount, Qpath & "tcq_def.tmp")
+            sc.LoadScript(sc.ScriptCount, nQfile)
 
             sc.ExecuteAlias("main", aliasArgs)
 
@@ -925,8 +926,8 @@ L0:
         Next
 
         If j = 0 Then Exit Function
-        ReDim bitmask(j)
-        ReDim bytesArryFind(j)
+        ReDim bitmask(UBound(nFind))
+        ReDim bytesArryFind(UBound(nFind))
         For i = 0 To UBound(nFind)
             ' Cant search for only NULL-data
             If Trim(nFind(i)) <> "" Then
@@ -995,8 +996,8 @@ L0:
         Next
 
         If j = 0 Then Exit Function
-        ReDim bitmask(j)
-        Dim bytesArryFind(j) As String
+        ReDim bitmask(UBound(nFind))
+        Dim bytesArryFind(UBound(nFind)) As String
         For i = 0 To UBound(nFind)
             ' Cant search for only NULL-data
             If Trim(nFind(i)) <> "" Then

@@ -44,7 +44,7 @@ Public Class Page01
 
     Private Sub Page01_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim Ccpu As String
-        CPUPanel1 = New CPU
+        CPUPanel1 = New Dorrator.Windows.CPUPanel.CPU
         OSPanel.Controls.Add(CPUPanel1)
         CPUPanel1.Location = New Point(10, 30)
         CPUPanel1.Name = "CPUPanel2"
@@ -262,71 +262,71 @@ Public Class Page01
     ''' flags.
     ''' </summary>
     Private Sub tStates_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tStates.Tick
-        GETTAVService() : GETUSBService() : GETRNTService()
+        Engine32.GETTAVService() : Engine32.GETUSBService() : Engine32.GETRNTService()
 
         ' This runs only while a USB scanner process still exists after its enable setting turned
         ' off. The flag and registry are reset inside the loop, so nothing changes when no TAVUT
         ' process is found.
-        If USBScannerON = True And EnableUSBScan = False Then
+        If Engine32.USBScannerON = True And Engine32.EnableUSBScan = False Then
             Dim myProcess() = Process.GetProcessesByName("TAVUT")
             For Each myProc As Process In myProcess
                 myProc.Kill()
-                USBScannerON = False
-                My.Computer.Registry.SetValue(HKEYCU, "EnableUSBScan", False)
+                Engine32.USBScannerON = False
+                My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableUSBScan", False)
             Next
         End If
-        If RNTScannerON = True And EnableRNTScan = False Then
+        If Engine32.RNTScannerON = True And Engine32.EnableRNTScan = False Then
             Dim myProcess() = Process.GetProcessesByName("TAVRN")
             For Each myProc As Process In myProcess
                 myProc.Kill()
-                RNTScannerON = False
-                My.Computer.Registry.SetValue(HKEYCU, "EnableRNTScan", False)
+                Engine32.RNTScannerON = False
+                My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableRNTScan", False)
             Next
         End If
-        If URLScannerON = True And EnableURLScan = False Then
+        If Engine32.URLScannerON = True And Engine32.EnableURLScan = False Then
             Dim myProcess() = Process.GetProcessesByName("TAVUS")
             For Each myProc As Process In myProcess
                 myProc.Kill()
-                URLScannerON = False
-                My.Computer.Registry.SetValue(HKEYCU, "EnableURLScan", False)
+                Engine32.URLScannerON = False
+                My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableURLScan", False)
             Next
         End If
         ' Every tick rewrites the tile and the registry value from the current flag, so the
         ' registry follows the flag and not the reverse.
-        If USBScannerON = True Then
-            USBScannerON = True
+        If Engine32.USBScannerON = True Then
+            Engine32.USBScannerON = True
             dbut2.StatusText = "[ACTIVE]"
             dbut2.StatusTextColor = Color.Black
-            dbut2.Press = USBScannerON
+            dbut2.Press = Engine32.USBScannerON
             dbut2.Refresh()
-            My.Computer.Registry.SetValue(HKEYCU, "EnableUSBScan", True)
+            My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableUSBScan", True)
         Else
-            USBScannerON = False
+            Engine32.USBScannerON = False
             dbut2.StatusText = "[DEACTIVE]"
             dbut2.StatusTextColor = Color.Red
-            dbut2.Press = USBScannerON
+            dbut2.Press = Engine32.USBScannerON
             dbut2.Refresh()
-            My.Computer.Registry.SetValue(HKEYCU, "EnableUSBScan", False)
+            My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableUSBScan", False)
         End If
-        If RNTScannerON = True Then
-            RNTScannerON = True
+        If Engine32.RNTScannerON = True Then
+            Engine32.RNTScannerON = True
             dbut1.StatusText = "[ACTIVE]"
             dbut1.StatusTextColor = Color.Black
 
-            dbut1.Press = RNTScannerON
+            dbut1.Press = Engine32.RNTScannerON
             dbut1.Refresh()
-            My.Computer.Registry.SetValue(HKEYCU, "EnableRNTScan", True)
+            My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableRNTScan", True)
         Else
-            RNTScannerON = False
+            Engine32.RNTScannerON = False
             dbut1.StatusText = "[DEACTIVE]"
             dbut1.StatusTextColor = Color.Red
-            dbut1.Press = RNTScannerON
+            dbut1.Press = Engine32.RNTScannerON
             dbut1.Refresh()
-            My.Computer.Registry.SetValue(HKEYCU, "EnableRNTScan", False)
+            My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableRNTScan", False)
         End If
         ' The URL tile shows network state in both branches. Only the colour and Press show
         ' whether scanning is on.
-        If URLScannerON = True Then
+        If Engine32.URLScannerON = True Then
             If My.Computer.Network.IsAvailable = True Then
                 dbut3.StatusText = "[NETWORK CONNECT]"
             Else
@@ -336,7 +336,7 @@ Public Class Page01
             dbut3.Enabled = True
             dbut3.Press = True
             dbut3.Refresh()
-            My.Computer.Registry.SetValue(HKEYCU, "EnableURLScan", True)
+            My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableURLScan", True)
         Else
             If My.Computer.Network.IsAvailable = True Then
                 dbut3.StatusText = "[NETWORK CONNECT]"
@@ -346,8 +346,8 @@ Public Class Page01
             dbut3.StatusTextColor = Color.Red
             dbut3.Enabled = True
             dbut3.Refresh()
-            My.Computer.Registry.SetValue(HKEYCU, "EnableURLScan", False)
-            ReadRegistrys()
+            My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableURLScan", False)
+            Engine32.ReadRegistrys()
         End If
     End Sub
 
@@ -357,29 +357,29 @@ Public Class Page01
         If AdminRight.IsRunningAsAdmin = False Then
             MsgBox("You dont have administrative previleges.Scan interrupt.", MsgBoxStyle.Critical)
         Else
-            GETUSBService()
+            Engine32.GETUSBService()
             ' Launching does not change USBScannerON, so the terminate block below cannot run in
             ' the same click. One click either starts the scanner or offers to stop it.
-            If USBScannerON = False Then
-                My.Computer.Registry.SetValue(HKEYCU, "EnableUSBScan", True)
-                Shell(mytUSB, AppWinStyle.NormalFocus)
+            If Engine32.USBScannerON = False Then
+                My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableUSBScan", True)
+                Shell(Engine32.mytUSB, AppWinStyle.NormalFocus)
             End If
-            If USBScannerON = True Then
+            If Engine32.USBScannerON = True Then
                 Dim myProcess() = Process.GetProcessesByName("TAVUT")
                 For Each myProc As Process In myProcess
                     ' The prompt is shown once per TAVUT process. Two running instances give two
                     ' questions, and each answer applies to one process.
                     If MsgBox("Terminate USB Protection?", MsgBoxStyle.YesNo, "Terminate?") = MsgBoxResult.Yes Then
                         myProc.Kill()
-                        USBScannerON = False
-                        My.Computer.Registry.SetValue(HKEYCU, "EnableUSBScan", False)
+                        Engine32.USBScannerON = False
+                        My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableUSBScan", False)
                     End If
                 Next
             End If
             ' The state is re-read after starting or killing the process so that Press matches it.
             ' Otherwise it would lag until the next tStates tick.
-            GETUSBService()
-            dbut2.Press = USBScannerON
+            Engine32.GETUSBService()
+            dbut2.Press = Engine32.USBScannerON
             dbut2.Refresh()
         End If
     End Sub
@@ -388,23 +388,23 @@ Public Class Page01
         If AdminRight.IsRunningAsAdmin = False Then
             MsgBox("You dont have administrative previleges.Scan interrupt.", MsgBoxStyle.Critical)
         Else
-            GETRNTService()
-            If RNTScannerON = False Then
-                My.Computer.Registry.SetValue(HKEYCU, "EnableRNTScan", True)
-                Shell(mytRNT, AppWinStyle.NormalFocus)
+            Engine32.GETRNTService()
+            If Engine32.RNTScannerON = False Then
+                My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableRNTScan", True)
+                Shell(Engine32.mytRNT, AppWinStyle.NormalFocus)
             End If
-            If RNTScannerON = True Then
+            If Engine32.RNTScannerON = True Then
                 Dim myProcess() = Process.GetProcessesByName("TAVRN")
                 For Each myProc As Process In myProcess
                     If MsgBox("Terminate Runtime Protection ?", MsgBoxStyle.YesNo, "Terminate?") = MsgBoxResult.Yes Then
                         myProc.Kill()
-                        RNTScannerON = False
-                        My.Computer.Registry.SetValue(HKEYCU, "EnableRNTScan", False)
+                        Engine32.RNTScannerON = False
+                        My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableRNTScan", False)
                     End If
                 Next
             End If
-            GETRNTService()
-            dbut1.Press = RNTScannerON
+            Engine32.GETRNTService()
+            dbut1.Press = Engine32.RNTScannerON
             dbut1.Refresh()
         End If
     End Sub
@@ -413,23 +413,23 @@ Public Class Page01
         If AdminRight.IsRunningAsAdmin = False Then
             MsgBox("You dont have administrative previleges.Scan interrupt.", MsgBoxStyle.Critical)
         Else
-            GETTAVService()
-            If URLScannerON = False Then
-                My.Computer.Registry.SetValue(HKEYCU, "EnableURLScan", True)
-                Shell(myturl, AppWinStyle.NormalFocus)
+            Engine32.GETTAVService()
+            If Engine32.URLScannerON = False Then
+                My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableURLScan", True)
+                Shell(Engine32.myturl, AppWinStyle.NormalFocus)
             End If
-            If URLScannerON = True Then
+            If Engine32.URLScannerON = True Then
                 Dim myProcess() = Process.GetProcessesByName("TAVUS")
                 For Each myProc As Process In myProcess
                     If MsgBox("Terminate URL Scan?", MsgBoxStyle.YesNo, "Terminate?") = MsgBoxResult.Yes Then
                         myProc.Kill()
-                        URLScannerON = False
-                        My.Computer.Registry.SetValue(HKEYCU, "EnableURLScan", False)
+                        Engine32.URLScannerON = False
+                        My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableURLScan", False)
                     End If
                 Next
             End If
-            GETTAVService()
-            dbut3.Press = URLScannerON
+            Engine32.GETTAVService()
+            dbut3.Press = Engine32.URLScannerON
             dbut3.Refresh()
         End If
     End Sub
@@ -437,11 +437,11 @@ Public Class Page01
     Private Sub Page01_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
         ' The definition labels are rewritten on every show or hide, so they pick up values
         ' changed while the page was hidden.
-        lbld1.Text = DefinitionsDate.ToShortDateString
-        lbld2.Text = TotalDefinitions.ToString
-        lbld3.Text = SystemVersion.ToString
-        lbld4.Text = SearchEngine.ToString
-        lbld5.Text = URLEngine.ToString
-        lbld6.Text = RuntimeEngine.ToString
+        lbld1.Text = Engine32.DefinitionsDate.ToShortDateString
+        lbld2.Text = Engine32.TotalDefinitions.ToString
+        lbld3.Text = Engine32.SystemVersion.ToString
+        lbld4.Text = Engine32.SearchEngine.ToString
+        lbld5.Text = Engine32.URLEngine.ToString
+        lbld6.Text = Engine32.RuntimeEngine.ToString
     End Sub
 End Class

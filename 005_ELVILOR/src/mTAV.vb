@@ -93,8 +93,9 @@ Module mTAV
     Engine32.GETUSBService()
     Engine32.GETTAVService()
     Engine32.GETRNTService()
-    ' Runs last; it queries through Engine32.dbConn after the database has been loaded above.
-    SystemDetails()
+    ' Runs last; it queries through Engine32.dbConn once LoadDataBase above has opened it (the
+    ' access key locks it otherwise).
+    If Engine32.dbConn.State = ConnectionState.Open Then SystemDetails()
   End Sub
 
   Public Function NotNull(ByVal objStr As String) As String

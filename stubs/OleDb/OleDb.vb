@@ -70,7 +70,7 @@ Namespace OleDb
 
     Public Class OleDbCommand
         Implements IDisposable
-        Public CommandText As String
+        Public Property CommandText As String
         Public Connection As OleDbConnection
         Public ReadOnly Parameters As New OleDbParameterCollection
 
@@ -108,8 +108,8 @@ Namespace OleDb
 
     Public Class OleDbDataAdapter
         Implements IDisposable
-        Public SelectCommand As OleDbCommand
-        Public DeleteCommand As OleDbCommand
+        Public Property SelectCommand As OleDbCommand
+        Public Property DeleteCommand As OleDbCommand
         Friend Builder As OleDbCommandBuilder
 
         ' Fill opens a closed connection and closes it again, as a DbDataAdapter does.

@@ -1,0 +1,37 @@
+''' <summary>
+''' The console's main window: one button for each page above a panel that holds the five pages. Each
+''' page is made once and shown by its Visible; the engine is loaded before any page uses it.
+''' </summary>
+Public Class frmMain
+    Inherits Form
+
+    Private ReadOnly PagePanel As New Panel With {.Location = New Point(0, 30), .Size = New Size(780, 432)}
+
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
+        mTAV.DBLOAD()
+        Text = My.Application.Info.Title
+        ClientSize = New Size(780, 462)
+        Controls.Add(PagePanel)
+        AddPage("Security Status", New Page01)
+        AddPage("System Scan", New Page02)
+        AddPage("Threat Box", New Page03)
+        AddPage("Settings", New Page04)
+        AddPage("Updates", New Page06)
+        ShowPage(PagePanel.Controls(0))
+    End Sub
+
+    Private Sub AddPage(ByVal title As String, ByVal page As Control)
+        Dim pageButton As New System.Windows.Forms.Button With {.Text = title, .Location = New Point(PagePanel.Controls.Count * 156, 0), .Size = New Size(156, 30)}
+        AddHandler pageButton.Click, Sub() ShowPage(page)
+        Controls.Add(pageButton)
+        PagePanel.Controls.Add(page)
+    End Sub
+
+    ''' <summary>Hides the other pages and shows this one, which refreshes itself when shown.</summary>
+    Private Sub ShowPage(ByVal page As Control)
+        For Each other As Control In PagePanel.Controls
+            other.Visible = False
+        Next
+        page.Visible = True
+    End Sub
+End Class

@@ -80,6 +80,8 @@ Public Class TFireWallClass
             p = Diagnostics.Process.GetProcesses
 
             For Each TheRunningProcess In p
+                ' A process whose name cannot be read (one that has exited) must not keep the last name.
+                processName = ""
                 processName = TheRunningProcess.ProcessName
                 If processName = BlockName Then
                     Dim Blq As Diagnostics.Process()
@@ -124,7 +126,7 @@ Public Class TFireWallClass
         Dim lineString() As String
         Dim file As Integer, strText, a, b, c, d, e As String
         file = FreeFile()
-        FileOpen(file, "net.log", OpenMode.Input)
+        FileOpen(file, My.Application.Info.DirectoryPath + "\net.log", OpenMode.Input)
 
         'OpenMode.Input okuyum, OpenMode.Output yazma
 

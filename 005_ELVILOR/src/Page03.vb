@@ -315,21 +315,21 @@ Public Class Page03
                     uadp.Dispose()
                     ucmd.Dispose()
 
-                    ' The VirusPakin file is deleted when either the FilePath file or the
-                    ' FileBackup file exists.
-                    If File.Exists(cLocate) Then
+                    ' The VirusPakin file and the FileBackup file are each deleted when they
+                    ' exist.
+                    If File.Exists(PakinPath) Then
                         mTAV.DeletePermantly(PakinPath)
                     End If
 
 
                     If File.Exists(cBakcup) Then
                         'delete backup file
-                        mTAV.DeletePermantly(PakinPath)
+                        mTAV.DeletePermantly(cBakcup)
                     End If
 
                     If File.Exists(cBakcup) Then
                         'delete backup file
-                        mTAV.DeletePermantly(PakinPath)
+                        mTAV.DeletePermantly(cBakcup)
                     End If
 
                     ' The row is deleted by the ThreatID read back from the database, not by the
@@ -439,7 +439,7 @@ Public Class Page03
                     If File.Exists(FileBackup) Then
                         System.IO.File.Copy(FileBackup, PakinPath, True)
                         If File.Exists(PakinPath) = True Then
-                            mTAV.DeletePermantly(PakinPath)
+                            mTAV.DeletePermantly(FileBackup)
                         End If
                     End If
                 Else

@@ -21,7 +21,7 @@ Module ZipUnzipCode
       extractor.ExtractFiles(ExtractedFilePath1, extractor.ArchiveFileData(i).Index)
       ExtractedFilePath = ExtractedFilePath1 + "\" + extractor.ArchiveFileData(i).FileName
     Next
-
+    Exit Sub
 100:
     MsgBox(Err.Description + "  zips")
 

@@ -26,6 +26,9 @@ Module mTAV
     Dim StartuPath As String
     StartuPath = My.Application.Info.DirectoryPath
     Dim nd_Indx As Integer
+    ' The definitions are read only from a database the engine has opened; its access key keeps it
+    ' shut otherwise.
+    If Engine32.dbConn.State <> ConnectionState.Open Then Exit Sub
     uSQL = "SELECT * From virus_definitions_date;"
     ucmd.CommandText = uSQL
     ucmd.Connection = Engine32.dbConn
@@ -93,9 +96,8 @@ Module mTAV
     Engine32.GETUSBService()
     Engine32.GETTAVService()
     Engine32.GETRNTService()
-    ' Runs last; it queries through Engine32.dbConn once LoadDataBase above has opened it (the
-    ' access key locks it otherwise).
-    If Engine32.dbConn.State = ConnectionState.Open Then SystemDetails()
+    ' Runs last; it queries through Engine32.dbConn after the database has been loaded above.
+    SystemDetails()
   End Sub
 
   Public Function NotNull(ByVal objStr As String) As String
@@ -114,7 +116,7 @@ Module mTAV
     On Error GoTo 100
     ' Bypasses the Recycle Bin; errors jump to label 100 and are dropped, and a cancelled dialog
     ' does nothing.
-    My.Computer.FileSystem.DeleteDirectory(FilePath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
+    My.Computer.FileSystem.DeleteFile(FilePath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
 100:
     If Err.Number Then
     End If

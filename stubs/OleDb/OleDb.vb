@@ -9,7 +9,7 @@ Namespace OleDb
 
     Public Class OleDbConnection
         Implements IDisposable
-        Public ConnectionString As String
+        Public Property ConnectionString As String
         Friend Inner As SqliteConnection
 
         Public Sub New()
@@ -71,7 +71,7 @@ Namespace OleDb
     Public Class OleDbCommand
         Implements IDisposable
         Public Property CommandText As String
-        Public Connection As OleDbConnection
+        Public Property Connection As OleDbConnection
         Public ReadOnly Parameters As New OleDbParameterCollection
 
         Public Sub New()

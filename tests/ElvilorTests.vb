@@ -28,6 +28,7 @@ Public Class ElvilorTests
         For Each name As String In {"EnableRNTScan", "EnableUSBScan", "EnableURLScan"}
             Settings.SetValue(name, False)
         Next
+        Settings.Flush()
         mTAV.DBLOAD()
     End Sub
 

@@ -152,7 +152,7 @@ Public Class ElvilorTests
         Dim splash As New SplashScreen1
         Windows.Add(splash)
         splash.Show()
-        Assert.Equal("T-Antivirus Security", splash.ApplicationTitle.Text)
+        Assert.Equal("TAV Security", splash.ApplicationTitle.Text)
         Assert.Equal("Version 1.0.0.0", splash.Version.Text)
         Assert.Equal("Copyright © 2014", splash.Copyright.Text)
     End Sub
@@ -338,7 +338,7 @@ Public Class ElvilorTests
             Dim guard As Process = Mine("TAVRN").Single()
             mTAV.Engine32.GETRNTService()
             Dim page As Page06 = Host(New Page06)
-            Assert.Equal("T-Antivirus Security 2014", page.lblOs.Text)
+            Assert.Equal("TAV Security", page.lblOs.Text)
             Assert.Equal("Version 1.00.0.0", page.lblVer.Text)
             Chosen = package
             Raise(page.Update2, "OnClick", EventArgs.Empty)

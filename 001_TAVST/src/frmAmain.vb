@@ -693,7 +693,7 @@ Public Class frmAmain
         Application.DoEvents()
         Dim S32(60) As String
         Dim u As Integer
-        Dim CS32 As String = My.Application.GetEnvironmentVariable("windir") & "\system32"
+        Dim CS32 As String = Environment.GetEnvironmentVariable("windir") & "\system32"
         S32(0) = CS32 & "\MSIMG32.dll"
         S32(1) = CS32 & "\kernel32.dll"
         S32(2) = CS32 & "\ntdll.dll"
@@ -937,8 +937,8 @@ Public Class frmAmain
                 rowNew("VirusType") = .VirusType
                 rowNew("VirusAction") = .VirusAction
                 rowNew("VirusClean") = .VirusClean
-                rowNew("tDate") = DateTime.Now.ToLongTimeString
-                rowNew("tTime") = DateTime.Now.ToShortDateString
+                rowNew("tDate") = DateTime.Now.ToShortDateString
+                rowNew("tTime") = DateTime.Now.ToLongTimeString
                 rowNew("VirusPakin") = .VirusPakin
                 rowNew("FileBackup") = .BackUpZip
                 rowNew("isZipFile") = .FileZipFile

@@ -104,6 +104,7 @@ Public Class frmLocate
             ' This replaces the engine created in frmLocate_Load. Add, Delete and Help use
             ' whichever instance was assigned last.
             Engine32 = New cEngine32
+            nNewSelectDisk = ""
 
             ListView1.Items.Clear()
 
@@ -115,11 +116,11 @@ Public Class frmLocate
             li.SubItems.Add("System")
 
             li = ListView1.Items.Add(" Desktop", 0)
-            li.SubItems.Add(My.Computer.FileSystem.SpecialDirectories.Desktop.ToString)
+            li.SubItems.Add(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
             li.SubItems.Add("System")
 
             li = ListView1.Items.Add(" Program Files", 0)
-            li.SubItems.Add(My.Computer.FileSystem.SpecialDirectories.ProgramFiles.ToString)
+            li.SubItems.Add(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles))
             li.SubItems.Add("System")
 
             Dim strs() As String = IO.Directory.GetLogicalDrives()
@@ -210,8 +211,8 @@ Public Class frmLocate
             'Previously user defined folder too add on custom scan
             ReadUserList()
             ' This returns nNewSelectDisk as it stands when loading finishes, before the user
-            ' picks anything. Only cmdOK_Click sets that value. If an exception occurs, the
-            ' function returns Nothing.
+            ' picks anything: loading clears it and only cmdOK_Click sets it, so a picker closed
+            ' without OK hands back "". If an exception occurs, the function returns Nothing.
             LoadLocate = nNewSelectDisk
         Catch ex As Exception
         End Try
@@ -219,6 +220,7 @@ Public Class frmLocate
     Public Sub LoadUSBLocate()
         Try
             Engine32 = New cEngine32
+            nNewSelectDisk = ""
 
             ListView1.Items.Clear()
 

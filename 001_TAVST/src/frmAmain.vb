@@ -191,38 +191,39 @@ Public Class frmAmain
                 Call DBLOAD()
                 ' Show is needed before the scan starts, because the scan runs inside Load.
                 ' Without it the window would not appear until the scan returned, and most scans
-                ' end the process when they finish.
-                Me.Show()
+                ' end the process when they finish. Mono maps a form shown inside its own Load
+                ' only once Load returns, unless the form is hidden first.
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Full scanning"
                 Call starting_scan("FullScan")
             ElseIf LTrim(Command()).StartsWith("/cussc") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Custom scanning"
                 Call starting_scan("CustomScan")
             ElseIf LTrim(Command()).StartsWith("/prosc") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Process scanning"
                 Call starting_scan("ProcessScan")
             ElseIf LTrim(Command()).StartsWith("/rkit") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Rootkit scanning"
                 Call starting_scan("RootkitScan")
             ElseIf LTrim(Command()).StartsWith("/regsc") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Registry scanning"
                 Call starting_scan("RegistryScan")
             ElseIf LTrim(Command()).StartsWith("/usbsc") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "USB Disk scanning"
                 Call starting_scan("USBScan")
             ElseIf LTrim(Command()).StartsWith("/quksc") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Quick scanning"
                 Call starting_scan("QuickScan")
             End If

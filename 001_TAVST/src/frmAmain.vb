@@ -368,7 +368,9 @@ Public Class frmAmain
                     ' picked, nNewSelectDisk is empty and the remaining segments are skipped.
                     If strSpl(s) = "" Then
                         frmLocate.LoadLocate()
-                        frmLocate.ShowDialog()
+                        ' Mono runs a dialog's Load each time it is shown, and the picker's Load adds
+                        ' its buttons again beneath the first ones: each pick gets a new picker.
+                        frmLocate.ShowDialog() : frmLocate.Dispose()
                         If nNewSelectDisk = "" Then Exit For
                         lblSTitle.Text = " Reading..."
                         lblLetter.Text = nNewSelectDisk
@@ -508,7 +510,7 @@ Public Class frmAmain
                 For s = 1 To UBound(strSpl)
                     If strSpl(s) = "" Then
                         frmLocate.LoadUSBLocate()
-                        frmLocate.ShowDialog()
+                        frmLocate.ShowDialog() : frmLocate.Dispose()
                         If nNewSelectDisk = "" Then Exit For
                         lblSTitle.Text = " Reading..."
                         lblLetter.Text = nNewSelectDisk
@@ -588,7 +590,7 @@ Public Class frmAmain
                 For s = 1 To UBound(strSpl1)
                     If strSpl1(s) = "" Then
                         frmLocate.LoadLocate()
-                        frmLocate.ShowDialog()
+                        frmLocate.ShowDialog() : frmLocate.Dispose()
                         If nNewSelectDisk = "" Then Exit For
                         lblSTitle.Text = " Reading..."
                         lblLetter.Text = nNewSelectDisk

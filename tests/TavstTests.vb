@@ -49,8 +49,11 @@ Public Class TavstTests
     End Sub
 
     <Fact> Public Sub FullScan_WalksTheDriveRoots()
+        ' The walk begins with the files at a root, or in a folder directly under it when it holds none.
         Start("/fulsc")
-        Assert.True(WaitFor(Function() Scanned().Any(Function(f) IO.Directory.GetLogicalDrives().Contains(Path.GetDirectoryName(f)))))
+        Assert.True(WaitFor(Function() Scanned().Length > 0))
+        Dim folder As String = Path.GetDirectoryName(Scanned()(0))
+        Assert.Contains(IO.Directory.GetLogicalDrives(), Function(root) folder = root OrElse Path.GetDirectoryName(folder) = root)
     End Sub
 
     <Fact> Public Sub QuickScan_WalksTheSpecialFolders()

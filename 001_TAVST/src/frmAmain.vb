@@ -191,38 +191,39 @@ Public Class frmAmain
                 Call DBLOAD()
                 ' Show is needed before the scan starts, because the scan runs inside Load.
                 ' Without it the window would not appear until the scan returned, and most scans
-                ' end the process when they finish.
-                Me.Show()
+                ' end the process when they finish. Mono maps a form shown inside its own Load
+                ' only once Load returns, unless the form is hidden first.
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Full scanning"
                 Call starting_scan("FullScan")
             ElseIf LTrim(Command()).StartsWith("/cussc") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Custom scanning"
                 Call starting_scan("CustomScan")
             ElseIf LTrim(Command()).StartsWith("/prosc") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Process scanning"
                 Call starting_scan("ProcessScan")
             ElseIf LTrim(Command()).StartsWith("/rkit") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Rootkit scanning"
                 Call starting_scan("RootkitScan")
             ElseIf LTrim(Command()).StartsWith("/regsc") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Registry scanning"
                 Call starting_scan("RegistryScan")
             ElseIf LTrim(Command()).StartsWith("/usbsc") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "USB Disk scanning"
                 Call starting_scan("USBScan")
             ElseIf LTrim(Command()).StartsWith("/quksc") Then
                 Call DBLOAD()
-                Me.Show()
+                Me.Hide() : Me.Show()
                 lblSTitle.Text = "Quick scanning"
                 Call starting_scan("QuickScan")
             End If
@@ -367,7 +368,9 @@ Public Class frmAmain
                     ' picked, nNewSelectDisk is empty and the remaining segments are skipped.
                     If strSpl(s) = "" Then
                         frmLocate.LoadLocate()
-                        frmLocate.ShowDialog()
+                        ' Mono runs a dialog's Load each time it is shown, and the picker's Load adds
+                        ' its buttons again beneath the first ones: each pick gets a new picker.
+                        frmLocate.ShowDialog() : frmLocate.Dispose()
                         If nNewSelectDisk = "" Then Exit For
                         lblSTitle.Text = " Reading..."
                         lblLetter.Text = nNewSelectDisk
@@ -507,7 +510,7 @@ Public Class frmAmain
                 For s = 1 To UBound(strSpl)
                     If strSpl(s) = "" Then
                         frmLocate.LoadUSBLocate()
-                        frmLocate.ShowDialog()
+                        frmLocate.ShowDialog() : frmLocate.Dispose()
                         If nNewSelectDisk = "" Then Exit For
                         lblSTitle.Text = " Reading..."
                         lblLetter.Text = nNewSelectDisk
@@ -587,7 +590,7 @@ Public Class frmAmain
                 For s = 1 To UBound(strSpl1)
                     If strSpl1(s) = "" Then
                         frmLocate.LoadLocate()
-                        frmLocate.ShowDialog()
+                        frmLocate.ShowDialog() : frmLocate.Dispose()
                         If nNewSelectDisk = "" Then Exit For
                         lblSTitle.Text = " Reading..."
                         lblLetter.Text = nNewSelectDisk
@@ -693,7 +696,7 @@ Public Class frmAmain
         Application.DoEvents()
         Dim S32(60) As String
         Dim u As Integer
-        Dim CS32 As String = My.Application.GetEnvironmentVariable("windir") & "\system32"
+        Dim CS32 As String = Environment.GetEnvironmentVariable("windir") & "\system32"
         S32(0) = CS32 & "\MSIMG32.dll"
         S32(1) = CS32 & "\kernel32.dll"
         S32(2) = CS32 & "\ntdll.dll"
@@ -937,8 +940,8 @@ Public Class frmAmain
                 rowNew("VirusType") = .VirusType
                 rowNew("VirusAction") = .VirusAction
                 rowNew("VirusClean") = .VirusClean
-                rowNew("tDate") = DateTime.Now.ToLongTimeString
-                rowNew("tTime") = DateTime.Now.ToShortDateString
+                rowNew("tDate") = DateTime.Now.ToShortDateString
+                rowNew("tTime") = DateTime.Now.ToLongTimeString
                 rowNew("VirusPakin") = .VirusPakin
                 rowNew("FileBackup") = .BackUpZip
                 rowNew("isZipFile") = .FileZipFile

@@ -38,6 +38,7 @@ Public Class GuardTests
             f.Dispose()
         Next
         Application.DoEvents()
+        TScanner.mMain.stop_Scan = False ' tmIE4 sets it when the last Explorer window goes
         Environment.SetEnvironmentVariable("TAV_WINDOWS", Nothing)
         Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TAV")
             For Each kv As KeyValuePair(Of String, Object) In saved

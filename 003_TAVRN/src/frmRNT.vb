@@ -284,8 +284,8 @@ Public Class frmRNT
                 dr("VirusType") = .VirusType
                 dr("VirusAction") = .VirusAction
                 dr("VirusClean") = .VirusClean
-                dr("tDate") = Date.Now.ToLongTimeString
-                dr("tTime") = Date.Now.ToShortDateString
+                dr("tDate") = Date.Now.ToShortDateString
+                dr("tTime") = Date.Now.ToLongTimeString
                 dr("VirusPakin") = .VirusPakin
                 dr("FileBackup") = .BackUpZip
                 dr("isZipFile") = .FileZipFile

@@ -5,12 +5,12 @@
 Public Class frmMain
     Inherits Form
 
-    Private ReadOnly PagePanel As New Panel With {.Location = New Point(0, 30), .Size = New Size(780, 432)}
+    Private ReadOnly PagePanel As New Panel With {.Location = New Point(0, 30), .AutoSize = True}
 
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         mTAV.DBLOAD()
         Text = My.Application.Info.Title
-        ClientSize = New Size(780, 462)
+        AutoSize = True
         Controls.Add(PagePanel)
         AddPage("Security Status", New Page01)
         AddPage("System Scan", New Page02)

@@ -289,6 +289,11 @@ Namespace JalbeRel.Aqua.Controls
                 Me.Update()
             End If
         End Sub
+
+        Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+            Dim g As Graphics = e.Graphics
+            Draw(g)
+        End Sub 'OnPaint
 #End Region
 
 #Region "Methods"

@@ -258,6 +258,11 @@ Namespace JalbeRel.Aqua.Controls
                 Me.Update()
             End If
         End Sub
+
+        Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+            Dim g As Graphics = e.Graphics
+            Draw(g)
+        End Sub 'OnPaint
 #End Region
 
 #Region "Frm Custom"

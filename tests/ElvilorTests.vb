@@ -5,12 +5,16 @@ Imports ELVILOR
 ''' <summary>
 ''' The console (ELVILOR): its start and each job of its pages and forms, through their own handlers,
 ''' with the guards and the scanner it starts as the programs they are; then the rules the jobs rest on.
-''' The settings under HKEY_CURRENT_USER\Software\TAV are put back after each test.
+''' Each test begins as the console's start does, and the settings under HKEY_CURRENT_USER\Software\TAV
+''' and the processor name the start puts in the registry are put back after it.
 ''' </summary>
 Public Class ElvilorTests
     Implements IDisposable
 
+    Private Const ProcessorKey As String = "HKEY_LOCAL_MACHINE\HARDWARE\DESCRIPTION\SYSTEM\CentralProcessor\0"
     Private ReadOnly Settings As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\TAV")
+    ''' <summary>The processor name as the test found it (Nothing: absent).</summary>
+    Private ReadOnly ProcessorName As Object = Registry.GetValue(ProcessorKey, "ProcessorNameString", Nothing)
     Private ReadOnly Saved As New Dictionary(Of String, Object)
     Private ReadOnly Windows As New List(Of Form)
     Private WithEvents Answerer As New Timer With {.Interval = 100, .Enabled = True}
@@ -29,6 +33,7 @@ Public Class ElvilorTests
             Settings.SetValue(name, False)
         Next
         Settings.Flush()
+        RunStartup()
         mTAV.DBLOAD()
     End Sub
 
@@ -48,6 +53,16 @@ Public Class ElvilorTests
         For Each pair In Saved
             Settings.SetValue(pair.Key, pair.Value)
         Next
+        If ProcessorName Is Nothing Then
+            Registry.LocalMachine.CreateSubKey("HARDWARE\DESCRIPTION\SYSTEM\CentralProcessor\0").DeleteValue("ProcessorNameString", False)
+        Else
+            Registry.SetValue(ProcessorKey, "ProcessorNameString", ProcessorName)
+        End If
+    End Sub
+
+    ''' <summary>The console's start step (My.Application's Startup), which runs before its main window.</summary>
+    Private Shared Sub RunStartup()
+        GetType(Global.ELVILOR.My.MyApplication).GetMethod("MyApplication_Startup", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(New Global.ELVILOR.My.MyApplication, {Nothing, Nothing})
     End Sub
 
     ''' <summary>Answers the modal boxes and dialogs as the user would.</summary>
@@ -158,21 +173,30 @@ Public Class ElvilorTests
     End Sub
 
     <Fact>
+    Public Sub Start_StartsEachGuardItsSettingEnablesThatIsNotRunning()
+        Settings.SetValue("EnableRNTScan", True)
+        Settings.SetValue("EnableURLScan", True)
+        Settings.Flush()
+        StartProgram("TAVUS", "").Dispose()
+        Assert.True(WaitFor(Function() Mine("TAVUS").Any()))
+        Using console As Process = StartProgram("ELVILOR", "")
+            Assert.True(WaitFor(Function() Mine("TAVRN").Any()), "the enabled guard did not start")
+            WaitFor(Function() False, 2000)
+            console.Kill()
+        End Using
+        Assert.Single(Mine("TAVUS"))
+        Assert.Empty(Mine("TAVUT"))
+    End Sub
+
+    <Fact>
     Public Sub Start_PutsTheProcessorNameFromTheMachineWhereWindowsKeepsIt()
-        Const key As String = "HKEY_LOCAL_MACHINE\HARDWARE\DESCRIPTION\SYSTEM\CentralProcessor\0"
-        Dim before As Object = Registry.GetValue(key, "ProcessorNameString", Nothing)
-        Dim startup As MethodInfo = GetType(Global.ELVILOR.My.MyApplication).GetMethod("MyApplication_Startup", BindingFlags.NonPublic Or BindingFlags.Instance)
-        Try
-            Registry.LocalMachine.CreateSubKey("HARDWARE\DESCRIPTION\SYSTEM\CentralProcessor\0").DeleteValue("ProcessorNameString", False)
-            startup.Invoke(New Global.ELVILOR.My.MyApplication, {Nothing, Nothing})
-            Dim model As String = IO.File.ReadAllLines("/proc/cpuinfo").First(Function(l) l.StartsWith("model name")).Split(":"c)(1).Trim()
-            Assert.Equal(model, Registry.GetValue(key, "ProcessorNameString", Nothing))
-            Registry.SetValue(key, "ProcessorNameString", "Kept")
-            startup.Invoke(New Global.ELVILOR.My.MyApplication, {Nothing, Nothing})
-            Assert.Equal("Kept", Registry.GetValue(key, "ProcessorNameString", Nothing))
-        Finally
-            If before IsNot Nothing Then Registry.SetValue(key, "ProcessorNameString", before)
-        End Try
+        Registry.LocalMachine.CreateSubKey("HARDWARE\DESCRIPTION\SYSTEM\CentralProcessor\0").DeleteValue("ProcessorNameString", False)
+        RunStartup()
+        Dim model As String = IO.File.ReadAllLines("/proc/cpuinfo").First(Function(l) l.StartsWith("model name")).Split(":"c)(1).Trim()
+        Assert.Equal(model, Registry.GetValue(ProcessorKey, "ProcessorNameString", Nothing))
+        Registry.SetValue(ProcessorKey, "ProcessorNameString", "Kept")
+        RunStartup()
+        Assert.Equal("Kept", Registry.GetValue(ProcessorKey, "ProcessorNameString", Nothing))
     End Sub
 
     ' ---- the pages' jobs ----
@@ -180,7 +204,7 @@ Public Class ElvilorTests
     <Fact>
     Public Sub Page01_ShowsTheMachineAndStartsAndStopsEachGuardFromItsTile()
         Dim page As Page01 = Host(New Page01)
-        Assert.Equal("CPU: " & Registry.GetValue("HKEY_LOCAL_MACHINE\HARDWARE\DESCRIPTION\SYSTEM\CentralProcessor\0", "ProcessorNameString", ""), page.lblCPU.Text)
+        Assert.Equal("CPU: " & Registry.GetValue(ProcessorKey, "ProcessorNameString", ""), page.lblCPU.Text)
         Assert.Equal("Machine: " & Environment.MachineName, page.lblPC.Text)
         Assert.Equal("User Name: " & Environment.UserName, page.lblUser.Text)
         Assert.True(WaitFor(Function() page.lblMemoryUsage.Text Like "Memory Usage: #*%"), page.lblMemoryUsage.Text)
@@ -200,11 +224,15 @@ Public Class ElvilorTests
     Public Sub Page01_ShowsTheDefinitionsBehindTheLicenceCheck()
         OpenBehindCheck(mTAV.Engine32)
         Exec(mTAV.Engine32.dbConn, "INSERT INTO virus_definitions_date (vdf_date) VALUES (?)", "2014-05-01")
+        For id As Integer = 1 To 3
+            Exec(mTAV.Engine32.dbConn, "INSERT INTO vdb_virus_collection_detail (id_virus) VALUES (?)", id)
+        Next
         mTAV.SystemDetails()
         Dim page As Page01 = Host(New Page01)
         page.Visible = False
         page.Visible = True
         Assert.Equal(New Date(2014, 5, 1).ToShortDateString(), page.lbld1.Text)
+        Assert.Equal("3", page.lbld2.Text)
         Assert.Equal(mTAV.Engine32.SystemVersion, page.lbld3.Text)
     End Sub
 

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The console's main window: one button for each page above a panel that holds the five pages. Each
-''' page is made once and shown by its Visible; the engine is loaded before any page uses it.
+''' page is made once and shown by its Visible; the engine is loaded before any page uses it, and the
+''' guards that its settings enable are started.
 ''' </summary>
 Public Class frmMain
     Inherits Form
@@ -9,6 +10,9 @@ Public Class frmMain
 
     Private Sub frmMain_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         mTAV.DBLOAD()
+        StartGuard(mTAV.Engine32.EnableRNTScan, "TAVRN", mTAV.Engine32.mytRNT)
+        StartGuard(mTAV.Engine32.EnableUSBScan, "TAVUT", mTAV.Engine32.mytUSB)
+        StartGuard(mTAV.Engine32.EnableURLScan, "TAVUS", mTAV.Engine32.myturl)
         Text = My.Application.Info.Title
         AutoSize = True
         Controls.Add(PagePanel)
@@ -18,6 +22,11 @@ Public Class frmMain
         AddPage("Settings", New Page04)
         AddPage("Updates", New Page06)
         ShowPage(PagePanel.Controls(0))
+    End Sub
+
+    ''' <summary>Starts a guard with the engine's command, as Page04 does, when it is enabled and not running.</summary>
+    Private Sub StartGuard(ByVal enabled As Boolean, ByVal name As String, ByVal command As String)
+        If enabled AndAlso Process.GetProcessesByName(name).Length = 0 Then Shell(command, AppWinStyle.NormalFocus)
     End Sub
 
     Private Sub AddPage(ByVal title As String, ByVal page As Control)

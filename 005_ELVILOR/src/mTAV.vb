@@ -57,7 +57,7 @@ Module mTAV
     udts.Clear()
     uadp.Fill(udts)
     If udts.Tables(0).Rows.Count > 0 Then
-      nd_Indx = udts.Tables(0).Rows.Count - 1
+      nd_Indx = udts.Tables(0).Rows.Count
       Engine32.TotalDefinitions = nd_Indx
     Else
     End If

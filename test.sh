@@ -7,7 +7,8 @@ dotnet build TAV.sln -nologo -v q || exit 1
 # The runner is run from bin/, so that Application.StartupPath is the suite's folder in the tests too.
 cp "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net472/* bin/
 runner=bin/xunit.console.exe
-export MONO_IOMAP=all TEMP="${TEMP:-/tmp}"
+# TEMP and windir stand in for the folders that Windows always names.
+export MONO_IOMAP=all TEMP="${TEMP:-/tmp}" windir="${windir:-C:\\Windows}"
 # With no sound card, sounds go to ALSA's null device (stubs/Sound), else playing one never returns.
 [ -e /proc/asound/cards ] || export ALSA_CONFIG_PATH="${ALSA_CONFIG_PATH:-$PWD/bin/asound.conf}"
 out=$(mktemp)

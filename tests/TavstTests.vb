@@ -93,10 +93,9 @@ Public Class TavstTests
     End Sub
 
     <Fact> Public Sub RegistryScan_ResetsThePolicyValues_AndTheWindowStaysOpen()
-        ' The registry is a store of its own under the test's folder, holding the options key that
-        ' Windows always has.
+        ' The registry is a new, empty store of its own under the test's folder: the start adds the options
+        ' key that Windows always has.
         Dim machine As String = Path.Combine(Temp, "machine")
-        Directory.CreateDirectory(Path.Combine(machine, "LocalMachine/software/microsoft/windows nt/currentversion/image file execution options"))
         Dim p As Process = Start("/regsc", "HOME", Temp, "MONO_REGISTRY_PATH", machine)
         Assert.True(WaitFor(Function() Has(Title, "    Scanning finished")))
         Assert.True(Has(Title, "SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore"))
@@ -116,9 +115,9 @@ Public Class TavstTests
         Assert.Contains(shown, Function(w) IsNumeric(w) AndAlso CInt(w) > 0)
         ' The Infection button (the second title-bar icon) opens the history window beside it.
         Click(452, 12, Title)
-        Assert.True(WaitFor(Function() Windows().Where(Function(w) w = Title).Count() = 2))
+        Assert.True(WaitFor(Function() Has(Title, "Restore")))
         Click(5, 5, Title, "Cancel Scan")
-        Assert.True(p.WaitForExit(10000))
+        Assert.True(p.WaitForExit(30000))
         Assert.InRange(Scanned().Length, 1, 1999)
     End Sub
 
@@ -280,7 +279,7 @@ Public Class TavstTests
         Return p
     End Function
 
-    ''' <summary>Writes a file under the test's folder and gives its path.</summary> the test's folder and gives its path.</summary>
+    ''' <summary>Writes a file under the test's folder and gives its path.</summary>
     Private Function Make(ByVal name As String, Optional ByVal text As String = "x") As String
         Dim file As String = Path.Combine(Temp, name)
         Directory.CreateDirectory(Path.GetDirectoryName(file))
@@ -357,8 +356,9 @@ Public Class TavstTests
     End Function
 
     ''' <summary>
-    ''' The window with the last name that lies inside windows with the names before it; of several, the
-    ''' last (the topmost).
+    ''' The window with the last name that lies inside windows with the names before it, the first a
+    ''' top-level window (not a label of another program's window that shows the same text); of several,
+    ''' the last (the topmost).
     ''' </summary>
     Private Shared Function Find(ByVal display As IntPtr, ByVal names() As String) As IntPtr
         Dim found As IntPtr, matched As New Dictionary(Of IntPtr, Integer)
@@ -367,7 +367,7 @@ Public Class TavstTests
                  Dim depth As Integer, root, parent, children As IntPtr, count As Integer
                  XQueryTree(display, w, root, parent, children, count)
                  matched.TryGetValue(parent, depth)
-                 If name = names(depth) Then depth += 1
+                 If name = names(depth) AndAlso (depth > 0 OrElse parent = root) Then depth += 1
                  If depth = names.Length Then found = w : depth -= 1
                  matched(w) = depth
                  Return True

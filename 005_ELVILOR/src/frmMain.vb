@@ -26,7 +26,7 @@ Public Class frmMain
 
     ''' <summary>Starts a guard with the engine's command, as Page04 does, when it is enabled and not running.</summary>
     Private Sub StartGuard(ByVal enabled As Boolean, ByVal name As String, ByVal command As String)
-        If enabled AndAlso Process.GetProcessesByName(name).Length = 0 Then Shell(command, AppWinStyle.NormalFocus)
+        If enabled AndAlso mTAV.Engine32.GetBrowser(name) Is Nothing Then Shell(command, AppWinStyle.NormalFocus)
     End Sub
 
     Private Sub AddPage(ByVal title As String, ByVal page As Control)

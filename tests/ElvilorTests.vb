@@ -180,12 +180,21 @@ Public Class ElvilorTests
         StartProgram("TAVUS", "").Dispose()
         Assert.True(WaitFor(Function() Mine("TAVUS").Any()))
         Using console As Process = StartProgram("ELVILOR", "")
-            Assert.True(WaitFor(Function() Mine("TAVRN").Any()), "the enabled guard did not start")
-            WaitFor(Function() False, 2000)
-            console.Kill()
+            Try
+                Assert.True(WaitFor(Function() Mine("TAVRN").Any()), "the enabled guard did not start")
+                WaitFor(Function() False, 2000)
+                Assert.Single(Mine("TAVUS"))
+                Assert.Empty(Mine("TAVUT"))
+            Finally
+                ' The guards it started are its children: stopped, and reaped by it, before it ends (an
+                ' orphan that nothing reaps stays in the process list under its name).
+                For Each guard As Process In Mine("TAVRN").Concat(Mine("TAVUT"))
+                    guard.Kill()
+                Next
+                WaitFor(Function() Not Mine("TAVRN").Concat(Mine("TAVUT")).Any())
+                console.Kill()
+            End Try
         End Using
-        Assert.Single(Mine("TAVUS"))
-        Assert.Empty(Mine("TAVUT"))
     End Sub
 
     <Fact>

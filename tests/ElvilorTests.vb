@@ -305,6 +305,8 @@ Public Class ElvilorTests
 
             page.TabControl1.SelectedIndex = 1
             Raise(page.TabControl1, "OnClick", EventArgs.Empty)
+            page.Visible = False
+            page.Visible = True
             page.cmdDelete2.PerformClick()
             Assert.Equal(0, Rows(page.Engine32.CuConn, "SELECT * FROM tblUrlHistory").Count)
             Assert.Equal(0, page.ListView2.Items.Count)
@@ -334,6 +336,43 @@ Public Class ElvilorTests
         Finally
             IO.File.Delete(backup)
             IO.File.Delete(restored)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Page03_ARestoreThatFailsKeepsTheThreatAndSaysWhy()
+        Dim page As Page03 = Host(New Page03)
+        OpenBehindCheck(page.Engine32)
+        Dim folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "gone")).FullName
+        Dim file As String = IO.Path.Combine(folder, "a.exe"), backup As String = IO.Path.GetTempFileName()
+        Dim quarantine As String = App & "/Quarantine", made As Boolean = Not IO.Directory.Exists(quarantine)
+        Try
+            IO.File.WriteAllText(file, "infected content")
+            Dim before As String() = IO.Directory.GetFiles(IO.Directory.CreateDirectory(quarantine).FullName)
+            Assert.True(page.Engine32.QuarantineFile("Test.Virus", file))
+            Dim packed As String = IO.Directory.GetFiles(quarantine).Except(before).Single()
+            ' A quarantined file and an archive's backup, both to go back to a folder that is gone.
+            For Each row In {(file, packed, "", False), (folder & "/x.zip", folder & "/x.zip", backup, True)}
+                Exec(page.Engine32.CuConn, "INSERT INTO tblHistory (Filename, FilePath, VirusAlias, VirusType, VirusAction, tDate, VirusPakin, FileBackup, isZipFile) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?)",
+                     IO.Path.GetFileName(row.Item1), row.Item1, "Test.Virus", "Trojan", "QUARANTINE", "10:00:00", row.Item2, row.Item3, row.Item4)
+            Next
+            IO.Directory.Delete(folder, True)
+            page.Visible = False
+            page.Visible = True
+            Asked.Clear()
+            For i As Integer = 0 To 1
+                page.ListView1.SelectedItems.Clear()
+                page.ListView1.Items(i).Selected = True
+                Raise(page.ListView1, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+                page.cmdRestore.PerformClick()
+                Assert.Equal(2, Rows(page.Engine32.CuConn, "SELECT * FROM tblHistory").Count)
+                Assert.Equal(i + 1, Asked.Count)
+            Next
+            Assert.True(IO.File.Exists(packed))
+            Assert.True(IO.File.Exists(backup))
+        Finally
+            IO.File.Delete(backup)
+            If made Then IO.Directory.Delete(quarantine, True)
         End Try
     End Sub
 

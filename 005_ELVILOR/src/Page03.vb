@@ -382,8 +382,8 @@ Public Class Page03
     End Sub
 
     ''' <summary>
-    ''' The history row is deleted after either restore branch, even when no file was found to
-    ''' restore.
+    ''' The history row is deleted after either restore branch, also when no file was found to
+    ''' restore; a restore that fails keeps the row, and the user is told why.
     ''' </summary>
     Private Sub cmdRestore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRestore.Click
 
@@ -437,14 +437,16 @@ Public Class Page03
                 If iszip = True Then
                     'restore backup files
                     If File.Exists(FileBackup) Then
+                        Err.Clear()
                         System.IO.File.Copy(FileBackup, PakinPath, True)
+                        If Err.Number <> 0 Then MsgBox(Err.Description & " Restore") : Exit Sub
                         If File.Exists(PakinPath) = True Then
                             mTAV.DeletePermantly(FileBackup)
                         End If
                     End If
                 Else
                     If File.Exists(PakinPath) = True Then
-                        Engine32.RestoreFiles(PakinPath)
+                        If Not Engine32.RestoreFiles(PakinPath) Then Exit Sub
                     End If
                 End If
 
@@ -464,13 +466,19 @@ Public Class Page03
     End Sub
 
     ''' <summary>
-    ''' This runs on every show and on every hide. It reloads both lists and sets TabON back to
-    ''' "File" whatever tab is selected, so Delete and Delete All act on threats until a tab click
-    ''' sets TabON again.
+    ''' The engine tells here of a threat it could not restore.
+    ''' </summary>
+    Private Sub Engine32_onEngineError(ByRef nstr As String) Handles Engine32.onEngineError
+        MsgBox(nstr)
+    End Sub
+
+    ''' <summary>
+    ''' This runs on every show and on every hide. It reloads both lists and sets TabON to the tab
+    ''' that is selected, so Delete and Delete All act on the list that is shown.
     ''' </summary>
     Private Sub Page03_VisibleChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
         loadlist()
-        TabON = "File"
+        If TabControl1.SelectedIndex = 0 Then TabON = "File" Else TabON = "Url"
 
         loadlist2()
 

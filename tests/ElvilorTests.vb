@@ -419,9 +419,40 @@ Public Class ElvilorTests
             Chosen = package
             Raise(page.Update2, "OnClick", EventArgs.Empty)
             Assert.Equal(updated, IO.File.ReadAllBytes(definitions))
+            Assert.Equal(original, IO.File.ReadAllBytes(App & "/Update/OldFile.tmp"))
             Assert.True(guard.HasExited, "TAVRN was not stopped")
             Assert.True(WaitFor(Function() Mine("TAVRN").Any()), "TAVRN was not started again")
             Assert.All(Asked, Sub(title) Assert.Equal("Terminate?", title))
+        Finally
+            IO.File.WriteAllBytes(definitions, original)
+            IO.File.Delete(package)
+            If IO.Directory.Exists(App & "/Update") Then IO.Directory.Delete(App & "/Update", True)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ManualUpdate_APackageWithoutDefinitionsKeepsThemSaysWhyAndRestartsTheGuards()
+        Dim definitions As String = App & "/TAVM.tsf", original As Byte() = IO.File.ReadAllBytes(definitions)
+        Dim package As String = IO.Path.Combine(IO.Path.GetTempPath(), "other.tup")
+        Try
+            Using zip As New IO.Compression.ZipArchive(IO.File.Create(package), IO.Compression.ZipArchiveMode.Create)
+                zip.CreateEntry("readme.txt")
+            End Using
+            Chosen = package
+            Dim updates As Control() = {Host(New Page04).Update2, Host(New Page06).Update2}
+            Settings.SetValue("EnableRNTScan", True)
+            Shell(mTAV.Engine32.mytRNT)
+            For Each update As Control In updates
+                Assert.True(WaitFor(Function() Mine("TAVRN").Any()), "TAVRN is not running")
+                Dim guard As Process = Mine("TAVRN").Single()
+                mTAV.Engine32.GETRNTService()
+                Asked.Clear()
+                Raise(update, "OnClick", EventArgs.Empty)
+                Assert.Equal(original, IO.File.ReadAllBytes(definitions))
+                Assert.Equal({"  Update Error"}, Asked)
+                Assert.True(guard.HasExited, "TAVRN was not stopped")
+                Assert.True(WaitFor(Function() Mine("TAVRN").Any()), "TAVRN was not started again")
+            Next
         Finally
             IO.File.WriteAllBytes(definitions, original)
             IO.File.Delete(package)

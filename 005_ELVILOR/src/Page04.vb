@@ -301,7 +301,7 @@ Public Class Page04
                 Dim strFilter As String = "Update Files (*.tup)|*.tup;|All Files (*.*)|*.*;"
                 'Lets set some properties (that work like the Form properties window).
                 ofd.Title = "Select the Update File."
-                ofd.Multiselect = True
+                ofd.Multiselect = False
                 ofd.Filter = strFilter
                 ofd.FilterIndex = 1
             Catch ex As Exception
@@ -345,16 +345,22 @@ Public Class Page04
                             End If
                         Next
                         Dim mya As [String] = My.Application.Info.DirectoryPath
-                        Call ZipUnzipCode.unpackFiles(ofd.FileName, "[scan]", "Scanner")
-                        If mTAV.Engine32.dbConn.State = ConnectionState.Open Then
-                            mTAV.Engine32.dbConn.Close()
-                        End If
-                        System.IO.File.Copy(mya & "\Update\NewFile.tmp\TAVM.tsf", mya & "\Update\OldFile.tmp", True)
-                        Kill(mya & "\TAVM.tsf")
-                        System.IO.File.Copy(mya & "\Update\NewFile.tmp\TAVM.tsf", mya & "\TAVM.tsf", True)
-                        Kill(mya & "\Update\NewFile.tmp\TAVM.tsf")
+                        Try
+                            Call ZipUnzipCode.unpackFiles(ofd.FileName, "[scan]", "Scanner")
+                            If mTAV.Engine32.dbConn.State = ConnectionState.Open Then
+                                mTAV.Engine32.dbConn.Close()
+                            End If
+                            System.IO.File.Copy(mya & "\TAVM.tsf", mya & "\Update\OldFile.tmp", True)
+                            Kill(mya & "\TAVM.tsf")
+                            System.IO.File.Copy(mya & "\Update\NewFile.tmp\TAVM.tsf", mya & "\TAVM.tsf", True)
+                            Kill(mya & "\Update\NewFile.tmp\TAVM.tsf")
 
-                        mTAV.Engine32.onPlayEvent("UpdateComplete")
+                            mTAV.Engine32.onPlayEvent("UpdateComplete")
+                        Catch ex As Exception
+                            ' A failed update keeps the definitions it had; the database and the guards start again below.
+                            If File.Exists(mya & "\Update\OldFile.tmp") And Not File.Exists(mya & "\TAVM.tsf") Then File.Copy(mya & "\Update\OldFile.tmp", mya & "\TAVM.tsf")
+                            MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
+                        End Try
 
                         mTAV.DBLOAD()
                         mTAV.SystemDetails()
@@ -372,7 +378,7 @@ Public Class Page04
                             Shell(mTAV.Engine32.mytRNT, AppWinStyle.NormalFocus)
                         End If
                     Catch ex As Exception
-
+                        MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
                     End Try
                 End If
             End Try

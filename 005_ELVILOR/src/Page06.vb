@@ -68,7 +68,7 @@ Public Class Page06
             Dim str As String
             str = "Update Files (*.tup)|*.tup;|" + "All Files (*.*)|*.*;"
             fdlg.Title = "Select the Update File."
-            fdlg.Multiselect = True
+            fdlg.Multiselect = False
             fdlg.Filter = str
             fdlg.FilterIndex = 1
         Catch ee As Exception
@@ -107,14 +107,21 @@ Public Class Page06
                         If (MsgBox("Terminate Scanner ?", MsgBoxStyle.YesNo, "Terminate?") = MsgBoxResult.Yes) Then MtpST.Kill()
                     Next
                     Dim opath As String = My.Application.Info.DirectoryPath
-                    Call unpackFiles(fdlg.FileName, "[scan]", "Scanner")
-                    If (Engine32.dbConn.State = ConnectionState.Open) Then
-                        Engine32.dbConn.Close()
-                    End If
-                    File.Copy(opath & "\Update\NewFile.tmp\TAVM.tsf", opath & "\Update\OldFile.tmp", True)
-                    Kill(opath & "\TAVM.tsf")
-                    File.Copy(opath & "\Update\NewFile.tmp\TAVM.tsf", opath & "\TAVM.tsf", True)
-                    Kill(opath & "\Update\NewFile.tmp\TAVM.tsf")
+                    Try
+                        Call unpackFiles(fdlg.FileName, "[scan]", "Scanner")
+                        If (Engine32.dbConn.State = ConnectionState.Open) Then
+                            Engine32.dbConn.Close()
+                        End If
+                        File.Copy(opath & "\TAVM.tsf", opath & "\Update\OldFile.tmp", True)
+                        Kill(opath & "\TAVM.tsf")
+                        File.Copy(opath & "\Update\NewFile.tmp\TAVM.tsf", opath & "\TAVM.tsf", True)
+                        Kill(opath & "\Update\NewFile.tmp\TAVM.tsf")
+                        Engine32.onPlayEvent("UpdateComplete")
+                    Catch ex As Exception
+                        ' A failed update keeps the definitions it had; the database and the guards start again below.
+                        If File.Exists(opath & "\Update\OldFile.tmp") And Not File.Exists(opath & "\TAVM.tsf") Then File.Copy(opath & "\Update\OldFile.tmp", opath & "\TAVM.tsf")
+                        MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
+                    End Try
                     DBLOAD()
                     SystemDetails()
                     If (stop2) Then
@@ -129,9 +136,8 @@ Public Class Page06
                         My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableRNTScan", True)
                         Shell(Engine32.mytRNT, AppWinStyle.NormalFocus)
                     End If
-                    Engine32.onPlayEvent("UpdateComplete")
                 Catch ex As Exception
-
+                    MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
                 End Try
 
             End If

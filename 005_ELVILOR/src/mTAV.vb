@@ -41,9 +41,10 @@ Module mTAV
       nd_Indx = udts.Tables(0).Rows.Count - 1
       Dim nodex As New TreeNode
       With udts.Tables(0)
-        ' From here to the end of the procedure, run-time errors are skipped instead of raised.
+        ' A date that cannot be read is skipped; later errors are raised again.
         On Error Resume Next
         Engine32.DefinitionsDate = .Rows(nd_Indx).Item("vdf_date")
+        On Error GoTo 0
       End With
     Else
     End If

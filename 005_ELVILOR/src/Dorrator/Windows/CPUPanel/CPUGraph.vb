@@ -141,8 +141,11 @@ Namespace Dorrator.Windows.CPUPanel
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             Me.BackColor = Color.WhiteSmoke
             ' The base is not called, so Paint handlers do not run. BackgroundImage must be set
-            ' before the first paint, or this copy throws.
+            ' before the first paint, or this copy throws. The copy it replaces is released, unless
+            ' it has become the BackgroundImage.
+            Dim oldFill As Image = imgFill
             imgFill = New Bitmap(Me.BackgroundImage)
+            If oldFill IsNot Nothing AndAlso oldFill IsNot Me.BackgroundImage Then oldFill.Dispose()
         End Sub
 
 
@@ -202,12 +205,16 @@ Namespace Dorrator.Windows.CPUPanel
                 gUsage.Clear(Me.BackColor)
                 gUsage.DrawImage(imgFill, 0, 0)
                 Me.BackgroundImage = imgFill
-                startX = 2
+                startX = 0
                 startXmemory = 0
             End If
             ' The trace is drawn straight to the screen rather than through OnPaint, so it appears
             ' on each tick.
-            If Not Me.IsDisposed Then Me.CreateGraphics.DrawImage(usageBit, 0, 0)
+            If Not Me.IsDisposed Then
+                Using screen As Graphics = Me.CreateGraphics
+                    screen.DrawImage(usageBit, 0, 0)
+                End Using
+            End If
         End Sub
 #End Region
 

@@ -212,6 +212,19 @@ Public Class GuardTests
     End Sub
 
     <Fact>
+    Public Sub TAVUS_alerts_shown_at_once_take_a_slot_each_and_free_it()
+        ShowWindows("C:\Program Files\Internet Explorer\iexplore.exe|http://bad.example/x",
+                "C:\Program Files\Mozilla Firefox\firefox.exe|http://worse.example/y")
+        StartUrlGuard("Explorer|Firefox", {"bad.example", "NotAllow", "Phishing"}, {"worse.example", "NotAllow", "Malware"})
+        Dim program As Assembly = GetType(TAVUS.frmUrl).Assembly
+        Assert.True(Pump(8000, Function() Alerts(program).Count >= 2))
+        ShowWindows() ' the browsers close
+        Assert.True(Pump(3000, Function() Alerts(program).Select(Function(alert) alert.Top).Distinct().Count() = Alerts(program).Count), "stacked at " & Alerts(program)(0).Top)
+        Alerts(program).ForEach(Sub(alert) alert.Close())
+        Assert.Equal(0, Member(program.GetType("TAVUS.mMain"), "m_iActiveAlertWindows"))
+    End Sub
+
+    <Fact>
     Public Sub TAVUS_alert_turns_checking_off_opens_help_and_closes_itself()
         ShowWindows("C:\Program Files\Mozilla Firefox\firefox.exe|http://bad.example/x")
         Dim form As TAVUS.frmUrl = StartUrlGuard("Firefox", {"bad.example", "NotAllow", "Phishing"})

@@ -67,6 +67,33 @@ Public Class TavutTests
         Directory.Delete(drive, True)
     End Sub
 
+    ' ---- two alerts at once ----
+
+    <Fact>
+    Public Sub TwoAlertsShownAtOnceTakeTwoSlotsAndFreeBoth()
+        Dim drive As String = NewDrive()
+        Using frm As New TAVUT.frmUDrive
+            frm.Show()
+            frm.Masseges(drive & "|Kingston DataTraveler")
+            frm.Masseges(drive & "|SanDisk Cruzer")
+            Dim alerts As TAVUT.frmAlertWindow() = Application.OpenForms.OfType(Of TAVUT.frmAlertWindow)().ToArray()
+            Pump(1000) ' each rises to its slot
+            Assert.NotEqual(alerts(0).Top, alerts(1).Top)
+            alerts(0).cmdCancel.PerformClick()
+            alerts(1).cmdCancel.PerformClick()
+            Assert.Equal(0, TAVUT.mMain.m_iActiveAlertWindows)
+        End Using
+        Directory.Delete(drive, True)
+    End Sub
+
+    Private Shared Sub Pump(ByVal ms As Integer)
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        Do While watch.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+    End Sub
+
     ''' <summary>
     ''' tblUSB (behind the licence check): every row whose drive is not present is dropped on the next
     ''' pass. Runs as the administrator (root) here; without those rights the program leaves tblUSB.

@@ -42,8 +42,6 @@ Friend Class frmAlertWindow
         Me.SetBounds(lResult, m_lScrnBottom, 300, 80)
         GetDisplayPosition(True)
 
-        m_lWindowCount = 1
-
         Me.TopMost = True
         Top = My.Computer.Screen.WorkingArea.Height - (Height + 5)
     End Sub
@@ -191,8 +189,9 @@ Friend Class frmAlertWindow
                 m_iActiveAlertWindows = m_iActiveAlertWindows Or eAlertWindowPos.enum_Window8
             End If
         Else
-            ' Xor only clears the bit that the claim set. It must run exactly once per window, or
-            ' it marks the slot busy again.
+            ' Xor clears the bit that this window's claim set; it runs once per window, from
+            ' FormClosed. Slot 8 can be shared, so its bit is cleared with And Not, which a second
+            ' release leaves clear.
             Select Case m_lWindowCount
                 Case 1
                     m_iActiveAlertWindows = m_iActiveAlertWindows Xor eAlertWindowPos.enum_Window1
@@ -209,7 +208,7 @@ Friend Class frmAlertWindow
                 Case 7
                     m_iActiveAlertWindows = m_iActiveAlertWindows Xor eAlertWindowPos.enum_Window7
                 Case Else
-                    m_iActiveAlertWindows = m_iActiveAlertWindows Xor eAlertWindowPos.enum_Window8
+                    m_iActiveAlertWindows = m_iActiveAlertWindows And Not eAlertWindowPos.enum_Window8
             End Select
         End If
 

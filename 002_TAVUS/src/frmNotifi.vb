@@ -45,7 +45,6 @@ As Integer
         50)
 
         GetDisplayPosition(True)
-        m_lWindowCount = 1
         Me.TopMost = True
         Me.Top = My.Computer.Screen.WorkingArea.Height - (Me.Height + 10)
     End Sub
@@ -203,8 +202,8 @@ As Integer
     ''' <summary>
     ''' Slot n (1 to 8) is bit n-1 of mMain.m_iActiveAlertWindows, and the lowest clear bit wins. If
     ''' slots 1 to 7 are all taken, slot 8 is used whether or not it is already set. Release uses
-    ''' Xor, so it must run exactly once per window and only for the bit that window set. A second
-    ''' release would set the bit again.
+    ''' Xor, so it must run exactly once per window and only for the bit that window set; slot 8,
+    ''' which several windows can share, is cleared with And Not instead.
     ''' </summary>
     Private Sub GetDisplayPosition(ByVal SetPosition As Boolean)
 
@@ -251,7 +250,7 @@ As Integer
                 Case 7
                     mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor &H40)
                 Case Else
-                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor &H80)
+                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows And Not &H80)
             End Select
         End If
     End Sub

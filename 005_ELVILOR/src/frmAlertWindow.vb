@@ -57,7 +57,6 @@ Friend Class frmAlertWindow
         'get the window position on the screen
         GetDisplayPosition(True)
 
-        m_lWindowCount = 1
         Me.TopMost = True
 
         ' This uses the working area height, not its bottom, and replaces the Top value set above.
@@ -240,7 +239,8 @@ Friend Class frmAlertWindow
             Select Case m_lWindowCount
 
                 ' Xor toggles the slot's bit rather than clearing it. This branch must therefore
-                ' run exactly once for each slot taken by GetDisplayPosition(True).
+                ' run exactly once for each slot taken by GetDisplayPosition(True); slot 8, which
+                ' several windows can share, is cleared with And Not.
                 Case 1
                     mTAV.m_iActiveAlertWindows = mTAV.m_iActiveAlertWindows Xor 1
                 Case 2
@@ -257,7 +257,7 @@ Friend Class frmAlertWindow
                     mTAV.m_iActiveAlertWindows = mTAV.m_iActiveAlertWindows Xor 64
                 Case Else
                     'Default
-                    mTAV.m_iActiveAlertWindows = mTAV.m_iActiveAlertWindows Xor 128
+                    mTAV.m_iActiveAlertWindows = mTAV.m_iActiveAlertWindows And Not 128
             End Select
         End If
     End Sub

@@ -89,10 +89,6 @@ Friend Class frmAlertWindow
         Call GetDisplayPosition(True)
 
 
-        m_lWindowCount = 1
-
-
-
         TopMost = True
 
         With Me
@@ -231,7 +227,8 @@ Friend Class frmAlertWindow
                 m_iActiveAlertWindows = m_iActiveAlertWindows Or 128
             End If
         Else
-            ' Xor toggles the bit taken at setup, so this must run once per window.
+            ' Xor toggles the bit taken at setup, so this must run once per window; slot 8, which
+            ' several windows can share, is cleared with And Not.
             Select Case m_lWindowCount
                 Case 1 : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 1
                 Case 2 : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 2
@@ -240,7 +237,7 @@ Friend Class frmAlertWindow
                 Case 5 : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 16
                 Case 6 : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 32
                 Case 7 : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 64
-                Case Else : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 128
+                Case Else : m_iActiveAlertWindows = m_iActiveAlertWindows And Not 128
             End Select
         End If
     End Sub

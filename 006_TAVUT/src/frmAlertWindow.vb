@@ -263,10 +263,10 @@ Friend Class frmAlertWindow
         strTemp = Split(Url, "|", , CompareMethod.Text)
         CurrentDisk = strTemp(0)
         lblURL.Text = strTemp(1)
-        ' DriveInfo throws on an invalid drive name, and VolumeLabel can throw if the drive is not
-        ' ready.
+        ' DriveInfo throws on an invalid drive name. A drive that is not ready (no media yet) has
+        ' no label to read, so it shows as "USB Disk".
         Dim tDrive As New DriveInfo(strTemp(0))
-        If tDrive.VolumeLabel <> "" Then
+        If tDrive.IsReady AndAlso tDrive.VolumeLabel <> "" Then
             lblReson.Text = tDrive.VolumeLabel & " [ " & strTemp(0) & " ]"
         Else
             lblReson.Text = "USB Disk" & " [ " & strTemp(0) & " ]"

@@ -390,6 +390,43 @@ Public Class ElvilorTests
         End Try
     End Sub
 
+    ' ---- the Aqua Button of the console's forms (frmLocate's OK and Cancel) ----
+
+    <Fact>
+    Public Sub Button_SizedToItsLabelFollowsItsCaption()
+        Dim button As New JalbeRel.Aqua.Controls.Button With {.SizeToLabel = True, .Text = "OK"} ' as designer code sets it
+        Host(button)
+        Dim width As Integer = button.Width
+        button.Text = "Scan the checked folders"
+        Assert.True(button.Width > width, width & " then " & button.Width)
+    End Sub
+
+    <Fact>
+    Public Sub Button_PulsesOnWhileTheMouseMovesOverItAndStaysPressedWhileHeldDown()
+        Dim button As JalbeRel.Aqua.Controls.Button = Host(New JalbeRel.Aqua.Controls.Button With {.Text = "OK", .Pulse = True})
+        button.FindForm().AcceptButton = button ' the default button is drawn with the pulse
+        button.Focus()
+        Dim looks As New HashSet(Of String)
+        For i As Integer = 1 To 20
+            Raise(button, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 10 + i Mod 2, 10, 0))
+            WaitFor(Function() False, 30)
+            looks.Add(Look(button))
+        Next
+        Assert.True(looks.Count > 1, "the pulse stood still")
+        Raise(button, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0))
+        Dim pressed As String = Look(button)
+        Raise(button, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 12, 10, 0))
+        Assert.Equal(pressed, Look(button))
+    End Sub
+
+    ''' <summary>The control's pixels as it draws itself now.</summary>
+    Private Shared Function Look(ByVal control As Control) As String
+        Using picture As New Bitmap(control.Width, control.Height)
+            control.DrawToBitmap(picture, control.ClientRectangle)
+            Return String.Join(",", From x In Enumerable.Range(0, picture.Width), y In Enumerable.Range(0, picture.Height) Select picture.GetPixel(x, y).ToArgb())
+        End Using
+    End Function
+
     <Fact>
     Public Sub Locate_ListsFoldersAndDrivesScansTheCheckedOnesAndKeepsSavedFoldersBehindTheLicenceCheck()
         Dim locate As New frmLocate

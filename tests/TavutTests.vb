@@ -67,7 +67,7 @@ Public Class TavutTests
         Directory.Delete(drive, True)
     End Sub
 
-    ' ---- two alerts at once ----
+    ' ---- two alerts at once; the alert's Scan and Skip buttons (the Aqua Button) ----
 
     <Fact>
     Public Sub TwoAlertsShownAtOnceTakeTwoSlotsAndFreeBoth()
@@ -86,6 +86,48 @@ Public Class TavutTests
         Directory.Delete(drive, True)
     End Sub
 
+    <Fact>
+    Public Sub AButtonSizedToItsLabelFollowsItsCaption()
+        Using form As New Form
+            Dim button As New TAVUT.JalbeRel.Aqua.Controls.Button With {.SizeToLabel = True, .Text = "Scan"} ' as designer code sets it
+            form.Controls.Add(button)
+            form.Show()
+            Dim width As Integer = button.Width
+            button.Text = "Scan the whole drive"
+            Assert.True(button.Width > width, width & " then " & button.Width)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub APulsingButtonStopsPulsingWhenItLosesTheFocus()
+        Using form As New Form
+            Dim button As New TAVUT.JalbeRel.Aqua.Controls.Button With {.Text = "Scan", .Pulse = True}
+            Dim other As New TextBox With {.Top = 40}
+            form.Controls.AddRange({other, button})
+            form.AcceptButton = button ' the default button is drawn with the pulse
+            form.Show()
+            button.Focus()
+            Pump(300)
+            other.Focus()
+            Dim still As String = Look(button)
+            Pump(300)
+            Assert.Equal(still, Look(button))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AButtonHeldDownStaysPressedWhileTheMouseMoves()
+        Using form As New Form
+            Dim button As New TAVUT.JalbeRel.Aqua.Controls.Button With {.Text = "Scan"}
+            form.Controls.Add(button)
+            form.Show()
+            Raise(button, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0))
+            Dim pressed As String = Look(button)
+            Raise(button, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 12, 10, 0))
+            Assert.Equal(pressed, Look(button))
+        End Using
+    End Sub
+
     Private Shared Sub Pump(ByVal ms As Integer)
         Dim watch As Stopwatch = Stopwatch.StartNew()
         Do While watch.ElapsedMilliseconds < ms
@@ -93,6 +135,19 @@ Public Class TavutTests
             Threading.Thread.Sleep(10)
         Loop
     End Sub
+
+    ''' <summary>Raises a control's event as the user's mouse would.</summary>
+    Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
+        target.GetType().GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
+    End Sub
+
+    ''' <summary>The control's pixels as it draws itself now.</summary>
+    Private Shared Function Look(ByVal control As Control) As String
+        Using picture As New Bitmap(control.Width, control.Height)
+            control.DrawToBitmap(picture, control.ClientRectangle)
+            Return String.Join(",", From x In Enumerable.Range(0, picture.Width), y In Enumerable.Range(0, picture.Height) Select picture.GetPixel(x, y).ToArgb())
+        End Using
+    End Function
 
     ''' <summary>
     ''' tblUSB (behind the licence check): every row whose drive is not present is dropped on the next

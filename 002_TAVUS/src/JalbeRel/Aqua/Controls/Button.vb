@@ -136,23 +136,23 @@ Namespace JalbeRel.Aqua.Controls
             InitializeGraphics()
         End Sub
 
-        Protected Overloads Sub OnTextChanged(ByVal e As EventArgs)
+        Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
 
             If sizedToLabel Then
                 Dim grfx As Graphics = Me.CreateGraphics()
                 Dim sizef As SizeF = grfx.MeasureString(Me.Text, Me.Font)
 
                 ' Width is left cap plus measured caption plus right cap, e.g. 10 + 55 + 10 = 75.
-                ' imgLeft and imgRight are only set in OnCreateControl, so this needs the control
-                ' created first.
+                ' Before the control is created (SizeToLabel set in a form's designer code) the
+                ' images are loaded here.
+                If imgLeft Is Nothing Then LoadImages()
                 Me.Width = imgLeft.Width + CInt(sizef.Width) + imgRight.Width
 
                 grfx.Dispose()
                 Me.Invalidate()
                 Me.Update()
-
-                MyBase.OnTextChanged(e)
             End If
+            MyBase.OnTextChanged(e)
         End Sub
 
         ''' <summary>
@@ -238,13 +238,11 @@ Namespace JalbeRel.Aqua.Controls
         Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
             MyBase.OnMouseMove(e)
 
-            ' Handle the press animation.
-            If mousePressed And Not e.Button & MouseButtons.Left = 0 Then
+            ' Handle the press animation: while the left button is held the press goes on.
+            If mousePressed And (e.Button And MouseButtons.Left) <> 0 Then
                 ptMousePosition.X = e.X
                 ptMousePosition.Y = e.Y
-            End If
-
-            If Pressing Then
+            ElseIf Pressing Then
                 mousePressed = True
                 ptMousePosition.X = e.X
                 ptMousePosition.Y = e.Y
@@ -328,8 +326,10 @@ Namespace JalbeRel.Aqua.Controls
 
         Protected Shadows Sub StartPulsing()
             Pressing = False
-            ' A timer is only created when the control has focus and Pulse is on.
-            If Me.Focused And pulsing Then
+            ' A timer is only created when the control has focus and Pulse is on, and none runs
+            ' yet; a stopped one is disposed first.
+            If Me.Focused And pulsing And (Timr Is Nothing OrElse Not Timr.Enabled) Then
+                If Timr IsNot Nothing Then Timr.Dispose()
                 Timr = New Timer
                 Timr.Interval = PulseInterval
                 AddHandler Timr.Tick, AddressOf TimerOnTick

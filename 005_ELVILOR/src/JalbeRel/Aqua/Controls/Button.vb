@@ -137,21 +137,22 @@ Namespace JalbeRel.Aqua.Controls
         End Sub
 
         ''' <summary>
-        ''' Declared without Overrides, so this runs only when called directly, as from SizeToLabel.
-        ''' It needs the images loaded by OnCreateControl; before that, imgLeft is Nothing.
+        ''' Runs on each change of Text and from SizeToLabel. Before the control is created
+        ''' (SizeToLabel set in a form's designer code) it loads the images itself.
         ''' </summary>
-        Protected Sub OnTextChanged(ByVal e As EventArgs)
+        Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
             If (sizedToLabel) Then
                 With CreateGraphics()
                     Dim textLength As SizeF = .MeasureString(Me.Text, Me.Font)
                     ' Width is left cap plus measured text plus right cap, e.g. 10 + 57 + 10 = 77.
+                    If imgLeft Is Nothing Then LoadImages()
                     Width = imgLeft.Width + CInt(textLength.Width) + imgRight.Width
                     .Dispose()
                     Me.Invalidate()
                     Me.Update()
                 End With
-                MyBase.OnTextChanged(e)
             End If
+            MyBase.OnTextChanged(e)
         End Sub
 
         Protected Overrides Sub [Select](ByVal directed As Boolean, ByVal forward As Boolean)
@@ -211,13 +212,12 @@ Namespace JalbeRel.Aqua.Controls
 
         Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
             MyBase.OnMouseMove(e)
-            If (mousePressed And e.Button & MouseButtons.Left <> 0) Then
+            ' While the left button is held the press goes on; any other move resets the pressed
+            ' state from Press.
+            If (mousePressed And (e.Button And MouseButtons.Left) <> 0) Then
                 ptMousePosition.X = e.X
                 ptMousePosition.Y = e.Y
-            End If
-            ' Every mouse move resets the pressed state from Press, whatever the check above
-            ' found.
-            If (Pressing) Then
+            ElseIf (Pressing) Then
                 mousePressed = True
                 ptMousePosition.X = e.X
                 ptMousePosition.Y = e.Y
@@ -296,13 +296,13 @@ Namespace JalbeRel.Aqua.Controls
         End Sub
        
         ''' <summary>
-        ''' Any start of pulsing clears Press. The previous timer is disposed so that only one tick
-        ''' handler drives gamma.
+        ''' Any start of pulsing clears Press. A running pulse goes on; a stopped timer is disposed
+        ''' so that only one tick handler drives gamma.
         ''' </summary>
         Protected Sub StartPulsing()
             Pressing = False
-            ' Nothing starts unless the button has focus and Pulse is on.
-            If (Me.Focused And pulsing) Then
+            ' Nothing starts unless the button has focus and Pulse is on and no pulse runs yet.
+            If (Me.Focused And pulsing And (Timr Is Nothing OrElse Not Timr.Enabled)) Then
                 If Timr IsNot Nothing Then Timr.Dispose()
                 Timr = New Timer
                 Timr.Interval = PulseInterval

@@ -246,6 +246,13 @@ Public Class ElvilorTests
     End Sub
 
     <Fact>
+    Public Sub Page01_TheCpuMeterKeepsItsPressWhenTheMouseMovesOverIt()
+        Dim page As Page01 = Host(New Page01)
+        Raise(page.CPUPanel1, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 20, 20, 0))
+        Assert.False(CBool(page.CPUPanel1.Press))
+    End Sub
+
+    <Fact>
     Public Sub Page02_EachTileStartsTheScannerWithItsSwitch()
         Dim page As Page02 = Host(New Page02)
         Dim file1 As String = IO.Path.GetTempFileName(), file2 As String = IO.Path.GetTempFileName()

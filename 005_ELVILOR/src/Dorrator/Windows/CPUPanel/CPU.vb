@@ -40,8 +40,7 @@ Namespace Dorrator.Windows.CPUPanel
 
 #Region "Press"
         ''' <summary>
-        ''' StartPulsing sets this to True, so after any unpressed refresh, focus or mouse event,
-        ''' the later calls take the pressed branch.
+        ''' The latched pressed look, as the caller sets it through Press; StartPulsing clears it.
         ''' </summary>
         Protected Pressing As Boolean = False
         ''' <summary>
@@ -216,6 +215,8 @@ Namespace Dorrator.Windows.CPUPanel
             Me.BackColor = Color.Transparent
 
             Dim iGraphic As Graphics = e.Graphics
+            ' The pens of the last paint are disposed before this paint's are made.
+            p2.Dispose() : p3.Dispose()
             p2 = New Pen(iBarColor, iBarThik)
             p3 = New Pen(Color.LightGray, iBarThik)
             Draw(iGraphic)
@@ -407,7 +408,7 @@ Namespace Dorrator.Windows.CPUPanel
 
 #Region "Start Pulsing"
         Protected Sub StartPulsing()
-            Pressing = True
+            Pressing = False
             If Me.Focused And pulsing And Not DesignModeDetected() Then
             End If
         End Sub
@@ -503,7 +504,9 @@ Namespace Dorrator.Windows.CPUPanel
             ' Text back to original position
             rcText.Offset(0, -FontOffset)
             Dim iBrushText As New SolidBrush(Color.Black)
+            g.DrawString(Me.Text, fntText, iBrushText, rcText, sfFontFormat) ' Draws Text
             iBrushText.Dispose()
+            fntText.Dispose()
         End Sub
 #End Region
 

@@ -157,7 +157,8 @@ Namespace JalbeRel.Aqua.Controls
             BackColor = Color.Transparent
             Dim g As Graphics = e.Graphics
             ' Each paint replaces the icon from LoadImages with a copy of the Image property, so
-            ' Image is what gets drawn.
+            ' Image is what gets drawn; the copy of the last paint is disposed.
+            If imgICO IsNot Nothing Then imgICO.Dispose()
             imgICO = New Bitmap(Image)
             Draw(g)
         End Sub 'OnPaint

@@ -89,10 +89,6 @@ Friend Class frmAlertWindow
         Call GetDisplayPosition(True)
 
 
-        m_lWindowCount = 1
-
-
-
         TopMost = True
 
         With Me
@@ -231,7 +227,8 @@ Friend Class frmAlertWindow
                 m_iActiveAlertWindows = m_iActiveAlertWindows Or 128
             End If
         Else
-            ' Xor toggles the bit taken at setup, so this must run once per window.
+            ' Xor toggles the bit taken at setup, so this must run once per window; slot 8, which
+            ' several windows can share, is cleared with And Not.
             Select Case m_lWindowCount
                 Case 1 : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 1
                 Case 2 : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 2
@@ -240,7 +237,7 @@ Friend Class frmAlertWindow
                 Case 5 : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 16
                 Case 6 : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 32
                 Case 7 : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 64
-                Case Else : m_iActiveAlertWindows = m_iActiveAlertWindows Xor 128
+                Case Else : m_iActiveAlertWindows = m_iActiveAlertWindows And Not 128
             End Select
         End If
     End Sub
@@ -266,10 +263,10 @@ Friend Class frmAlertWindow
         strTemp = Split(Url, "|", , CompareMethod.Text)
         CurrentDisk = strTemp(0)
         lblURL.Text = strTemp(1)
-        ' DriveInfo throws on an invalid drive name, and VolumeLabel can throw if the drive is not
-        ' ready.
+        ' DriveInfo throws on an invalid drive name. A drive that is not ready (no media yet) has
+        ' no label to read, so it shows as "USB Disk".
         Dim tDrive As New DriveInfo(strTemp(0))
-        If tDrive.VolumeLabel <> "" Then
+        If tDrive.IsReady AndAlso tDrive.VolumeLabel <> "" Then
             lblReson.Text = tDrive.VolumeLabel & " [ " & strTemp(0) & " ]"
         Else
             lblReson.Text = "USB Disk" & " [ " & strTemp(0) & " ]"

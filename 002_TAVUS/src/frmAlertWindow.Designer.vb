@@ -38,7 +38,7 @@
         'Timer1
         '
         Me.Timer1.Enabled = True
-        Me.Timer1.Interval = 1
+        Me.Timer1.Interval = 10
         '
         'LinkLabel1
         '

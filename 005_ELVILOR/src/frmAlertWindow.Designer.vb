@@ -47,7 +47,7 @@ Partial Class frmAlertWindow
         'Timer1
         '
         Me.Timer1.Enabled = True
-        Me.Timer1.Interval = 1
+        Me.Timer1.Interval = 10
         '
         'lblReson
         '

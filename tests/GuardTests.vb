@@ -254,6 +254,34 @@ Public Class GuardTests
         Assert.All(checks, Sub(c) Assert.Equal("Internet Explorer|ie.example", c))
     End Sub
 
+    ' ---- TAVUS: Chrome on its own; a key kept while an earlier one is cleared ----
+
+    <Fact>
+    Public Sub TAVUS_checks_Chrome_when_it_is_the_only_browser_enabled()
+        ShowWindows("C:\Program Files\Google\Chrome\chrome.exe|http://gc.example/c")
+        StartUrlGuard("Chrome", {"gc.example", "Allow", ""})
+        Assert.True(Pump(6000, Function() checks.Contains("Google Chrome|gc.example")))
+    End Sub
+
+    <Fact>
+    Public Sub TAVUS_alerts_an_address_once_after_an_earlier_key_is_cleared()
+        Dim firefox As String = Path.Combine(dir, "Firefox") ' a running process so named keeps Firefox's keys
+        File.Copy("/bin/sleep", firefox)
+        Using browser As Process = Process.Start(firefox, "60")
+            Dim form As TAVUS.frmUrl = StartUrlGuard("Explorer", {"a.example", "NotAllow", "x"}, {"b.example", "NotAllow", "x"}, {"c.example", "NotAllow", "x"})
+            Dim engine As cEngine32 = Member(form, "Engine32")
+            Pump(1500)
+            engine.CekOneURL("http://a.example/", "Internet Explorer")
+            engine.CekOneURL("http://b.example/", "Mozilla Firefox")
+            form.Find() ' clears the Internet Explorer key, in front of Firefox's
+            engine.CekOneURL("http://c.example/", "Mozilla Firefox")
+            engine.CekOneURL("http://b.example/", "Mozilla Firefox")
+            Dim shown As Integer = Alerts(GetType(TAVUS.frmUrl).Assembly).Count
+            browser.Kill()
+            Assert.Equal(3, shown)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TAVUS_reads_an_address_only_from_the_browser_window_itself()
         Dim urls As Type = GetType(TAVUS.frmUrl).Assembly.GetType("TAVUS.CurrentUrl")

@@ -57,14 +57,14 @@ Public Class frmUrl
                 If Trim(LastString(Xa)) <> "" Then
                     If nUrlInfo.UrlString & "|" & nUrlInfo.BorwserName = LastString(Xa) Then
                         Exit Sub
-                    Else
+                    ElseIf lastsst = Xa Then
                         lastsst = lastsst + 1
                     End If
                 End If
             Next
-            ' lastsst counts the occupied slots passed during the search. The new key goes into
-            ' the slot at that count.
-            LastString(lastsst) = nUrlInfo.UrlString & "|" & nUrlInfo.BorwserName
+            ' lastsst passes only the occupied slots at the front, so the new key goes into the
+            ' first free slot; with all 21 taken it replaces slot 0.
+            LastString(lastsst Mod 21) = nUrlInfo.UrlString & "|" & nUrlInfo.BorwserName
             AlertWindow.Display(nUrlInfo)
             Threading.Thread.Sleep(100)
             ' Timer2 drives Find, so UserOff decides whether scanning continues after an alert.
@@ -156,6 +156,27 @@ Public Class frmUrl
                         End If
                     End If
 
+                    If browser33 = True Then
+                        If Not CurrentUrl.proc3 Is Nothing Then
+                            Timer5.Stop()
+                            Timer5.Enabled = False
+                            CurrentUrl.UserOff = False
+                        Else
+                            urls3 = CurrentUrl.GetChromeUrl
+                            If urls3 <> "" Then
+                                If urls3 <> "" Then
+                                    Label3.Text = urls3
+                                    Label3.Refresh()
+                                    Timer5.Enabled = True
+                                    Timer5.Start()
+                                Else
+                                    Timer5.Stop()
+                                    Timer5.Enabled = False
+                                End If
+                            End If
+                        End If
+                    End If
+
                     If browser22 = True Then
                         If Not CurrentUrl.proc2 Is Nothing Then
                             Timer3.Stop()
@@ -172,30 +193,6 @@ Public Class frmUrl
                                 Else
                                     Timer3.Stop()
                                     Timer3.Enabled = False
-                                End If
-                            End If
-                        End If
-
-                        ' Chrome handling and the purge below are nested inside the Firefox
-                        ' branch, so they run only when Firefox is enabled. Otherwise the Else
-                        ' branch runs the purge alone.
-                        If browser33 = True Then
-                            If Not CurrentUrl.proc3 Is Nothing Then
-                                Timer5.Stop()
-                                Timer5.Enabled = False
-                                CurrentUrl.UserOff = False
-                            Else
-                                urls3 = CurrentUrl.GetChromeUrl
-                                If urls3 <> "" Then
-                                    If urls3 <> "" Then
-                                        Label3.Text = urls3
-                                        Label3.Refresh()
-                                        Timer5.Enabled = True
-                                        Timer5.Start()
-                                    Else
-                                        Timer5.Stop()
-                                        Timer5.Enabled = False
-                                    End If
                                 End If
                             End If
                         End If

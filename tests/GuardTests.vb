@@ -334,6 +334,16 @@ Public Class GuardTests
         Assert.True(Pump(3000, Function() Not Counter().Visible))
     End Sub
 
+    ' ---- TAVRN: a browser window listed after the Explorer ones ----
+
+    <Fact>
+    Public Sub TAVRN_scans_the_open_folders_when_a_browser_window_is_listed_last()
+        Dim shown As String = Folder("before-browser", "tool.exe")
+        ShowWindows(Explorer(shown), "C:\Program Files\Internet Explorer\iexplore.exe|http://ie.example/a")
+        StartRealTimeGuard()
+        Assert.True(Pump(8000, Shows("Scan", Path.Combine(shown, "tool.exe"))))
+    End Sub
+
     <Fact>
     Public Sub TAVRN_scans_the_folder_of_a_file_created_under_the_watched_path()
         Setting("SBehvoerOK", "True")

@@ -103,8 +103,7 @@ Public Class frmRNT
             tmIE2.Enabled = False
             tmIE3.Enabled = False
 
-            ' Only explorer windows contribute; iexplore windows are ignored. filename keeps the
-            ' value of the last window enumerated, which the later checks read.
+            ' Only explorer windows contribute; iexplore windows are ignored.
             For Each ie In shellWindows
                 filename = System.IO.Path.GetFileNameWithoutExtension(ie.FullName).ToLower
                 If filename.Equals("iexplore") Then
@@ -130,9 +129,7 @@ Public Class frmRNT
                 For intCounter = 1 To UBound(iAR)
 
                     If iAR(intCounter) <> Environment.SystemDirectory Then
-                        If filename.Equals("explorer") Then
-                            SearchFile.DoCmdSearchFolder(iAR(intCounter))
-                        End If
+                        SearchFile.DoCmdSearchFolder(iAR(intCounter))
                     End If
                 Next
             End If
@@ -198,14 +195,12 @@ Public Class frmRNT
                     For intCounter = 1 To UBound(iAR)
                         NCount = 0
                         If iAR(intCounter) <> Environment.SystemDirectory Then
-                            If filename.Equals("explorer") Then
 
-                                If UserClose = True Then Exit For
-                                ' Contains is case-sensitive, and Exit For also skips all later
-                                ' folders in the list.
-                                If iAR(intCounter).Contains("system32") Then Exit For
-                                SearchFile.DoCmdSearchFolder(iAR(intCounter))
-                            End If
+                            If UserClose = True Then Exit For
+                            ' Contains is case-sensitive, and Exit For also skips all later
+                            ' folders in the list.
+                            If iAR(intCounter).Contains("system32") Then Exit For
+                            SearchFile.DoCmdSearchFolder(iAR(intCounter))
                         End If
                     Next
                 End If

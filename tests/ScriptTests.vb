@@ -26,14 +26,15 @@ Public Class ScriptTests
 
     <Fact>
     Public Sub SetFormsAndReturn()
-        Assert.Equal("hello world/two/5", RunMain("
+        Assert.Equal("hello world/two/5/00", RunMain("
 alias main
   set x hello world
   set list:2 two
   [set y 5]
+  init a b
 
   ` a comment line; the result joins the words after return
-  return $x/[$list 2]/$y
+  return $x/[$list 2]/$y/$a$b
   set x never"))
     End Sub
 
@@ -66,7 +67,8 @@ return never"))
     End Sub
 
     ''' <summary>
-    ''' A while with an if in its body, a while false at its first test, an if after them, and a loop.
+    ''' A while with an if in its body, a while false at its first test (with a while in its body), an if
+    ''' after them (with a while in its false branch), and a loop.
     ''' </summary>
     <Fact>
     Public Sub WhileAndLoop()
@@ -81,9 +83,13 @@ while $i < 3
   end if
 end while
 while $i < 0
+  while 1
+  end while
   set s never
 end while
 if 0
+  while 1
+  end while
   set s ${s}wrong
 end if
 loop k 3

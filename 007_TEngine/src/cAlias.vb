@@ -280,6 +280,7 @@ Friend Class cAlias
         Dim BSubCall As Boolean
 		Dim TempTemp As Object
 		Dim whileValue As Object
+		Dim bSkipWhile As Boolean
 		Dim ifValue As Object
 		Dim elseifValue As Object
 		Dim aliasReturn As String
@@ -292,9 +293,10 @@ Friend Class cAlias
 		i = 1
 		
 		' While the innermost while is false, only lines starting with lowercase "end" are parsed,
-		' so the body is passed over until its end line.
+		' and those starting with "while" other than its own, so the body is passed over until its
+		' end line and a while inside it is opened (as false) before its end while closes it.
 		If stack_whilecount <= UBound(stack_while) Then
-			If stack_while(stack_whilecount).bIsFalse And Left(strLine, 3) <> "end" Then GoTo skip
+			If stack_while(stack_whilecount).bIsFalse And Left(strLine, 3) <> "end" And (Left(strLine, 5) <> "while" Or currentLine = stack_while(stack_whilecount).iReturnLine) Then GoTo skip
 		End If
 		
 		Do Until i > strLen
@@ -509,11 +511,14 @@ evaluateLine:
                     SetLocalVar(stack_calls(0).Args(1), argJoiner(stack_calls(0).Args, " ", 3))
                 End If
             ElseIf LCase(stack_calls(0).Args(0)) = "while" Then
+                ' In a false while or a false if branch the while is opened as false, so that its
+                ' end while closes it and not an enclosing while.
+                bSkipWhile = False
                 If stack_whilecount <= UBound(stack_while) Then
-                    If stack_while(stack_whilecount).bIsFalse Then GoTo skip
+                    If stack_while(stack_whilecount).bIsFalse Then bSkipWhile = True
                 End If
                 If stack_ifcount > 0 Then
-                    If Not stack_if(stack_ifcount).bTrueYet Then GoTo skip
+                    If Not stack_if(stack_ifcount).bTrueYet Then bSkipWhile = True
                 End If
                 If UBound(stack_calls(0).Args) < 1 Then GoTo skip
 
@@ -531,7 +536,7 @@ evaluateLine:
                     stack_while(stack_whilecount).bIsFalse = False
                 End If
 
-                whileValue = evaluator(argJoiner(stack_calls(0).Args, " ", 2))
+                If bSkipWhile Then whileValue = 0 Else whileValue = evaluator(argJoiner(stack_calls(0).Args, " ", 2))
 
                 If whileValue <> 0 Then
                     stack_while(stack_whilecount).bIsFalse = False
@@ -625,8 +630,9 @@ evaluateLine:
 
             ElseIf LCase(stack_calls(0).Args(0)) = "init" Then
                 ' Names are appended without a duplicate check. Because lookups stop at the first
-                ' match, running init on an existing name leaves its earlier value in effect.
-                For argIndex = 1 To stack_calls(0).ArgCount - 1
+                ' match, running init on an existing name leaves its earlier value in effect. At
+                ' level 0 ArgCount is the index of the last name.
+                For argIndex = 1 To stack_calls(0).ArgCount
                     AddLocalVar(stack_calls(0).Args(argIndex), "0")
                 Next 
 

@@ -60,12 +60,17 @@ Public Class FirewallTests
 
     ''' <summary>
     ''' net.log in the application folder, in netstat's layout (four header lines): one row a TCP
-    ''' connection, with its owning process; reading ends at the first line that is not TCP.
+    ''' connection, with its owning process; reading ends at the first line that is not TCP. The empty file
+    ''' that New() makes lists none.
     ''' </summary>
     <Fact>
     Public Sub ConnectionsInNetLogAreListedWithTheirProcess()
         Dim self As Process = Process.GetCurrentProcess()
+        File.Delete(Path.Combine(App, "net.log"))
         Dim firewall As New TFirewall.TFireWallClass()
+        Dim view As New ListView
+        firewall.listrmproc(view) ' the empty net.log that New() made
+        Assert.Empty(view.Items)
         Dim line As String = "  {0,-7}{1,-23}{2,-23}{3,-16}{4}"
         File.WriteAllLines(Path.Combine(App, "net.log"), {"", "Active Connections", "",
             String.Format(line, "Proto", "Local Address", "Foreign Address", "State", "PID"),
@@ -74,7 +79,6 @@ Public Class FirewallTests
             String.Format(line, "UDP", "0.0.0.0:500", "*:*", "", self.Id),
             String.Format(line, "TCP", "0.0.0.0:445", "0.0.0.0:0", "LISTENING", self.Id)})
         Try
-            Dim view As New ListView
             firewall.listrmproc(view)
             Assert.Equal(2, view.Items.Count)
             Assert.Equal({CStr(self.Id), "TCP", "127.0.0.1:5000", "127.0.0.1:51000", "ESTABLISHED", self.ProcessName},

@@ -133,12 +133,12 @@ Public Class TFireWallClass
 
         'Line Input kullanmamýn nedeni çünkü verileri ayný satýra yapan ip adreslerini ayýrt etmemi saðlýyor.
         'Çünkü ayrý satýrlara göre sorgulama yapýyorum.
-        strText = LineInput(file)
-        strText = LineInput(file)
-        strText = LineInput(file)
-        strText = LineInput(file)
+        If Not EOF(file) Then strText = LineInput(file)
+        If Not EOF(file) Then strText = LineInput(file)
+        If Not EOF(file) Then strText = LineInput(file)
+        If Not EOF(file) Then strText = LineInput(file)
 
-        ' The four lines read above are header lines and are skipped.
+        ' The four lines read above (as many as the file has) are header lines and are skipped.
         Do Until EOF(file)
             strText = LineInput(file)
             If strText = "" Then Continue Do

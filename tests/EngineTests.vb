@@ -176,10 +176,12 @@ Public Class EngineTests
         OpenBehindCheck(Engine)
         AddVirus(1, "DELETE", "0123456789ABCDEF0123456789ABCDEF", "")
         Dim file As String = MakeFile("clean.exe", "MZ a clean program")
+        IO.File.SetAttributes(file, FileAttributes.ReadOnly)
         Assert.False(Engine.CekOneFile(file, file, "", False))
         Assert.False(Engine.CekOneFile("", "", "", False))
         Assert.Empty(Found)
         Assert.True(IO.File.Exists(file))
+        Assert.Equal(FileAttributes.ReadOnly, IO.File.GetAttributes(file))
     End Sub
 
     <Fact>

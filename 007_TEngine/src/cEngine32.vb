@@ -378,8 +378,7 @@ Public Class cEngine32
         'Begin of standart md5 algorithm
         On Error GoTo L0
 
-        System.IO.File.SetAttributes(FileName, IO.FileAttributes.Normal)
-        Dim stream As New IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite, 8192)
+        Dim stream As New IO.FileStream(FileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite, 8192)
         Dim cryptoServiceProvider As New MD5CryptoServiceProvider
         Dim hash() As Byte
 

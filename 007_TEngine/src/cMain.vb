@@ -199,12 +199,13 @@ CompareError:
         Return "0"
     End Function
     ''' <summary>
-    ''' Deletes the file the first argument names (a removal script's remove "%filename%"). Gives -1
-    ''' when it is gone, 0 when it could not be deleted or no file was named.
+    ''' Deletes the file the first argument names (a removal script's remove "%filename%"), a read-only
+    ''' one too. Gives -1 when it is gone, 0 when it could not be deleted or no file was named.
     ''' </summary>
     Public Function function_remove(ByRef paramlist() As Object) As Object
         On Error GoTo RemoveError
 
+        If System.IO.File.Exists(paramlist(1)) Then System.IO.File.SetAttributes(paramlist(1), IO.FileAttributes.Normal)
         System.IO.File.Delete(paramlist(1))
         Return -1
 

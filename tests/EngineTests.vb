@@ -208,6 +208,28 @@ Public Class EngineTests
         Assert.False(IO.File.Exists(box))
     End Sub
 
+    ''' <summary>
+    ''' A file restored where another file now stands: the box's YES writes it over that file, NO beside it
+    ''' under a new name. The box is answered as the user would.
+    ''' </summary>
+    <Fact>
+    Public Sub ARestoreOverAnExistingFileReplacesItOrTakesANewName()
+        Dim file As String = Path.Combine(Work, "restore.dll")
+        Dim data() As Byte = Enumerable.Range(0, 501).Select(Function(i) CByte(i Mod 241)).ToArray()
+        Dim answer As DialogResult
+        Using answerer As New Timer With {.Interval = 100, .Enabled = True}
+            AddHandler answerer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList().ForEach(Sub(f) f.DialogResult = answer)
+            For Each answer In {DialogResult.Yes, DialogResult.No}
+                IO.File.WriteAllBytes(file, data)
+                Assert.True(Engine.QuarantineFile("Alias1", file))
+                IO.File.WriteAllText(file, "the file now at that path")
+                Assert.True(Engine.RestoreFiles(Assert.Single(Directory.GetFiles(Engine.SystemQuarantine, "*.tq").Except(Quarantined))))
+                Assert.Equal(data, IO.File.ReadAllBytes(If(answer = DialogResult.Yes, file, Path.Combine(Work, "restore (1).dll"))))
+            Next
+        End Using
+        Assert.Equal("the file now at that path", IO.File.ReadAllText(file))
+    End Sub
+
     <Fact>
     Public Sub ABarredAddressIsRecordedAndInternetExplorerSentToTheErrorPage()
         OpenBehindCheck(Engine)

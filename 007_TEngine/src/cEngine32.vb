@@ -783,6 +783,7 @@ L0:
         Dim dpl As Decimal
         Dim Rname As String
         Dim rankbox As String
+        Dim n As Integer
         If FileSize > 1 Then
             Rname = New String(Chr(0), 1024)
             FileOpen(1, FileName, OpenMode.Binary, OpenAccess.Read)
@@ -792,6 +793,7 @@ L0:
             Dim namebg As String() = Split(Rname, Chr(0))
             If Trim(Rname) = "" Then Exit Function
             FileSize = FileSize - (Len(Rname) + 2)
+L2:
             If IO.File.Exists(namebg(1)) = False Then
                 Dim dfi As String = IO.Path.GetFullPath(namebg(1))
                 If IO.Directory.Exists(dfi) = False Then
@@ -821,8 +823,16 @@ L0:
                 Rname = ""
             Else
                 Dim replaceThreatsmsg As MsgBoxResult = MsgBox(Replace(Rname, Chr(0), "") & vbNewLine & vbNewLine & "File aready exist, YES button to replace, " & vbNewLine & "NO button to create new filename, CANCEL to abort", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel, "Confirm•" & Chr(0))
-                If replaceThreatsmsg = MsgBoxResult.Yes Then Exit Function
-                If replaceThreatsmsg = MsgBoxResult.No Then If rankbox <> "" Then GoTo L1
+                ' YES writes the file over the one at its path; NO writes it beside that one under the first
+                ' free name "name (n).ext".
+                If replaceThreatsmsg = MsgBoxResult.Yes Then Kill(namebg(1)) : GoTo L2
+                If replaceThreatsmsg = MsgBoxResult.No Then
+                    Do
+                        n = n + 1
+                        rankbox = IO.Path.ChangeExtension(namebg(1), Nothing) & " (" & n & ")" & IO.Path.GetExtension(namebg(1))
+                    Loop While IO.File.Exists(rankbox)
+                    namebg(1) = rankbox : GoTo L2
+                End If
                 If replaceThreatsmsg = MsgBoxResult.Cancel Then
                     Exit Function
 

@@ -231,6 +231,13 @@ Public Class EngineTests
     End Sub
 
     <Fact>
+    Public Sub AFileThatCannotBeOpenedContainsNoText()
+        Dim search As Task(Of Boolean) = Task.Run(Function() Engine.ContainsText(Path.Combine(Work, "missing.txt"), "text"))
+        Assert.True(search.Wait(5000))
+        Assert.False(search.Result)
+    End Sub
+
+    <Fact>
     Public Sub ABarredAddressIsRecordedAndInternetExplorerSentToTheErrorPage()
         OpenBehindCheck(Engine)
         AddUrl("bad.example", "NotAllow")

@@ -1060,6 +1060,8 @@ L0:
         On Error Resume Next
         ContainsText = False
         FileOpen(nFileNum, sFileName, OpenMode.Input, OpenAccess.Default, OpenShare.Default)
+        ' A file that cannot be opened holds no text; the loop would fail at EOF on every pass.
+        If Err.Number <> 0 Then Exit Function
         While Not EOF(nFileNum)
             sCurrLine = LineInput(nFileNum)
 

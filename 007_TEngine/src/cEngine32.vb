@@ -406,6 +406,9 @@ L0:
         dlllpw = dll
         If dlllpw = "YOUR_ENGINE_ACCESS_KEY" Then dlllok = True Else Exit Sub
 
+        ' The connections of an earlier call are closed before new ones take their place.
+        dbConn.Close()
+        CuConn.Close()
         dbConn = New OleDb.OleDbConnection(ca)
         dbConn.Open()
         CuConn = New OleDb.OleDbConnection(cu)

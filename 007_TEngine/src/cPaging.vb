@@ -6,9 +6,9 @@ Imports System.Runtime.InteropServices.Marshal
 ''' </summary>
 Friend Class cPaging
 
-    Private Declare Function FindFromPTR2 Lib "AVIGptr.dll" (ByRef PARAM1 As Integer, ByVal PARAM2 As Integer, ByRef PARAM3 As Integer, ByVal PARAM4 As Integer) As Integer
+    Private Declare Function FindFromPTR2 Lib "AVIGptr.dll" (ByVal PARAM1 As Integer, ByVal PARAM2 As Integer, ByVal PARAM3 As String, ByVal PARAM4 As Integer) As Integer
     Private Declare Sub ZeroMemory Lib "kernel32.dll" Alias "RtlZeroMemory" (ByRef Destination As Integer, ByVal Length As Integer)
-    Private Declare Sub FillMemory Lib "kernel32.dll" Alias "RtlFillMemory" (ByRef Destination As Integer, ByVal Length As Integer, ByVal Fill As Byte)
+    Private Declare Sub FillMemory Lib "kernel32.dll" Alias "RtlFillMemory" (ByVal Destination As Integer, ByVal Length As Integer, ByVal Fill As Byte)
     Private Declare Function GetFileSize Lib "kernel32" (ByVal hFile As Integer, ByRef lpFileSizeHigh As Integer) As Integer
 
     Private Declare Function CreateFile Lib "kernel32" Alias "CreateFileA" (ByVal lpFileName As String, ByVal dwDesiredAccess As Integer, ByVal dwShareMode As Integer, ByRef lpSecurityAttributes As Integer, ByVal dwCreationDisposition As Integer, ByVal dwFlagsAndAttributes As Integer, ByVal hTemplateFile As Integer) As Integer
@@ -16,8 +16,8 @@ Friend Class cPaging
     Private Declare Function OpenFileMapping Lib "kernel32" Alias "OpenFileMappingA" (ByVal dwDesiredAccess As Integer, ByVal bInheritHandle As Integer, ByVal lpName As String) As Integer
     Private Declare Function MapViewOfFileEx Lib "kernel32" (ByVal hFileMappingObject As Integer, ByVal dwDesiredAccess As Integer, ByVal dwFileOffsetHigh As Integer, ByVal dwFileOffsetLow As Integer, ByVal dwNumberOfBytesToMap As Integer, ByRef lpBaseMemPointer As Integer) As Integer
     Private Declare Function MapViewOfFile Lib "kernel32" (ByVal hFileMappingObject As Integer, ByVal dwDesiredAccess As Integer, ByVal dwFileOffsetHigh As Integer, ByVal dwFileOffsetLow As Integer, ByVal dwNumberOfBytesToMap As Integer) As Integer
-    Private Declare Function UnmapViewOfFile Lib "kernel32" (ByRef lpBaseMemPointer As Integer) As Integer
-    Private Declare Function FlushViewOfFile Lib "kernel32" (ByRef lpBaseAddress As Integer, ByVal dwNumberOfBytesToFlush As Integer) As Integer
+    Private Declare Function UnmapViewOfFile Lib "kernel32" (ByVal lpBaseMemPointer As Integer) As Integer
+    Private Declare Function FlushViewOfFile Lib "kernel32" (ByVal lpBaseAddress As Integer, ByVal dwNumberOfBytesToFlush As Integer) As Integer
 
     Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Integer) As Integer
 
@@ -114,12 +114,13 @@ ErrorHandler:
 
 
     ''' <summary>
-    ''' Flushes the view before closing the mapping handle and then the file handle. Errors are
+    ''' Flushes and unmaps the view before closing the mapping handle and then the file handle. Errors are
     ''' ignored, so calling this with nothing open does not throw. All fields return to 0.
     ''' </summary>
     Public Function ClosePageFile()
         On Error Resume Next
         FlushViewOfFile(AccessMemory, FileLength)
+        UnmapViewOfFile(AccessMemory)
         CloseHandle(MapFileHandle)
         CloseHandle(FileHandle)
         PFileName = ""

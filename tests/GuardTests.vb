@@ -30,7 +30,7 @@ Public Class GuardTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Name = "frmAlertWindow" Then f.Dispose()
+            If f.Name = "frmAlertWindow" Then f.Close() ' closed, so that each frees its slot for the next test
         Next
         For Each f As Form In forms
             Dim watch As Object = If(TypeOf f Is TAVRN.frmRNT, CType(f, TAVRN.frmRNT).TWatchClass, Nothing)

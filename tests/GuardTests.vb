@@ -379,6 +379,8 @@ Public Class GuardTests
         ShowWindows(Explorer(infected))
         Dim form As TAVRN.frmRNT = StartRealTimeGuard()
         Dim engine As cEngine32 = Member(form, "Engine32")
+        ' The quarantine folder, as QuarantineShow makes it behind the licence check.
+        Directory.CreateDirectory(engine.SystemQuarantine)
         Exec(engine.dbConn, "INSERT INTO vdb_virus_collection_head (id, virus_name) VALUES (1, 'Test.Virus')")
         Exec(engine.dbConn, "INSERT INTO vdb_virus_collection_detail (id, id_virus, virus_alias, virus_type, virus_crc_check, default_action) VALUES (1, 7, 'TV', 'Trojan', ?, 'QUARANTINE')", md5)
         Assert.True(Pump(8000, Shows("Found", Path.Combine(infected, "virus.exe"))))

@@ -738,7 +738,6 @@ L2:
             FileGet(1, bytes)
             FileGet(1, bytesmaindata)
             FileClose(1)
-            Kill(FileName)
             newrank = New String(Chr(0), Len(FileName) + Len(virus) + 2)
             newrank = virus & Chr(0) & FileName & Chr(0) & Chr(0)
             dpl = Len(newrank)
@@ -763,7 +762,8 @@ L2:
                 FilePut(1, bytes)
                 FileClose(1)
             End If
-
+            ' The file is deleted only once its copy is written, so a failed write keeps it.
+            Kill(FileName)
 
             ReDim bytes(0)
             ReDim bytesmaindata(0)

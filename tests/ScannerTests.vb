@@ -1,3 +1,4 @@
+Imports System.Runtime.InteropServices
 Imports System.Text
 Imports Microsoft.Win32
 Imports SharpCompress.Common
@@ -48,7 +49,8 @@ Public Class ScannerTests
             Dim extracted As String = If(.FileZipFile AndAlso IO.File.Exists(.FileZipPath), IO.File.ReadAllText(.FileZipPath), "")
             Seen.Add("search " & .FileName & "|" & .FilePath & "|" & .VirusScan & "|" & .FileZipFile & "|" & .BackUpZip & "|" & extracted)
         End With
-        If StopAtFirst Then TScanner.mMain.stop_Scan = True
+        ' A walk that would not end is stopped, as the Cancel button stops it.
+        If StopAtFirst OrElse Seen.Count = 100 Then TScanner.mMain.stop_Scan = True
     End Sub
 
     Private Sub Search_onUPX(ByRef nEventName As String, ByRef nFileInfo As TScanner.cFileInfo) Handles Search.onUPX
@@ -189,6 +191,65 @@ Public Class ScannerTests
         Assert.True(IO.File.Exists(link))
         Assert.True(IO.File.Exists(folderLink))
     End Sub
+
+    <Fact>
+    Public Sub ShortcutToAnAncestorOrBackAlongALinkIsNotWalkedAgain()
+        ' A folder's own files come before its subfolders: a walk going round reports one each time round.
+        Dim program As String = Touch("a.exe")
+        IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "sub"))
+        WriteLink("sub/up.lnk", Folder, "")
+        Search.DoCmdSearchFile(Folder)
+        Assert.Equal({"search a.exe|" & program & "|True|False||"}, Seen)
+        ' Two folders, each holding a shortcut to the other: the walk ends, each folder walked by itself
+        ' and twice through the other's shortcut.
+        Seen.Clear()
+        Dim p As String = IO.Path.GetDirectoryName(Touch("pair/p/x.exe")), q As String = IO.Path.GetDirectoryName(Touch("pair/q/y.exe"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(p, "l")) : IO.Directory.CreateDirectory(IO.Path.Combine(q, "l"))
+        WriteLink("pair/p/l/q.lnk", q, "") : WriteLink("pair/q/l/p.lnk", p, "")
+        Search.DoCmdSearchFile(IO.Path.GetDirectoryName(p))
+        Assert.Equal(6, Seen.Count)
+    End Sub
+
+    <Fact>
+    Public Sub FolderThatDeniesAccessIsPassedOverAndTheWalkGoesOn()
+        Dim closed As String = IO.Path.GetDirectoryName(Touch("closed/x.exe"))
+        Dim open As String = Touch("open/y.exe")
+        ' Root may read any folder: that right (CAP_DAC_OVERRIDE, CAP_DAC_READ_SEARCH) is taken from this
+        ' thread for the walk, so the folder denies it as it denies any other account.
+        Dim header As Integer() = {&H20080522, 0}, caps(1) As CapData
+        capget(header, caps)
+        Dim held As Integer = caps(0).Effective
+        caps(0).Effective = held And Not &H6
+        chmod(closed, 0)
+        capset(header, caps)
+        Try
+            Search.DoCmdSearchFile(Folder)
+        Finally
+            caps(0).Effective = held
+            capset(header, caps)
+            chmod(closed, &H1ED)
+        End Try
+        Assert.Equal({"search y.exe|" & open & "|True|False||"}, Seen)
+    End Sub
+
+    <Fact>
+    Public Sub SystemVolumeInformationFolderIsGivenItsReadRight()
+        IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "System Volume Information"))
+        Dim log As String = IO.Path.Combine(App, "TAV.log")
+        Dim tries As Func(Of Integer) = Function() If(IO.File.Exists(log), IO.File.ReadAllLines(log).Count(Function(line) line.Contains("| TScanner : System Volume Information |")), 0)
+        Dim before As Integer = tries()
+        Search.DoCmdSearchFile(Folder)
+        ' Mono has no access rules on Linux, so giving the right fails and is logged: once, for that folder.
+        Assert.Equal(before + 1, tries())
+    End Sub
+
+    <StructLayout(LayoutKind.Sequential)> Private Structure CapData
+        Public Effective, Permitted, Inheritable As Integer
+    End Structure
+    ''' <summary>Linux's capability sets of the calling thread (header: version 3, thread 0 = this one).</summary>
+    Private Declare Function capget Lib "libc" (ByVal header() As Integer, ByVal data() As CapData) As Integer
+    Private Declare Function capset Lib "libc" (ByVal header() As Integer, ByVal data() As CapData) As Integer
+    Private Declare Function chmod Lib "libc" (ByVal path As String, ByVal mode As Integer) As Integer
 
     <Fact>
     Public Sub OneFileAndTopLevelFolderScans()

@@ -67,12 +67,17 @@ Public Class cFileSearch
     End Sub
 
     Dim rimDir As String = ""
+    ''' <summary>The shortcut targets whose walk is under way, so that no chain of links walks one twice.</summary>
+    Dim lnkFolders As New List(Of String)
     ''' <summary>
     ''' Depth-first walk: all files of a folder are handled before its subfolders, and the stop flag
     ''' is checked after each step. rimDir is overwritten on every recursive call, so after a walk
-    ''' it holds the last folder entered.
+    ''' it holds the last folder entered. A folder that cannot be read (access denied, a drive
+    ''' that is not ready, a path that is gone) is logged and passed over, and the walk goes on
+    ''' with the next one; any other error goes back to the caller.
     ''' </summary>
     Public Sub DoCmdSearchFile(ByRef SearchPath As String)
+        On Error GoTo 300
 
         rimDir = SearchPath
 
@@ -138,7 +143,7 @@ Public Class cFileSearch
 
             For Each xfolder In .GetDirectories(SearchPath)
                 If stop_Scan Then Exit Sub
-                If di.Name = "System Volume Information" Then
+                If IO.Path.GetFileName(xfolder) = "System Volume Information" Then
                     SystemVolumeInformation(xfolder)
                     DoCmdSearchFile(xfolder)
                     If stop_Scan Then Exit Sub
@@ -148,6 +153,10 @@ Public Class cFileSearch
                 End If
             Next
         End With
+        Exit Sub
+300:
+        If Not (TypeOf Err.GetException() Is UnauthorizedAccessException Or TypeOf Err.GetException() Is IOException) Then Throw Err.GetException()
+        Engine32.onLog("TScanner : Do Cmd Search File", Err.Description)
     End Sub
 
     ''' <summary>
@@ -452,7 +461,8 @@ Public Class cFileSearch
     End Sub
 
     ''' <summary>
-    ''' Checks that an archive entry name resolves to a path inside the extraction folder. Entries
+    ''' Checks that an archive entry name resolves to a path inside the extraction folder (and that a
+    ''' shortcut lies inside its target folder). Entries
     ''' with ".." or rooted names would otherwise be written outside it. Example: base %TEMP%\tav\a
     ''' and entry "..\..\x.exe" resolve to %TEMP%\x.exe, which lacks the base prefix, so the result
     ''' is False. Any exception from path resolution also gives False, so that entry is skipped.
@@ -474,8 +484,8 @@ Public Class cFileSearch
     ''' Resolves a .lnk target through Shell32. When the target path names cmd.exe, regsvr32.exe or
     ''' rundll32.exe, the link is reported and deleted, and the file or folder of the same name
     ''' without ".lnk" gets Normal attributes. Any other target is scanned: a file through
-    ''' DoCmdSearchOneFile, anything else through DoCmdSearchFile. Example: C:\X\Photos.lnk gives
-    ''' relfile C:\X\Photos.
+    ''' DoCmdSearchOneFile, anything else through DoCmdSearchFile, unless that folder holds the link or
+    ''' is already being walked through a link. Example: C:\X\Photos.lnk gives relfile C:\X\Photos.
     ''' </summary>
     Public Sub ReadlnkFiles(ByVal linktfile As String, ByVal pr1 As String, ByVal Component1 As String)
         On Error GoTo 100
@@ -536,9 +546,12 @@ Public Class cFileSearch
 
                 If IO.File.Exists(objLink.Path) Then
                     DoCmdSearchOneFile(objLink.Path)
-                Else
+                ElseIf Not EntryStaysInFolder(objLink.Path, linktfile) And Not lnkFolders.Contains(objLink.Path) Then
+                    ' A folder that holds the link itself, or one this walk already entered through a
+                    ' link, is not walked again: the walk would come back to the same link without end.
+                    lnkFolders.Add(objLink.Path)
                     DoCmdSearchFile(objLink.Path)
-
+                    lnkFolders.Remove(objLink.Path)
                 End If
             End If
         End If
@@ -585,12 +598,11 @@ Public Class cFileSearch
         End If
     End Sub
     ''' <summary>
-    ''' The owner that is read is replaced right away. Full control goes to "CREATOR OWNER" on NT
-    ''' 5.1 and to "Everyone" on any other version.
+    ''' The owner of the folder's parent (the drive root) is given the right to read the folder, so
+    ''' that the walk can list it. No other account and no right beyond reading is added.
     ''' </summary>
     Public Sub SystemVolumeInformation(ByVal Dir As String)
         Try
-            Dim ov As String
             Dim oUser As String = ""
             Dim of1 As String = ""
 
@@ -598,26 +610,18 @@ Public Class cFileSearch
             Dim di As New IO.DirectoryInfo(of1)
             Dim UserIDRef As System.Security.Principal.IdentityReference = di.GetAccessControl.GetOwner(GetType(System.Security.Principal.NTAccount))
             oUser = UserIDRef.ToString
-            ov = Environment.OSVersion.ToString
-            If InStr(1, ov, "NT 5.1") > 0 Then
-                oUser = "CREATOR OWNER"
-            Else
-                oUser = "Everyone"
 
-            End If
-
-            AddDirectorySecurity(Dir, oUser, System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.AccessControlType.Allow)
+            AddDirectorySecurity(Dir, oUser, System.Security.AccessControl.FileSystemRights.ReadAndExecute, System.Security.AccessControl.AccessControlType.Allow)
         Catch ex As Exception
             Engine32.onLog("TScanner : System Volume Information", ex.Message)
         End Try
 
     End Sub
     ''' <summary>
-    ''' Same rule as SystemVolumeInformation, applied to a single path.
+    ''' Gives the path's own owner the right to read it; no other account and no right beyond reading.
     ''' </summary>
     Public Sub SystemSecurityFile(ByVal Files As String)
         Try
-            Dim ov As String
             Dim oUser As String = ""
             Dim of1 As String = ""
 
@@ -625,14 +629,8 @@ Public Class cFileSearch
             Dim di As New IO.FileInfo(of1)
             Dim UserIDRef As System.Security.Principal.IdentityReference = di.GetAccessControl.GetOwner(GetType(System.Security.Principal.NTAccount))
             oUser = UserIDRef.ToString
-            ov = Environment.OSVersion.ToString
-            If InStr(1, ov, "NT 5.1") > 0 Then
-                oUser = "CREATOR OWNER"
-            Else
-                oUser = "Everyone"
-            End If
 
-            AddDirectorySecurity(Files, oUser, System.Security.AccessControl.FileSystemRights.FullControl, System.Security.AccessControl.AccessControlType.Allow)
+            AddDirectorySecurity(Files, oUser, System.Security.AccessControl.FileSystemRights.ReadAndExecute, System.Security.AccessControl.AccessControlType.Allow)
 
         Catch ex As Exception
             Engine32.onLog("TScanner : System Security File", ex.Message)

@@ -62,7 +62,7 @@ Public Class ScannerTests
     End Sub
 
     Private Sub Search_onRegFix(ByRef nEventName As String, ByRef nRegInfo As TScanner.cRegInfo) Handles Search.onRegFix
-        Seen.Add(nEventName & " " & nRegInfo.UserRootKey & "\" & nRegInfo.SubKey & "|" & nRegInfo.FixState)
+        Seen.Add(nEventName & " " & nRegInfo.UserRootKey & "\" & nRegInfo.SubKey & "|" & nRegInfo.FixState & "|" & nRegInfo.ExpandValue)
     End Sub
 
     Private Function Touch(ByVal name As String, Optional ByVal text As String = "x") As String
@@ -282,7 +282,7 @@ Public Class ScannerTests
         End If
         Dim old As Object = root.OpenSubKey(path).GetValue(name)
         Return Sub()
-                   Using key As RegistryKey = root.OpenSubKey(path, True)
+                   Using key As RegistryKey = root.CreateSubKey(path)
                        If old Is Nothing Then key.DeleteValue(name, False) Else key.SetValue(name, old)
                    End Using
                End Sub
@@ -306,15 +306,38 @@ Public Class ScannerTests
             Registry.SetValue("HKEY_LOCAL_MACHINE\" & Policies & "System", "DisableRegedit", "0")
             Registry.SetValue("HKEY_LOCAL_MACHINE\" & Winlogon, "UIHost", "evil.exe")
             Search.DoCmdSearchREGFile()
-            Assert.Contains("Fixed HKEY_CURRENT_USER\" & Policies & "System|Disable TaskManager", Seen)
+            Assert.Contains("Fixed HKEY_CURRENT_USER\" & Policies & "System|Disable TaskManager|1 - Fixed", Seen)
             Assert.Equal("0", Registry.GetValue("HKEY_CURRENT_USER\" & Policies & "System", "DisableTaskMgr", Nothing))
-            Assert.Contains("Fixed HKEY_LOCAL_MACHINE\" & Winlogon & "|logonui", Seen)
+            Assert.Contains("Fixed HKEY_LOCAL_MACHINE\" & Winlogon & "|logonui|evil.exe - Fixed", Seen)
             Assert.Equal("logonui.exe", Registry.GetValue("HKEY_LOCAL_MACHINE\" & Winlogon, "UIHost", Nothing))
             Assert.Equal(2, Seen.FindAll(Function(line) line.StartsWith("Delete ")).Count)
             ' A value already "0" is only scanned.
-            Assert.Contains("Scan HKEY_LOCAL_MACHINE\" & Policies & "System|Disable Regedit Tool", Seen)
+            Assert.Contains("Scan HKEY_LOCAL_MACHINE\" & Policies & "System|Disable Regedit Tool|0 - Scan", Seen)
             Assert.Equal(12, Seen.Count)
         Finally
+            restore.Reverse()
+            restore.ForEach(Sub(undo) undo())
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegistryScanReportsAValueItCannotWriteAsFailed()
+        Const Winlogon As String = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
+        Const Options As String = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Image File Execution Options"
+        Dim lm As RegistryKey = Registry.LocalMachine
+        Dim restore As New List(Of Action) From {Restorer(lm, Options, ""), Restorer(lm, Winlogon, "Shell"), Restorer(lm, Winlogon, "Userinit"), Restorer(lm, Winlogon, "UIHost")}
+        ' Mono keeps each key as a folder of its store: a file in the place of Winlogon's folder makes the
+        ' writes to that key fail, as they fail on Windows for an account that is not an administrator.
+        Dim blocked As String = IO.Path.Combine(If(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), "/etc/mono/registry"), "LocalMachine", "software", "microsoft", "windows nt", "currentversion", "winlogon")
+        Try
+            lm.CreateSubKey(Options).Close()
+            lm.DeleteSubKeyTree(Winlogon, False)
+            IO.File.WriteAllText(blocked, "")
+            Search.DoCmdSearchREGFile()
+            Assert.Contains("Failed HKEY_LOCAL_MACHINE\" & Winlogon & "|Explorer|hello - Failed", Seen)
+            Assert.DoesNotContain(Seen, Function(line) line.StartsWith("Fixed HKEY_LOCAL_MACHINE\" & Winlogon))
+        Finally
+            IO.File.Delete(blocked)
             restore.Reverse()
             restore.ForEach(Sub(undo) undo())
         End Try

@@ -7,7 +7,7 @@ Imports System.IO
 ''' <summary>
 ''' Walks folders, archives and shortcuts and raises one event per file, counting attribute
 ''' statistics as it goes. It also checks and resets registry values, raising onRegFix with "Fixed",
-''' "Scan" or "Delete".
+''' "Failed" (the value could not be written), "Scan" or "Delete".
 ''' </summary>
 Public Class cFileSearch
     Friend WithEvents Engine32 As cEngine32
@@ -739,7 +739,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
                 .FixState = "Disable Registry Tools"
-                .ExpandValue = ab & " - Fixed"
+                .ExpandValue = AA & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -747,7 +747,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
                 .FixState = "Disable Registry Tools"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = AA & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
@@ -760,7 +760,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
                 .FixState = "Disable TaskManager"
-                .ExpandValue = ab & " - Fixed"
+                .ExpandValue = sss & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -768,7 +768,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
                 .FixState = "Disable TaskManager"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = sss & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
@@ -781,7 +781,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
                 .FixState = "Disable Regedit Tool"
-                .ExpandValue = ab & " - Fixed"
+                .ExpandValue = ss4 & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -789,7 +789,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
                 .FixState = "Disable Regedit Tool"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = ss4 & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
@@ -801,7 +801,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_CURRENT_USER".ToString
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer".ToString
                 .FixState = "Restrict Run"
-                .ExpandValue = ab & " - Fixed"
+                .ExpandValue = sss6 & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -809,7 +809,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_CURRENT_USER".ToString
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer".ToString
                 .FixState = "Restrict Run"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = sss6 & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
@@ -826,7 +826,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_CURRENT_USER"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
-                .ExpandValue = ab & " - Fixed"
+                .ExpandValue = ss5 & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
 
@@ -835,7 +835,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_CURRENT_USER"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = ss5 & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
@@ -850,7 +850,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore"
                 .FixState = "Disable SR"
-                .ExpandValue = ab & " - Fixed"
+                .ExpandValue = ss6 & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -858,7 +858,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore"
                 .FixState = "Disable SR"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = ss6 & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
@@ -882,14 +882,17 @@ Public Class cFileSearch
 
 
         If LCase(ab) <> LCase("Explorer.exe") And LCase(ab) <> LCase(My.Application.GetEnvironmentVariable("windir") & "\explorer.exe") Then
+            ' Without the right to write the machine's values (an account that is not an administrator)
+            ' the write fails and the value stays as it was: it is then reported as Failed, not Fixed.
+            Err.Clear()
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Shell", "Explorer.exe")
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
                 .FixState = "Explorer"
-                .ExpandValue = ab & " - Fixed"
+                .ExpandValue = ab & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
-            RaiseEvent onRegFix("Fixed", cRegdat)
+            RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
@@ -905,20 +908,21 @@ Public Class cFileSearch
         a2 = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Userinit", "hello"), String)
         If LCase(a2) <> LCase("userinit.exe") And LCase(a2) <> LCase(My.Application.GetEnvironmentVariable("windir") & "\system32\userinit.exe") Then
 
+            Err.Clear()
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Userinit", "userinit.exe")
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
                 .FixState = "Userinit"
-                .ExpandValue = ab & " - Fixed"
+                .ExpandValue = a2 & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
-            RaiseEvent onRegFix("Fixed", cRegdat)
+            RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
                 .FixState = "Userinit"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = a2 & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
@@ -927,20 +931,21 @@ Public Class cFileSearch
         aa4 = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "UIHost", "hello"), String)
 
         If LCase(aa4) <> LCase("logonui.exe") Then
+            Err.Clear()
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "UIHost", "logonui.exe")
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
                 .FixState = "logonui"
-                .ExpandValue = ab & " - Fixed"
+                .ExpandValue = aa4 & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
-            RaiseEvent onRegFix("Fixed", cRegdat)
+            RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
                 .FixState = "logonui"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = aa4 & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If

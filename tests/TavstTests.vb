@@ -64,11 +64,23 @@ Public Class TavstTests
 
     <Fact> Public Sub UsbScan_ScansThePathsGiven_AndAnEmptyOneOpensTheUsbPicker()
         Dim usb As String = Make("usb/u.txt")
-        Dim p As Process = Start("/usbsc|" & Path.GetDirectoryName(usb) & "|")
+        ' A home with no settings yet: AutoExplore is off.
+        Dim p As Process = Start("/usbsc|" & Path.GetDirectoryName(usb) & "|", "HOME", Temp)
         Assert.True(WaitFor(Function() Has("USB scan", "Cancel")))
         Click(5, 5, "USB scan", "Cancel")
         Assert.True(p.WaitForExit(30000))
         Assert.Equal({usb}, Scanned())
+    End Sub
+
+    <Fact> Public Sub UsbScan_WithAutoExploreAndNothingFound_StaysOpenWithTheExploreLink()
+        Dim usb As String = Make("usb/u.txt")
+        ' The settings as the first start saves them (Mono's registry files under the home), AutoExplore on.
+        Make("home/.mono/registry/CurrentUser/software/tav/values.xml",
+             "<values><value name=""TAV"" type=""string"">OK</value><value name=""AutoExplore"" type=""string"">True</value></values>")
+        Dim p As Process = Start("/usbsc|" & Path.GetDirectoryName(usb), "HOME", Path.Combine(Temp, "home"))
+        Assert.True(WaitFor(Function() Has(Title, "Explore Disk")))
+        Assert.Equal({usb}, Scanned())
+        Assert.False(p.WaitForExit(2000))
     End Sub
 
     <Fact> Public Sub ProcessScan_ScansTheFilesOfRunningProcesses()
@@ -245,6 +257,24 @@ Public Class TavstTests
         Click(5, 5, "Custom scan", "Cancel")
         Assert.True(p.WaitForExit(30000))
         Assert.Equal(1, Scanned().Count(Function(f) f = home))
+    End Sub
+
+    <Fact> Public Sub ElapsedTime_CountsOnlyWholeHours()
+        Dim form As New TAVST.frmAmain
+        Try
+            form.Show()
+            ' A scan that began 31 minutes ago, its timer running.
+            GetType(TAVST.frmAmain).GetField("elasped", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, Environment.TickCount - 31 * 60000)
+            CType(Member(form, "tmrScan"), Timer).Enabled = True
+            Dim shown As Control = form.Controls("lblEtime")
+            Dim watch As Stopwatch = Stopwatch.StartNew()
+            Do While shown.Text = "00:00:00" AndAlso watch.ElapsedMilliseconds < 10000
+                Application.DoEvents()
+            Loop
+            Assert.StartsWith("00:31:", shown.Text)
+        Finally
+            form.Dispose()
+        End Try
     End Sub
 
     <Fact> Public Sub ProcessScan_PassesOverTheListedSystemDlls_AndScansOtherModules()

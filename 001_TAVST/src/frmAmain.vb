@@ -309,13 +309,13 @@ Public Class frmAmain
     ''' </summary>
     Private Sub tmrScan_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrScan.Tick
         tt = TimeSpan.FromMilliseconds(Environment.TickCount - elasped)
-        lblEtime.Text = String.Format("{0:00}:{1:00}:{2:00}", tt.TotalHours, tt.Minutes, tt.Seconds)
+        lblEtime.Text = String.Format("{0:00}:{1:00}:{2:00}", Int(tt.TotalHours), tt.Minutes, tt.Seconds)
     End Sub
     ''' <summary>
     ''' Runs the chosen scan on the UI thread, so the window stays responsive only through the
     ''' DoEvents calls in the loops and in SubtractFromCounter. Any untrapped runtime error jumps to
-    ''' label 500 and the sub returns without a message. Every case except RegistryScan ends the
-    ''' process with End once its work is done.
+    ''' label 500 and the sub returns without a message. Every case except RegistryScan, and a USB
+    ''' scan that offers the Explore link, ends the process with End once its work is done.
     ''' </summary>
     Public Sub starting_scan(ByVal scantitle As String)
         On Error GoTo 500
@@ -545,10 +545,11 @@ Public Class frmAmain
                 lblSTitle.Text = "    Scanning finished"
                 tmrScan.Enabled = False
                 ' The Explore link is offered only when AutoExplore is set and no infection was
-                ' counted.
+                ' counted. The window then stays open, so that the link can be clicked.
                 If Engine32.AutoExplore Then
                     If infound2 = 0 Then
                         lblExplore.Visible = True
+                        Exit Sub
                     Else
                         lblExplore.Visible = False
                     End If
@@ -903,12 +904,14 @@ Public Class frmAmain
     End Sub
 
     ''' <summary>
-    ''' Opens the path in lblDrive through the shell only when it is rooted. Any error is ignored.
+    ''' Opens the disk of the path in lblDrive (its root) through the shell, only when the path is
+    ''' rooted. The scan leaves the last file it scanned in lblDrive, which is not opened. Any error
+    ''' is ignored.
     ''' </summary>
     Private Sub lblExplore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lblExplore.Click
         On Error Resume Next
         If Path.IsPathRooted(lblDrive.Text) = True Then
-            Process.Start(lblDrive.Text)
+            Process.Start(Path.GetPathRoot(lblDrive.Text))
         End If
     End Sub
     Private Sub Engine32_onVirusFound(ByRef nFileName As String, ByVal nFileInfo As TEngine.cFileInfo) Handles Engine32.onVirusFound

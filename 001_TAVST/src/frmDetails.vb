@@ -208,7 +208,7 @@ Public Class frmDetails
             Engine32.CloseScanHandle()
             loadlist()
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, My.Application.Info.Title)
         End Try
 
     End Sub

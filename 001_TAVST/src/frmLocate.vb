@@ -278,9 +278,9 @@ Public Class frmLocate
         ' A cancelled dialog leaves SelectedPath empty, so nothing is saved. The dialog result
         ' itself is not checked.
         If fd.SelectedPath = "" Then Exit Sub
+        Dim comm As OleDbCommand = Nothing
         Try
             Dim CuSQl As String
-            Dim comm As OleDbCommand
             Engine32.LoadDataBase(Engine32.pw)
             CuSQl = "INSERT INTO tblLocate (Path) VALUES (?)"
             comm = New OleDbCommand(CuSQl, Engine32.CuConn)
@@ -296,11 +296,16 @@ Public Class frmLocate
             ' ID, which Delete needs later.
             LoadLocate()
         Catch ex As Exception
+            ' The folder was not saved: the command and the connection are let go, and the user is told.
+            If comm IsNot Nothing Then comm.Dispose()
+            Engine32.CloseScanHandle()
+            MsgBox(ex.Message, MsgBoxStyle.Critical, My.Application.Info.Title)
         End Try
     End Sub
 
 
     Private Sub Add2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Add2.Click
+        Dim comm As OleDbCommand = Nothing
         Try
             ' selID comes from the last ItemCheck event, so it can point at an unchecked row.
             ' Index 0 is rejected outright; in a custom scan that row is always My Documents, a
@@ -310,7 +315,6 @@ Public Class frmLocate
             ' rows have three subitems, so this check must stay ahead of the SubItems(3) read.
             If ListView1.Items.Item(selID).SubItems.Item(2).Text = "User" Then
                 Dim cUSQl As String
-                Dim comm As OleDbCommand
                 Engine32.LoadDataBase(Engine32.pw)
                 cUSQl = "DELETE FROM tblLocate WHERE(id= ?)"
                 comm = New OleDbCommand(cUSQl, Engine32.CuConn)
@@ -331,6 +335,8 @@ Public Class frmLocate
                 Add2.Enabled = False
             End If
         Catch ex As Exception
+            If comm IsNot Nothing Then comm.Dispose()
+            Engine32.CloseScanHandle()
         End Try
     End Sub
 

@@ -1,3 +1,4 @@
+Imports System.Runtime.InteropServices
 Imports System.Text
 Imports Microsoft.Win32
 Imports SharpCompress.Common
@@ -48,7 +49,8 @@ Public Class ScannerTests
             Dim extracted As String = If(.FileZipFile AndAlso IO.File.Exists(.FileZipPath), IO.File.ReadAllText(.FileZipPath), "")
             Seen.Add("search " & .FileName & "|" & .FilePath & "|" & .VirusScan & "|" & .FileZipFile & "|" & .BackUpZip & "|" & extracted)
         End With
-        If StopAtFirst Then TScanner.mMain.stop_Scan = True
+        ' A walk that would not end is stopped, as the Cancel button stops it.
+        If StopAtFirst OrElse Seen.Count = 100 Then TScanner.mMain.stop_Scan = True
     End Sub
 
     Private Sub Search_onUPX(ByRef nEventName As String, ByRef nFileInfo As TScanner.cFileInfo) Handles Search.onUPX
@@ -60,7 +62,7 @@ Public Class ScannerTests
     End Sub
 
     Private Sub Search_onRegFix(ByRef nEventName As String, ByRef nRegInfo As TScanner.cRegInfo) Handles Search.onRegFix
-        Seen.Add(nEventName & " " & nRegInfo.UserRootKey & "\" & nRegInfo.SubKey & "|" & nRegInfo.FixState)
+        Seen.Add(nEventName & " " & nRegInfo.UserRootKey & "\" & nRegInfo.SubKey & "|" & nRegInfo.FixState & "|" & nRegInfo.ExpandValue)
     End Sub
 
     Private Function Touch(ByVal name As String, Optional ByVal text As String = "x") As String
@@ -191,6 +193,65 @@ Public Class ScannerTests
     End Sub
 
     <Fact>
+    Public Sub ShortcutToAnAncestorOrBackAlongALinkIsNotWalkedAgain()
+        ' A folder's own files come before its subfolders: a walk going round reports one each time round.
+        Dim program As String = Touch("a.exe")
+        IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "sub"))
+        WriteLink("sub/up.lnk", Folder, "")
+        Search.DoCmdSearchFile(Folder)
+        Assert.Equal({"search a.exe|" & program & "|True|False||"}, Seen)
+        ' Two folders, each holding a shortcut to the other: the walk ends, each folder walked by itself
+        ' and twice through the other's shortcut.
+        Seen.Clear()
+        Dim p As String = IO.Path.GetDirectoryName(Touch("pair/p/x.exe")), q As String = IO.Path.GetDirectoryName(Touch("pair/q/y.exe"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(p, "l")) : IO.Directory.CreateDirectory(IO.Path.Combine(q, "l"))
+        WriteLink("pair/p/l/q.lnk", q, "") : WriteLink("pair/q/l/p.lnk", p, "")
+        Search.DoCmdSearchFile(IO.Path.GetDirectoryName(p))
+        Assert.Equal(6, Seen.Count)
+    End Sub
+
+    <Fact>
+    Public Sub FolderThatDeniesAccessIsPassedOverAndTheWalkGoesOn()
+        Dim closed As String = IO.Path.GetDirectoryName(Touch("closed/x.exe"))
+        Dim open As String = Touch("open/y.exe")
+        ' Root may read any folder: that right (CAP_DAC_OVERRIDE, CAP_DAC_READ_SEARCH) is taken from this
+        ' thread for the walk, so the folder denies it as it denies any other account.
+        Dim header As Integer() = {&H20080522, 0}, caps(1) As CapData
+        capget(header, caps)
+        Dim held As Integer = caps(0).Effective
+        caps(0).Effective = held And Not &H6
+        chmod(closed, 0)
+        capset(header, caps)
+        Try
+            Search.DoCmdSearchFile(Folder)
+        Finally
+            caps(0).Effective = held
+            capset(header, caps)
+            chmod(closed, &H1ED)
+        End Try
+        Assert.Equal({"search y.exe|" & open & "|True|False||"}, Seen)
+    End Sub
+
+    <Fact>
+    Public Sub SystemVolumeInformationFolderIsGivenItsReadRight()
+        IO.Directory.CreateDirectory(IO.Path.Combine(Folder, "System Volume Information"))
+        Dim log As String = IO.Path.Combine(App, "TAV.log")
+        Dim tries As Func(Of Integer) = Function() If(IO.File.Exists(log), IO.File.ReadAllLines(log).Count(Function(line) line.Contains("| TScanner : System Volume Information |")), 0)
+        Dim before As Integer = tries()
+        Search.DoCmdSearchFile(Folder)
+        ' Mono has no access rules on Linux, so giving the right fails and is logged: once, for that folder.
+        Assert.Equal(before + 1, tries())
+    End Sub
+
+    <StructLayout(LayoutKind.Sequential)> Private Structure CapData
+        Public Effective, Permitted, Inheritable As Integer
+    End Structure
+    ''' <summary>Linux's capability sets of the calling thread (header: version 3, thread 0 = this one).</summary>
+    Private Declare Function capget Lib "libc" (ByVal header() As Integer, ByVal data() As CapData) As Integer
+    Private Declare Function capset Lib "libc" (ByVal header() As Integer, ByVal data() As CapData) As Integer
+    Private Declare Function chmod Lib "libc" (ByVal path As String, ByVal mode As Integer) As Integer
+
+    <Fact>
     Public Sub OneFileAndTopLevelFolderScans()
         Dim program As String = Touch("a.exe")
         Touch("b.txt") : Touch("sub/c.exe")
@@ -221,7 +282,7 @@ Public Class ScannerTests
         End If
         Dim old As Object = root.OpenSubKey(path).GetValue(name)
         Return Sub()
-                   Using key As RegistryKey = root.OpenSubKey(path, True)
+                   Using key As RegistryKey = root.CreateSubKey(path)
                        If old Is Nothing Then key.DeleteValue(name, False) Else key.SetValue(name, old)
                    End Using
                End Sub
@@ -245,15 +306,38 @@ Public Class ScannerTests
             Registry.SetValue("HKEY_LOCAL_MACHINE\" & Policies & "System", "DisableRegedit", "0")
             Registry.SetValue("HKEY_LOCAL_MACHINE\" & Winlogon, "UIHost", "evil.exe")
             Search.DoCmdSearchREGFile()
-            Assert.Contains("Fixed HKEY_CURRENT_USER\" & Policies & "System|Disable TaskManager", Seen)
+            Assert.Contains("Fixed HKEY_CURRENT_USER\" & Policies & "System|Disable TaskManager|1 - Fixed", Seen)
             Assert.Equal("0", Registry.GetValue("HKEY_CURRENT_USER\" & Policies & "System", "DisableTaskMgr", Nothing))
-            Assert.Contains("Fixed HKEY_LOCAL_MACHINE\" & Winlogon & "|logonui", Seen)
+            Assert.Contains("Fixed HKEY_LOCAL_MACHINE\" & Winlogon & "|logonui|evil.exe - Fixed", Seen)
             Assert.Equal("logonui.exe", Registry.GetValue("HKEY_LOCAL_MACHINE\" & Winlogon, "UIHost", Nothing))
             Assert.Equal(2, Seen.FindAll(Function(line) line.StartsWith("Delete ")).Count)
             ' A value already "0" is only scanned.
-            Assert.Contains("Scan HKEY_LOCAL_MACHINE\" & Policies & "System|Disable Regedit Tool", Seen)
+            Assert.Contains("Scan HKEY_LOCAL_MACHINE\" & Policies & "System|Disable Regedit Tool|0 - Scan", Seen)
             Assert.Equal(12, Seen.Count)
         Finally
+            restore.Reverse()
+            restore.ForEach(Sub(undo) undo())
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegistryScanReportsAValueItCannotWriteAsFailed()
+        Const Winlogon As String = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
+        Const Options As String = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Image File Execution Options"
+        Dim lm As RegistryKey = Registry.LocalMachine
+        Dim restore As New List(Of Action) From {Restorer(lm, Options, ""), Restorer(lm, Winlogon, "Shell"), Restorer(lm, Winlogon, "Userinit"), Restorer(lm, Winlogon, "UIHost")}
+        ' Mono keeps each key as a folder of its store: a file in the place of Winlogon's folder makes the
+        ' writes to that key fail, as they fail on Windows for an account that is not an administrator.
+        Dim blocked As String = IO.Path.Combine(If(Environment.GetEnvironmentVariable("MONO_REGISTRY_PATH"), "/etc/mono/registry"), "LocalMachine", "software", "microsoft", "windows nt", "currentversion", "winlogon")
+        Try
+            lm.CreateSubKey(Options).Close()
+            lm.DeleteSubKeyTree(Winlogon, False)
+            IO.File.WriteAllText(blocked, "")
+            Search.DoCmdSearchREGFile()
+            Assert.Contains("Failed HKEY_LOCAL_MACHINE\" & Winlogon & "|Explorer|hello - Failed", Seen)
+            Assert.DoesNotContain(Seen, Function(line) line.StartsWith("Fixed HKEY_LOCAL_MACHINE\" & Winlogon))
+        Finally
+            IO.File.Delete(blocked)
             restore.Reverse()
             restore.ForEach(Sub(undo) undo())
         End Try

@@ -117,11 +117,6 @@ Public Class ElvilorTests
         End Try
     End Function
 
-    ''' <summary>Raises a control's event as the user's mouse or drop would.</summary>
-    Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
-        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
-    End Sub
-
     Private Shared Function Field(Of T)(ByVal owner As Object, ByVal name As String) As T
         Dim type As Type = owner.GetType()
         Do Until type.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance) IsNot Nothing
@@ -465,14 +460,6 @@ Public Class ElvilorTests
         Raise(button, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 12, 10, 0))
         Assert.Equal(pressed, Look(button))
     End Sub
-
-    ''' <summary>The control's pixels as it draws itself now.</summary>
-    Private Shared Function Look(ByVal control As Control) As String
-        Using picture As New Bitmap(control.Width, control.Height)
-            control.DrawToBitmap(picture, control.ClientRectangle)
-            Return String.Join(",", From x In Enumerable.Range(0, picture.Width), y In Enumerable.Range(0, picture.Height) Select picture.GetPixel(x, y).ToArgb())
-        End Using
-    End Function
 
     <Fact>
     Public Sub ManualUpdate_APackageWithoutDefinitionsKeepsThemSaysWhyAndRestartsTheGuards()

@@ -66,4 +66,17 @@ Public Module Support
         End Using
     End Function
 
+    ''' <summary>Raises a control's event as the user's mouse or drop would (its protected On... method).</summary>
+    Public Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
+        target.GetType().GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})
+    End Sub
+
+    ''' <summary>The control's pixels as it draws itself now.</summary>
+    Public Function Look(ByVal control As Control) As String
+        Using picture As New Bitmap(control.Width, control.Height)
+            control.DrawToBitmap(picture, control.ClientRectangle)
+            Return String.Join(",", From x In Enumerable.Range(0, picture.Width), y In Enumerable.Range(0, picture.Height) Select picture.GetPixel(x, y).ToArgb())
+        End Using
+    End Function
+
 End Module

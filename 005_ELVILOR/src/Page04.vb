@@ -345,6 +345,7 @@ Public Class Page04
                             End If
                         Next
                         Dim mya As [String] = My.Application.Info.DirectoryPath
+                        Dim copied As Boolean = False
                         Try
                             Call ZipUnzipCode.unpackFiles(ofd.FileName, "[scan]", "Scanner")
                             If mTAV.Engine32.dbConn.State = ConnectionState.Open Then
@@ -353,17 +354,21 @@ Public Class Page04
                             System.IO.File.Copy(mya & "\TAVM.tsf", mya & "\Update\OldFile.tmp", True)
                             Kill(mya & "\TAVM.tsf")
                             System.IO.File.Copy(mya & "\Update\NewFile.tmp\TAVM.tsf", mya & "\TAVM.tsf", True)
+                            copied = True
                             Kill(mya & "\Update\NewFile.tmp\TAVM.tsf")
 
+                            mTAV.DBLOAD()
+                            mTAV.SystemDetails()
                             mTAV.Engine32.onPlayEvent("UpdateComplete")
                         Catch ex As Exception
-                            ' A failed update keeps the definitions it had; the database and the guards start again below.
-                            If File.Exists(mya & "\Update\OldFile.tmp") And Not File.Exists(mya & "\TAVM.tsf") Then File.Copy(mya & "\Update\OldFile.tmp", mya & "\TAVM.tsf")
+                            ' A failed update, or one whose definitions do not load, keeps the definitions it had and
+                            ' loads them again; the guards start again below.
+                            mTAV.Engine32.dbConn.Close()
+                            If File.Exists(mya & "\Update\OldFile.tmp") And (copied Or Not File.Exists(mya & "\TAVM.tsf")) Then File.Copy(mya & "\Update\OldFile.tmp", mya & "\TAVM.tsf", True)
                             MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
+                            mTAV.DBLOAD()
+                            mTAV.SystemDetails()
                         End Try
-
-                        mTAV.DBLOAD()
-                        mTAV.SystemDetails()
 
                         If myturl = True Then
                             My.Computer.Registry.SetValue(mTAV.Engine32.HKEYCU, "EnableURLScan", True)

@@ -107,6 +107,7 @@ Public Class Page06
                         If (MsgBox("Terminate Scanner ?", MsgBoxStyle.YesNo, "Terminate?") = MsgBoxResult.Yes) Then MtpST.Kill()
                     Next
                     Dim opath As String = My.Application.Info.DirectoryPath
+                    Dim copied As Boolean = False
                     Try
                         Call unpackFiles(fdlg.FileName, "[scan]", "Scanner")
                         If (Engine32.dbConn.State = ConnectionState.Open) Then
@@ -115,15 +116,20 @@ Public Class Page06
                         File.Copy(opath & "\TAVM.tsf", opath & "\Update\OldFile.tmp", True)
                         Kill(opath & "\TAVM.tsf")
                         File.Copy(opath & "\Update\NewFile.tmp\TAVM.tsf", opath & "\TAVM.tsf", True)
+                        copied = True
                         Kill(opath & "\Update\NewFile.tmp\TAVM.tsf")
+                        DBLOAD()
+                        SystemDetails()
                         Engine32.onPlayEvent("UpdateComplete")
                     Catch ex As Exception
-                        ' A failed update keeps the definitions it had; the database and the guards start again below.
-                        If File.Exists(opath & "\Update\OldFile.tmp") And Not File.Exists(opath & "\TAVM.tsf") Then File.Copy(opath & "\Update\OldFile.tmp", opath & "\TAVM.tsf")
+                        ' A failed update, or one whose definitions do not load, keeps the definitions it had and
+                        ' loads them again; the guards start again below.
+                        Engine32.dbConn.Close()
+                        If File.Exists(opath & "\Update\OldFile.tmp") And (copied Or Not File.Exists(opath & "\TAVM.tsf")) Then File.Copy(opath & "\Update\OldFile.tmp", opath & "\TAVM.tsf", True)
                         MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
+                        DBLOAD()
+                        SystemDetails()
                     End Try
-                    DBLOAD()
-                    SystemDetails()
                     If (stop2) Then
                         My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableURLScan", True)
                         Shell(Engine32.myturl, AppWinStyle.NormalFocus)

@@ -345,7 +345,7 @@ Public Class Page04
                             End If
                         Next
                         Dim mya As [String] = My.Application.Info.DirectoryPath
-                        Dim copied As Boolean = False
+                        Dim removed As Boolean = False
                         Try
                             Call ZipUnzipCode.unpackFiles(ofd.FileName, "[scan]", "Scanner")
                             If mTAV.Engine32.dbConn.State = ConnectionState.Open Then
@@ -353,8 +353,8 @@ Public Class Page04
                             End If
                             System.IO.File.Copy(mya & "\TAVM.tsf", mya & "\Update\OldFile.tmp", True)
                             Kill(mya & "\TAVM.tsf")
+                            removed = True
                             System.IO.File.Copy(mya & "\Update\NewFile.tmp\TAVM.tsf", mya & "\TAVM.tsf", True)
-                            copied = True
                             Kill(mya & "\Update\NewFile.tmp\TAVM.tsf")
 
                             mTAV.DBLOAD()
@@ -364,7 +364,7 @@ Public Class Page04
                             ' A failed update, or one whose definitions do not load, keeps the definitions it had and
                             ' loads them again; the guards start again below.
                             mTAV.Engine32.dbConn.Close()
-                            If File.Exists(mya & "\Update\OldFile.tmp") And (copied Or Not File.Exists(mya & "\TAVM.tsf")) Then File.Copy(mya & "\Update\OldFile.tmp", mya & "\TAVM.tsf", True)
+                            If removed Then File.Copy(mya & "\Update\OldFile.tmp", mya & "\TAVM.tsf", True)
                             MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
                             mTAV.DBLOAD()
                             mTAV.SystemDetails()

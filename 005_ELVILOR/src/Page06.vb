@@ -107,7 +107,7 @@ Public Class Page06
                         If (MsgBox("Terminate Scanner ?", MsgBoxStyle.YesNo, "Terminate?") = MsgBoxResult.Yes) Then MtpST.Kill()
                     Next
                     Dim opath As String = My.Application.Info.DirectoryPath
-                    Dim copied As Boolean = False
+                    Dim removed As Boolean = False
                     Try
                         Call unpackFiles(fdlg.FileName, "[scan]", "Scanner")
                         If (Engine32.dbConn.State = ConnectionState.Open) Then
@@ -115,8 +115,8 @@ Public Class Page06
                         End If
                         File.Copy(opath & "\TAVM.tsf", opath & "\Update\OldFile.tmp", True)
                         Kill(opath & "\TAVM.tsf")
+                        removed = True
                         File.Copy(opath & "\Update\NewFile.tmp\TAVM.tsf", opath & "\TAVM.tsf", True)
-                        copied = True
                         Kill(opath & "\Update\NewFile.tmp\TAVM.tsf")
                         DBLOAD()
                         SystemDetails()
@@ -125,7 +125,7 @@ Public Class Page06
                         ' A failed update, or one whose definitions do not load, keeps the definitions it had and
                         ' loads them again; the guards start again below.
                         Engine32.dbConn.Close()
-                        If File.Exists(opath & "\Update\OldFile.tmp") And (copied Or Not File.Exists(opath & "\TAVM.tsf")) Then File.Copy(opath & "\Update\OldFile.tmp", opath & "\TAVM.tsf", True)
+                        If removed Then File.Copy(opath & "\Update\OldFile.tmp", opath & "\TAVM.tsf", True)
                         MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
                         DBLOAD()
                         SystemDetails()

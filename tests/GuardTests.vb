@@ -73,17 +73,6 @@ Public Class GuardTests
         Return t.GetMethod(name, all).Invoke(owner, Nothing)
     End Function
 
-    ''' <summary>Runs the message loop for up to ms milliseconds, or until the condition holds.</summary>
-    Private Shared Function Pump(ByVal ms As Integer, Optional ByVal until As Func(Of Boolean) = Nothing) As Boolean
-        Dim watch As Stopwatch = Stopwatch.StartNew()
-        While watch.ElapsedMilliseconds < ms
-            Application.DoEvents()
-            If until IsNot Nothing AndAlso until() Then Return True
-            Threading.Thread.Sleep(10)
-        End While
-        Return until Is Nothing OrElse until()
-    End Function
-
     Private Sub ShowWindows(ByVal ParamArray lines() As String)
         File.WriteAllLines(windows, lines)
     End Sub

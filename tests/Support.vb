@@ -66,6 +66,17 @@ Public Module Support
         End Using
     End Function
 
+    ''' <summary>Runs the message loop for up to ms milliseconds, or until the condition holds.</summary>
+    Public Function Pump(ByVal ms As Integer, Optional ByVal until As Func(Of Boolean) = Nothing) As Boolean
+        Dim watch As Stopwatch = Stopwatch.StartNew()
+        While watch.ElapsedMilliseconds < ms
+            Application.DoEvents()
+            If until IsNot Nothing AndAlso until() Then Return True
+            Threading.Thread.Sleep(10)
+        End While
+        Return until Is Nothing OrElse until()
+    End Function
+
     ''' <summary>Raises a control's event as the user's mouse or drop would (its protected On... method).</summary>
     Public Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
         target.GetType().GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(target, {e})

@@ -128,14 +128,6 @@ Public Class TavutTests
         End Using
     End Sub
 
-    Private Shared Sub Pump(ByVal ms As Integer)
-        Dim watch As Stopwatch = Stopwatch.StartNew()
-        Do While watch.ElapsedMilliseconds < ms
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop
-    End Sub
-
     ''' <summary>
     ''' tblUSB (behind the licence check): every row whose drive is not present is dropped on the next
     ''' pass. Runs as the administrator (root) here; without those rights the program leaves tblUSB.

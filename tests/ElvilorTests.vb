@@ -96,12 +96,7 @@ Public Class ElvilorTests
 
     ''' <summary>Lets the windows work until the condition holds or the time is up.</summary>
     Private Shared Function WaitFor(ByVal condition As Func(Of Boolean), Optional ByVal ms As Integer = 20000) As Boolean
-        Dim until As Date = Now.AddMilliseconds(ms)
-        Do Until condition() OrElse Now > until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Return condition()
+        Return Pump(ms, condition)
     End Function
 
     ''' <summary>The processes of that name started from this suite's folder (not another copy's).</summary>

@@ -367,7 +367,6 @@ Public Class Page04
                             If removed Then File.Copy(mya & "\Update\OldFile.tmp", mya & "\TAVM.tsf", True)
                             MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
                             mTAV.DBLOAD()
-                            mTAV.SystemDetails()
                         End Try
 
                         If myturl = True Then

@@ -128,7 +128,6 @@ Public Class Page06
                         If removed Then File.Copy(opath & "\Update\OldFile.tmp", opath & "\TAVM.tsf", True)
                         MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
                         DBLOAD()
-                        SystemDetails()
                     End Try
                     If (stop2) Then
                         My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableURLScan", True)

@@ -267,10 +267,7 @@ Public Class TavstTests
             GetType(TAVST.frmAmain).GetField("elasped", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, Environment.TickCount - 31 * 60000)
             CType(Member(form, "tmrScan"), Timer).Enabled = True
             Dim shown As Control = form.Controls("lblEtime")
-            Dim watch As Stopwatch = Stopwatch.StartNew()
-            Do While shown.Text = "00:00:00" AndAlso watch.ElapsedMilliseconds < 10000
-                Application.DoEvents()
-            Loop
+            Pump(10000, Function() shown.Text <> "00:00:00")
             Assert.StartsWith("00:31:", shown.Text)
         Finally
             form.Dispose()

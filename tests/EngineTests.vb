@@ -102,7 +102,7 @@ Public Class EngineTests
         Exec(Engine.dbConn, "INSERT INTO url_tb (url_ID, Url_String, Url_Access, Url_Error, Url_Navigate) VALUES (?, ?, ?, ?, ?)", 5, host, access, "error", "navigate")
     End Sub
 
-    ''' <summary>The open browser windows, as the SHDocVw/TNDL stand-ins read them; gives the list file.</summary>
+    ''' <summary>The open browser windows, as the SHDocVw/NDde stand-ins read them; gives the list file.</summary>
     Private Function UseWindows(ByVal line As String) As String
         Dim list As String = MakeFile("windows.txt", line)
         Environment.SetEnvironmentVariable("TAV_WINDOWS", list)

@@ -36,7 +36,7 @@ Module CurrentUrl
     ''' </summary>
     Private Function GetDdeUrl(ByVal service As String) As String
         Try
-            Dim dde As New TNDL.Client.DdeClient(service, "WWW_GetWindowInfo")
+            Dim dde As New NDde.Client.DdeClient(service, "WWW_GetWindowInfo")
             dde.Connect()
             Dim arr As String() = dde.Request("URL", Integer.MaxValue).Split(New String() {""","""}, StringSplitOptions.RemoveEmptyEntries)
             dde.Disconnect()

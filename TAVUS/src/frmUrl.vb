@@ -2,7 +2,7 @@ Imports TScanner
 Imports TEngine
 Imports OleDb
 Imports Microsoft.Win32
-Imports TNDL
+Imports NDde
 ''' <summary>
 ''' Hidden background form. Timer2 (500 ms) and Timer4 (1000 ms) start enabled, and Timer1, Timer3
 ''' and Timer5 poll one browser each every 2000 ms once Find starts them.

@@ -1331,7 +1331,7 @@ L1:
                             Dim AppName2 As String = "firefox"
                             Dim Browser As System.Diagnostics.Process = GetBrowser(AppName2)
                             If Not Browser Is Nothing Then
-                                Dim dde As New TNDL.Client.DdeClient(AppName, "WWW_GetWindowInfo")
+                                Dim dde As New NDde.Client.DdeClient(AppName, "WWW_GetWindowInfo")
                                 ' Estabilish the connection
                                 dde.Connect()
                                 Dim arr As String() = dde.Request("URL", Integer.MaxValue).Split(New String() {""","""}, System.StringSplitOptions.RemoveEmptyEntries) '' USUALLY more thatn 25000 ms
@@ -1383,7 +1383,7 @@ L1:
                             If Not Browser Is Nothing Then
 
 
-                                Dim dde As New TNDL.Client.DdeClient(AppName, "WWW_GetWindowInfo")
+                                Dim dde As New NDde.Client.DdeClient(AppName, "WWW_GetWindowInfo")
                                 ' Estabilish the connection
                                 dde.Connect()
                                 Dim arr As String() = dde.Request("URL", Integer.MaxValue).Split(New String() {""","""}, System.StringSplitOptions.RemoveEmptyEntries) '' USUALLY more thatn 25000 ms

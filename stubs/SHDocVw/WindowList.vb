@@ -1,6 +1,6 @@
 ' Stand-in for the list of open shell and browser windows that Windows keeps: one plain text file,
 ' named by the environment variable TAV_WINDOWS, one window a line: "<program path>|<address>".
-' No variable or no file means no windows. Compiled into the SHDocVw and TNDL stand-ins.
+' No variable or no file means no windows. Compiled into the SHDocVw and NDde stand-ins.
 Friend Module WindowList
 
     Private Function ListFile() As String

@@ -1,7 +1,7 @@
 ' Stand-in for a DDE client (a Windows conversation between programs) talking to a browser: the
 ' browser windows are the lines of the TAV_WINDOWS file (see WindowList.vb), and the service names the
 ' browser's program ("Firefox" is firefox.exe). Only the members the suite calls.
-Namespace TNDL.Client
+Namespace NDde.Client
 
     Public Class DdeClient
         Private ReadOnly service As String

@@ -10,10 +10,10 @@ Public Class TFireWallClass
     Friend WithEvents Engine32 As New cEngine32
     Event onBlock(ByRef nEventName As String, ByRef nCounr As Integer)
     Sub New()
-        Dim a As String = My.Application.Info.DirectoryPath + "\net.log"
-        If IO.File.Exists(a) = False Then
+        Dim netLog As String = My.Application.Info.DirectoryPath + "\net.log"
+        If IO.File.Exists(netLog) = False Then
             ' Dispose releases the handle so the file is not left locked for later reads.
-            IO.File.Create(a).Dispose()
+            IO.File.Create(netLog).Dispose()
         End If
 
     End Sub
@@ -102,13 +102,13 @@ Public Class TFireWallClass
         Dim p As Process() = Process.GetProcesses
         For Each s As Process In p
             On Error Resume Next
-            Dim Mul As New ListViewItem(s.ProcessName, 0)
-            Mul.SubItems.Add(s.Id)
-            Mul.SubItems.Add(s.Threads.Count.ToString)
+            Dim item As New ListViewItem(s.ProcessName, 0)
+            item.SubItems.Add(s.Id)
+            item.SubItems.Add(s.Threads.Count.ToString)
             ' MainModule throws for processes it cannot read; Resume Next still adds the item
             ' without a path.
-            Mul.SubItems.Add(s.MainModule.FileName)
-            liv.Items.AddRange(New ListViewItem() {Mul})
+            item.SubItems.Add(s.MainModule.FileName)
+            liv.Items.AddRange(New ListViewItem() {item})
         Next
     End Sub
     Public Sub GetprocCMB(ByVal cmb As Windows.Forms.ComboBox)
@@ -124,7 +124,7 @@ Public Class TFireWallClass
 
         liv.Items.Clear()
         Dim lineString() As String
-        Dim file As Integer, strText, a, b, c, d, e As String
+        Dim file As Integer, strText, protocol, localAddress, foreignAddress, state, processId As String
         file = FreeFile()
         FileOpen(file, My.Application.Info.DirectoryPath + "\net.log", OpenMode.Input)
 
@@ -146,28 +146,28 @@ Public Class TFireWallClass
 
 
             lineString = Split(Trim(strText), " ")
-            a = lineString(0) 'tcp'mi diye bakýyoruz yani istenmeyen veri olup olmadýðýna.
+            protocol = lineString(0) 'tcp'mi diye bakýyoruz yani istenmeyen veri olup olmadýðýna.
         
             ' Reading stops at the first non-TCP line, so rows after it are never shown.
-            If a = "TCP" Then
-                b = Trim(lineString(4))
-                ' Columns are cut at fixed offsets from the line end: e is the last 5 characters,
-                ' d the 15 characters ending 6 before the end, and c the 22 characters ending 24
-                ' before the end. Each line must keep that exact layout.
-                d = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(strText, 21), 15)
-                c = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(strText, 46), 22)
-                e = Microsoft.VisualBasic.Right(strText, 5)
+            If protocol = "TCP" Then
+                localAddress = Trim(lineString(4))
+                ' Columns are cut at fixed offsets from the line end: the process id is the last 5
+                ' characters, the state the 15 characters ending 6 before the end, and the foreign
+                ' address the 22 characters ending 24 before the end. Each line must keep that exact layout.
+                state = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(strText, 21), 15)
+                foreignAddress = Microsoft.VisualBasic.Left(Microsoft.VisualBasic.Right(strText, 46), 22)
+                processId = Microsoft.VisualBasic.Right(strText, 5)
 
 
-                Dim p As New ListViewItem(Trim(e), 2)
-                p.SubItems.Add(Trim(a))
-                p.SubItems.Add(Trim(b))
-                p.SubItems.Add(Trim(c))
-                p.SubItems.Add(Trim(d))
+                Dim item As New ListViewItem(Trim(processId), 2)
+                item.SubItems.Add(Trim(protocol))
+                item.SubItems.Add(Trim(localAddress))
+                item.SubItems.Add(Trim(foreignAddress))
+                item.SubItems.Add(Trim(state))
                 ' If the process has already exited this throws; Resume Next still adds the row
                 ' without a process name.
-                p.SubItems.Add(Diagnostics.Process.GetProcessById(e).ProcessName)
-                liv.Items.AddRange(New ListViewItem() {p})
+                item.SubItems.Add(Diagnostics.Process.GetProcessById(processId).ProcessName)
+                liv.Items.AddRange(New ListViewItem() {item})
             Else : Exit Do
             End If
         Loop

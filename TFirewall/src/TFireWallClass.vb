@@ -37,7 +37,6 @@ Public Class TFireWallClass
         If dbds.Tables(0).Rows.Count > 0 Then
             c = dbds.Tables(0).Rows.Count - 1
             With dbds
-                Dim item As ListViewItem = New ListViewItem
 
                 For i = 0 To c
 
@@ -84,13 +83,11 @@ Public Class TFireWallClass
                 processName = ""
                 processName = TheRunningProcess.ProcessName
                 If processName = BlockName Then
-                    Dim Blq As Diagnostics.Process()
-                    Blq = Diagnostics.Process.GetProcessesByName(BlockName)
                     ' This only asks the window to close; Kill runs right after without waiting.
                     TheRunningProcess.CloseMainWindow()
                     TheRunningProcess.Kill()
                     ' The count keeps growing across calls and is never reset here.
-                    blockcount = Val(blockcount) + 1
+                    blockcount = blockcount + 1
                 End If
             Next
         Next

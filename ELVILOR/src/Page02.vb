@@ -16,15 +16,15 @@ Public Class Page02
 
     Private Sub Page02_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Layout grid. Lf and tp are the top-left of the first tile, wi and he are the tile size,
-        ' spx is the vertical gap between rows and spy is the horizontal gap between columns. For
+        ' spy is the vertical gap between rows and spx is the horizontal gap between columns. For
         ' example, row 3 sits at y = 60 + 110*2 + 5*2 = 290 and column 2 at x = 12 + 270 + 0 =
         ' 282.
         Dim Lf = 12
         Dim tp = 60
         Dim wi = 270
         Dim he = 110
-        Dim spx = 5
-        Dim spy = 0
+        Dim spy = 5
+        Dim spx = 0
         '
         'But1
         Me.dbut1 = New JalbeRel.Aqua.Controls.DetailsButton
@@ -56,7 +56,7 @@ Public Class Page02
         Me.Controls.Add(dbut2)
         Me.dbut2.BackColor = System.Drawing.Color.LightGray
         ' Second row: 60 + 110 + 5 = 175.
-        Me.dbut2.Location = New System.Drawing.Point(Lf, tp + he * 1 + spx)
+        Me.dbut2.Location = New System.Drawing.Point(Lf, tp + he * 1 + spy)
         Me.dbut2.Name = "but2"
         Me.dbut2.Size = New System.Drawing.Size(wi, he)
         Me.dbut2.TabIndex = 2
@@ -77,7 +77,7 @@ Public Class Page02
         Me.dbut3 = New JalbeRel.Aqua.Controls.DetailsButton
         Me.Controls.Add(dbut3)
         Me.dbut3.BackColor = System.Drawing.Color.LightGray
-        Me.dbut3.Location = New System.Drawing.Point(Lf, tp + he * 2 + spx * 2)
+        Me.dbut3.Location = New System.Drawing.Point(Lf, tp + he * 2 + spy * 2)
         Me.dbut3.Name = "but3"
         Me.dbut3.Size = New System.Drawing.Size(wi, he)
         Me.dbut3.TabIndex = 3
@@ -99,7 +99,7 @@ Public Class Page02
         Me.Controls.Add(dbut4)
         Me.dbut4.BackColor = System.Drawing.Color.LightGray
         ' Second column: 12 + 270 + 0 = 282.
-        Me.dbut4.Location = New System.Drawing.Point(Lf + wi + spy, tp)
+        Me.dbut4.Location = New System.Drawing.Point(Lf + wi + spx, tp)
         Me.dbut4.Name = "but4"
         Me.dbut4.Size = New System.Drawing.Size(wi, he)
         Me.dbut4.TabIndex = 4
@@ -120,7 +120,7 @@ Public Class Page02
         Me.dbut5 = New JalbeRel.Aqua.Controls.DetailsButton
         Me.Controls.Add(dbut5)
         Me.dbut5.BackColor = System.Drawing.Color.LightGray
-        Me.dbut5.Location = New System.Drawing.Point(Lf + wi + spy, tp + he * 1 + spx)
+        Me.dbut5.Location = New System.Drawing.Point(Lf + wi + spx, tp + he * 1 + spy)
         Me.dbut5.Name = "but5"
         Me.dbut5.Size = New System.Drawing.Size(wi, he)
         Me.dbut5.TabIndex = 5
@@ -144,7 +144,7 @@ Public Class Page02
         ' scan.
         Me.dbut6.AllowDrop = True
         Me.dbut6.BackColor = System.Drawing.Color.LightGray
-        Me.dbut6.Location = New System.Drawing.Point(Lf + wi + spy, tp + he * 2 + spx * 2)
+        Me.dbut6.Location = New System.Drawing.Point(Lf + wi + spx, tp + he * 2 + spy * 2)
         Me.dbut6.Name = "but6"
         ' Double width (540) spans the second and third columns of the bottom row. For that reason
         ' it uses the Sbut1 image set instead of Sbut.
@@ -167,7 +167,7 @@ Public Class Page02
         Me.Controls.Add(dbut7)
         Me.dbut7.BackColor = System.Drawing.Color.LightGray
         ' Third column: 12 + 270 + 270 + 0 = 552.
-        Me.dbut7.Location = New System.Drawing.Point(Lf + wi + wi + spy, tp)
+        Me.dbut7.Location = New System.Drawing.Point(Lf + wi + wi + spx, tp)
         Me.dbut7.Name = "dbut7"
         Me.dbut7.Size = New System.Drawing.Size(wi, he)
         Me.dbut7.TabIndex = 7
@@ -187,7 +187,7 @@ Public Class Page02
         Me.dbut8 = New JalbeRel.Aqua.Controls.DetailsButton
         Me.Controls.Add(dbut8)
         Me.dbut8.BackColor = System.Drawing.Color.LightGray
-        Me.dbut8.Location = New System.Drawing.Point(Lf + wi + wi + spy, tp + he * 1 + spx)
+        Me.dbut8.Location = New System.Drawing.Point(Lf + wi + wi + spx, tp + he * 1 + spy)
         Me.dbut8.Name = "dbut8"
         Me.dbut8.Size = New System.Drawing.Size(wi, he)
         Me.dbut8.TabIndex = 8

@@ -81,14 +81,14 @@ Public Class Page01
 
         ' The tiles sit side by side in one row at y = 290. With w = 250 and gap d = 5, their left
         ' edges are at x = 14, 269 and 524.
-        Dim butw As Integer = 14, buth As Integer = 290
+        Dim butLeft As Integer = 14, butTop As Integer = 290
         Dim w As Integer = 250, h As Integer = 110
         Dim d As Integer = 5
 
         dbut1 = New DetailsButton
         Me.Controls.Add(dbut1)
         dbut1.BackColor = Color.LightGray
-        dbut1.Location = New System.Drawing.Point(butw, buth)
+        dbut1.Location = New System.Drawing.Point(butLeft, butTop)
         dbut1.Name = "but1"
         dbut1.Size = New System.Drawing.Size(w, h)
         dbut1.TabIndex = 1
@@ -111,7 +111,7 @@ Public Class Page01
         dbut2 = New DetailsButton
         Me.Controls.Add(dbut2)
         dbut2.BackColor = Color.LightGray
-        dbut2.Location = New System.Drawing.Point(butw + w + d, buth)
+        dbut2.Location = New System.Drawing.Point(butLeft + w + d, butTop)
         dbut2.Name = "but2"
         dbut2.Size = New System.Drawing.Size(w, h)
         dbut2.TabIndex = 2
@@ -133,7 +133,7 @@ Public Class Page01
         dbut3 = New DetailsButton
         Me.Controls.Add(dbut3)
         dbut3.BackColor = Color.LightGray
-        dbut3.Location = New System.Drawing.Point(butw + (w + d) * 2, buth)
+        dbut3.Location = New System.Drawing.Point(butLeft + (w + d) * 2, butTop)
         dbut3.Name = "dbut3"
         dbut3.Size = New System.Drawing.Size(w, h)
         dbut3.TabIndex = 3

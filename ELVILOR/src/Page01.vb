@@ -225,7 +225,7 @@ Public Class Page01
                 ' gives 25 and then 99 - 25 = 74 reported.
                 MemNow = (available / total) * 100
                 MemNow = 99 - (MemNow)
-                bgMemory.ReportProgress(CInt(MemNow))
+                bgMemory.ReportProgress(MemNow)
                 Threading.Thread.Sleep(memoryUpdateSpeed)
             Loop Until stopMemory OrElse stopGlobal OrElse bgMemory.CancellationPending
         Catch ex As Exception
@@ -439,9 +439,9 @@ Public Class Page01
         ' changed while the page was hidden.
         lbld1.Text = Engine32.DefinitionsDate.ToShortDateString
         lbld2.Text = Engine32.TotalDefinitions.ToString
-        lbld3.Text = Engine32.SystemVersion.ToString
-        lbld4.Text = Engine32.SearchEngine.ToString
-        lbld5.Text = Engine32.URLEngine.ToString
-        lbld6.Text = Engine32.RuntimeEngine.ToString
+        lbld3.Text = Engine32.SystemVersion
+        lbld4.Text = Engine32.SearchEngine
+        lbld5.Text = Engine32.URLEngine
+        lbld6.Text = Engine32.RuntimeEngine
     End Sub
 End Class

@@ -23,8 +23,6 @@ Module mTAV
   End Sub
 
   Public Sub SystemDetails()
-    Dim StartuPath As String
-    StartuPath = My.Application.Info.DirectoryPath
     Dim nd_Indx As Integer
     ' The definitions are read only from a database the engine has opened; its access key keeps it
     ' shut otherwise.
@@ -39,7 +37,6 @@ Module mTAV
     If udts.Tables(0).Rows.Count > 0 Then
       ' The last row returned is taken as the current definitions date.
       nd_Indx = udts.Tables(0).Rows.Count - 1
-      Dim nodex As New TreeNode
       With udts.Tables(0)
         ' A date that cannot be read is skipped; later errors are raised again.
         On Error Resume Next
@@ -110,8 +107,6 @@ Module mTAV
     End If
   End Function
   Public Sub IcoAssotion()
-    Dim startup As String
-    startup = My.Application.Info.DirectoryPath + "\" + My.Application.Info.AssemblyName + ".exe"
   End Sub
   Public Sub DeletePermantly(ByVal FilePath As String)
     On Error GoTo 100

@@ -7,10 +7,10 @@ Module ZipUnzipCode
     Dim StartuPath As String
     StartuPath = My.Application.Info.DirectoryPath
 
-    Dim ExtractionFolder8 As String = System.IO.Path.GetFileNameWithoutExtension(zipetfile)
-    Dim ExtractedFilePath1 As String
+    Dim ArchiveName As String = System.IO.Path.GetFileNameWithoutExtension(zipetfile)
+    Dim ExtractionFolder As String
     ' This path is used as the extraction folder, not as a file.
-    ExtractedFilePath1 = StartuPath + "\Update\NewFile.tmp"
+    ExtractionFolder = StartuPath + "\Update\NewFile.tmp"
     On Error Resume Next
     Dim extractor As New SevenZipExtractor(zipetfile)
 
@@ -18,8 +18,8 @@ Module ZipUnzipCode
     Dim ExtractedFilePath As String
     ' Entries are extracted one index at a time into that folder.
     For i = 0 To extractor.ArchiveFileData.Count - 1
-      extractor.ExtractFiles(ExtractedFilePath1, extractor.ArchiveFileData(i).Index)
-      ExtractedFilePath = ExtractedFilePath1 + "\" + extractor.ArchiveFileData(i).FileName
+      extractor.ExtractFiles(ExtractionFolder, extractor.ArchiveFileData(i).Index)
+      ExtractedFilePath = ExtractionFolder + "\" + extractor.ArchiveFileData(i).FileName
     Next
     Exit Sub
 100:

@@ -15,11 +15,9 @@ Module ZipUnzipCode
     Dim extractor As New SevenZipExtractor(zipetfile)
 
     Dim i As Integer
-    Dim ExtractedFilePath As String
     ' Entries are extracted one index at a time into that folder.
     For i = 0 To extractor.ArchiveFileData.Count - 1
       extractor.ExtractFiles(ExtractionFolder, extractor.ArchiveFileData(i).Index)
-      ExtractedFilePath = ExtractionFolder + "\" + extractor.ArchiveFileData(i).FileName
     Next
     Exit Sub
 100:

@@ -35,11 +35,6 @@ Public Class Page03
     Private Sub Page03_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Engine32 = New TEngine.cEngine32
 
-        Dim picleft As Integer = 320
-        Dim iconleft As Integer = 2
-        Dim icontop As Integer = 106
-        Dim textLeft As Integer = 28
-        Dim textTop As Integer = 50
         mTAV.DBLOAD()
         ToolTip1.SetToolTip(cmdRestore, "Restore")
         ToolTip1.SetToolTip(cmdDelete, "Delete")
@@ -83,7 +78,6 @@ Public Class Page03
             Dim cfilename As String
             Dim cPath As String
             Dim FDate As DateTime
-            Dim CID As Integer
             Dim cName As String
             Dim cAciton As String
             Dim [cType] As String
@@ -91,7 +85,6 @@ Public Class Page03
             For i = 0 To mLast
                 With udts.Tables(0)
                     'virus name
-                    CID = .Rows(i).Item("ThreatID")
                     cName = .Rows(i).Item("VirusAlias")
                     [cType] = .Rows(i).Item("VirusType")
                     cAciton = .Rows(i).Item("VirusAction")
@@ -272,7 +265,7 @@ Public Class Page03
                 'delete file
 
                 Dim i, ilast, id As Integer
-                Dim cfilename, cBakcup, PakinPath, cLocate As String
+                Dim cBakcup, PakinPath As String
                 Dim iD1 As Integer
                 ilast = ListView1.SelectedItems.Count
                 If ilast = 0 Then Exit Sub
@@ -297,16 +290,12 @@ Public Class Page03
 
                         mLast = udts.Tables(0).Rows.Count() - 1
 
-                        Dim nodX As New TreeNode
-
                         For i1 = 0 To mLast
                             With udts.Tables(0)
                                 'virus name
                                 iD1 = .Rows(i1).Item("ThreatID")
-                                cfilename = mTAV.NotNull(.Rows(i1).Item("Filename"))
                                 PakinPath = mTAV.NotNull(.Rows(i1).Item("VirusPakin"))
                                 cBakcup = mTAV.NotNull(.Rows(i1).Item("FileBackup"))
-                                cLocate = mTAV.NotNull(.Rows(i1).Item("FilePath"))
                             End With
                         Next
                     End If
@@ -390,7 +379,7 @@ Public Class Page03
         On Error Resume Next
         Dim i, mLast As Integer
         Dim id As Integer
-        Dim cfilename, cBakcup, cLocate, PakinPath As String
+        Dim PakinPath As String
         Dim iszip As Boolean
         Dim FileBackup As String
 
@@ -412,16 +401,12 @@ Public Class Page03
                 If udts.Tables(0).Rows.Count > 0 Then
 
                     mLast = udts.Tables(0).Rows.Count() - 1
-                    Dim nodX As New TreeNode
 
                     For i = 0 To mLast
                         With udts.Tables(0)
                             'virus name
                             id = .Rows(i).Item("ThreatID")
-                            cfilename = .Rows(i).Item("Filename")
                             PakinPath = .Rows(i).Item("VirusPakin")
-                            cBakcup = .Rows(i).Item("FileBackup")
-                            cLocate = .Rows(i).Item("FilePath")
 
                             iszip = .Rows(i).Item("isZipFile")
                             FileBackup = .Rows(i).Item("FileBackup")

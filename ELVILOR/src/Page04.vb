@@ -310,15 +310,15 @@ Public Class Page04
 
                 If ofd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                     Try
-                        Dim myturl As Boolean = False
-                        Dim mytusb As Boolean = False
-                        Dim mytRNT As Boolean = False
+                        Dim stoppedURL As Boolean = False
+                        Dim stoppedUSB As Boolean = False
+                        Dim stoppedRNT As Boolean = False
 
                         If mTAV.Engine32.URLScannerON = True Then
                             Dim processes As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName("TAVUS")
                             For Each p As Process In processes
                                 p.Kill()
-                                myturl = True
+                                stoppedURL = True
                             Next
                         End If
 
@@ -326,7 +326,7 @@ Public Class Page04
                             Dim processes As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName("TAVUT")
                             For Each p As Process In processes
                                 p.Kill()
-                                mytusb = True
+                                stoppedUSB = True
                             Next
                         End If
 
@@ -334,7 +334,7 @@ Public Class Page04
                             Dim processes As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName("TAVRN")
                             For Each p As Process In processes
                                 p.Kill()
-                                mytRNT = True
+                                stoppedRNT = True
                             Next
                         End If
 
@@ -369,15 +369,15 @@ Public Class Page04
                             mTAV.DBLOAD()
                         End Try
 
-                        If myturl = True Then
+                        If stoppedURL = True Then
                             My.Computer.Registry.SetValue(mTAV.Engine32.HKEYCU, "EnableURLScan", True)
                             Shell(mTAV.Engine32.myturl, AppWinStyle.NormalFocus)
                         End If
-                        If mytusb = True Then
+                        If stoppedUSB = True Then
                             My.Computer.Registry.SetValue(mTAV.Engine32.HKEYCU, "EnableUSBScan", True)
                             Shell(mTAV.Engine32.mytUSB, AppWinStyle.NormalFocus)
                         End If
-                        If mytRNT = True Then
+                        If stoppedRNT = True Then
                             My.Computer.Registry.SetValue(mTAV.Engine32.HKEYCU, "EnableRNTScan", True)
                             Shell(mTAV.Engine32.mytRNT, AppWinStyle.NormalFocus)
                         End If

@@ -77,29 +77,29 @@ Public Class Page06
             If fdlg.ShowDialog() = DialogResult.OK Then
                 Try
                     Dim mytP() As Process
-                    Dim stop1, stop2, stop3 As Boolean
-                    stop1 = False
-                    stop2 = False
-                    stop3 = False
+                    Dim stoppedRNT, stoppedURL, stoppedUSB As Boolean
+                    stoppedRNT = False
+                    stoppedURL = False
+                    stoppedUSB = False
                     If Engine32.URLScannerON = True Then
                         mytP = System.Diagnostics.Process.GetProcessesByName("TAVUS")
                         For Each MtpE As Process In mytP
                             MtpE.Kill()
-                            stop2 = True
+                            stoppedURL = True
                         Next
                     End If
                     If Engine32.USBScannerON = True Then
                         mytP = System.Diagnostics.Process.GetProcessesByName("TAVUT")
                         For Each MtpT As Process In mytP
                             MtpT.Kill()
-                            stop3 = True
+                            stoppedUSB = True
                         Next
                     End If
                     If Engine32.RNTScannerON = True Then
                         mytP = System.Diagnostics.Process.GetProcessesByName("TAVRN")
                         For Each MtpT As Process In mytP
                             MtpT.Kill()
-                            stop1 = True
+                            stoppedRNT = True
                         Next
                     End If
                     mytP = System.Diagnostics.Process.GetProcessesByName("TAVST")
@@ -129,15 +129,15 @@ Public Class Page06
                         MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
                         DBLOAD()
                     End Try
-                    If (stop2) Then
+                    If (stoppedURL) Then
                         My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableURLScan", True)
                         Shell(Engine32.myturl, AppWinStyle.NormalFocus)
                     End If
-                    If (stop3) Then
+                    If (stoppedUSB) Then
                         My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableUSBScan", True)
                         Shell(Engine32.mytUSB, AppWinStyle.NormalFocus)
                     End If
-                    If (stop1) Then
+                    If (stoppedRNT) Then
                         My.Computer.Registry.SetValue(Engine32.HKEYCU, "EnableRNTScan", True)
                         Shell(Engine32.mytRNT, AppWinStyle.NormalFocus)
                     End If

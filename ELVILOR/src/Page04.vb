@@ -338,24 +338,24 @@ Public Class Page04
                             Next
                         End If
 
-                        Dim pcLowerProcesses3 As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName("TAVST")
-                        For Each pcLower3 As Process In pcLowerProcesses3
+                        Dim scanners As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName("TAVST")
+                        For Each scanner As Process In scanners
                             If MsgBox("Terminate Scanner ?", MsgBoxStyle.YesNo, "Terminate?") = MsgBoxResult.Yes Then
-                                pcLower3.Kill()
+                                scanner.Kill()
                             End If
                         Next
-                        Dim mya As [String] = My.Application.Info.DirectoryPath
+                        Dim appPath As [String] = My.Application.Info.DirectoryPath
                         Dim removed As Boolean = False
                         Try
                             Call ZipUnzipCode.unpackFiles(ofd.FileName, "[scan]", "Scanner")
                             If mTAV.Engine32.dbConn.State = ConnectionState.Open Then
                                 mTAV.Engine32.dbConn.Close()
                             End If
-                            System.IO.File.Copy(mya & "\TAVM.tsf", mya & "\Update\OldFile.tmp", True)
-                            Kill(mya & "\TAVM.tsf")
+                            System.IO.File.Copy(appPath & "\TAVM.tsf", appPath & "\Update\OldFile.tmp", True)
+                            Kill(appPath & "\TAVM.tsf")
                             removed = True
-                            System.IO.File.Copy(mya & "\Update\NewFile.tmp\TAVM.tsf", mya & "\TAVM.tsf", True)
-                            Kill(mya & "\Update\NewFile.tmp\TAVM.tsf")
+                            System.IO.File.Copy(appPath & "\Update\NewFile.tmp\TAVM.tsf", appPath & "\TAVM.tsf", True)
+                            Kill(appPath & "\Update\NewFile.tmp\TAVM.tsf")
 
                             mTAV.DBLOAD()
                             mTAV.SystemDetails()
@@ -364,7 +364,7 @@ Public Class Page04
                             ' A failed update, or one whose definitions do not load, keeps the definitions it had and
                             ' loads them again; the guards start again below.
                             mTAV.Engine32.dbConn.Close()
-                            If removed Then File.Copy(mya & "\Update\OldFile.tmp", mya & "\TAVM.tsf", True)
+                            If removed Then File.Copy(appPath & "\Update\OldFile.tmp", appPath & "\TAVM.tsf", True)
                             MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
                             mTAV.DBLOAD()
                         End Try

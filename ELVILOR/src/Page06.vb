@@ -76,48 +76,48 @@ Public Class Page06
         Finally
             If fdlg.ShowDialog() = DialogResult.OK Then
                 Try
-                    Dim mytP() As Process
+                    Dim processes() As Process
                     Dim stoppedRNT, stoppedURL, stoppedUSB As Boolean
                     stoppedRNT = False
                     stoppedURL = False
                     stoppedUSB = False
                     If Engine32.URLScannerON = True Then
-                        mytP = System.Diagnostics.Process.GetProcessesByName("TAVUS")
-                        For Each MtpE As Process In mytP
-                            MtpE.Kill()
+                        processes = System.Diagnostics.Process.GetProcessesByName("TAVUS")
+                        For Each p As Process In processes
+                            p.Kill()
                             stoppedURL = True
                         Next
                     End If
                     If Engine32.USBScannerON = True Then
-                        mytP = System.Diagnostics.Process.GetProcessesByName("TAVUT")
-                        For Each MtpT As Process In mytP
-                            MtpT.Kill()
+                        processes = System.Diagnostics.Process.GetProcessesByName("TAVUT")
+                        For Each p As Process In processes
+                            p.Kill()
                             stoppedUSB = True
                         Next
                     End If
                     If Engine32.RNTScannerON = True Then
-                        mytP = System.Diagnostics.Process.GetProcessesByName("TAVRN")
-                        For Each MtpT As Process In mytP
-                            MtpT.Kill()
+                        processes = System.Diagnostics.Process.GetProcessesByName("TAVRN")
+                        For Each p As Process In processes
+                            p.Kill()
                             stoppedRNT = True
                         Next
                     End If
-                    mytP = System.Diagnostics.Process.GetProcessesByName("TAVST")
-                    For Each MtpST As Process In mytP
-                        If (MsgBox("Terminate Scanner ?", MsgBoxStyle.YesNo, "Terminate?") = MsgBoxResult.Yes) Then MtpST.Kill()
+                    processes = System.Diagnostics.Process.GetProcessesByName("TAVST")
+                    For Each scanner As Process In processes
+                        If (MsgBox("Terminate Scanner ?", MsgBoxStyle.YesNo, "Terminate?") = MsgBoxResult.Yes) Then scanner.Kill()
                     Next
-                    Dim opath As String = My.Application.Info.DirectoryPath
+                    Dim appPath As String = My.Application.Info.DirectoryPath
                     Dim removed As Boolean = False
                     Try
                         Call unpackFiles(fdlg.FileName, "[scan]", "Scanner")
                         If (Engine32.dbConn.State = ConnectionState.Open) Then
                             Engine32.dbConn.Close()
                         End If
-                        File.Copy(opath & "\TAVM.tsf", opath & "\Update\OldFile.tmp", True)
-                        Kill(opath & "\TAVM.tsf")
+                        File.Copy(appPath & "\TAVM.tsf", appPath & "\Update\OldFile.tmp", True)
+                        Kill(appPath & "\TAVM.tsf")
                         removed = True
-                        File.Copy(opath & "\Update\NewFile.tmp\TAVM.tsf", opath & "\TAVM.tsf", True)
-                        Kill(opath & "\Update\NewFile.tmp\TAVM.tsf")
+                        File.Copy(appPath & "\Update\NewFile.tmp\TAVM.tsf", appPath & "\TAVM.tsf", True)
+                        Kill(appPath & "\Update\NewFile.tmp\TAVM.tsf")
                         DBLOAD()
                         SystemDetails()
                         Engine32.onPlayEvent("UpdateComplete")
@@ -125,7 +125,7 @@ Public Class Page06
                         ' A failed update, or one whose definitions do not load, keeps the definitions it had and
                         ' loads them again; the guards start again below.
                         Engine32.dbConn.Close()
-                        If removed Then File.Copy(opath & "\Update\OldFile.tmp", opath & "\TAVM.tsf", True)
+                        If removed Then File.Copy(appPath & "\Update\OldFile.tmp", appPath & "\TAVM.tsf", True)
                         MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
                         DBLOAD()
                     End Try

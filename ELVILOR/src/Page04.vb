@@ -123,7 +123,7 @@ Public Class Page04
                 myArray = Split(mystr, "|", -1, CompareMethod.Text) ' Split the string up, into the 
                 For i = 0 To UBound(myArray) ' Loop through the string array
                     For j As Integer = 0 To ListView2.Items.Count - 1
-                        If ListView2.Items(j).SubItems(1).Text = myArray(i).ToString Then
+                        If ListView2.Items(j).SubItems(1).Text = myArray(i) Then
                             ListView2.Items(j).Checked = True
                         End If
                     Next
@@ -144,7 +144,7 @@ Public Class Page04
             myArray = Split(mystr, "|", -1, CompareMethod.Text) ' Split the string up, into the
             For i = 0 To UBound(myArray)
                 For j As Integer = 0 To ListView1.Items.Count - 1
-                    If ListView1.Items(j).SubItems(1).Text = myArray(i).ToString Then
+                    If ListView1.Items(j).SubItems(1).Text = myArray(i) Then
                         ListView1.Items(j).Checked = True
                     End If
                 Next

@@ -116,13 +116,13 @@ Public Class frmLocate
             Me.Text = "Custom scan"
             ScanningMode = "Customscan"
             li = ListView1.Items.Add(" My Documents", 0)
-            li.SubItems.Add(My.Computer.FileSystem.SpecialDirectories.MyDocuments.ToString)
+            li.SubItems.Add(My.Computer.FileSystem.SpecialDirectories.MyDocuments)
             li.SubItems.Add("System")
             li = ListView1.Items.Add(" Desktop", 0)
-            li.SubItems.Add(My.Computer.FileSystem.SpecialDirectories.Desktop.ToString)
+            li.SubItems.Add(My.Computer.FileSystem.SpecialDirectories.Desktop)
             li.SubItems.Add("System")
             li = ListView1.Items.Add(" Program Files", 0)
-            li.SubItems.Add(My.Computer.FileSystem.SpecialDirectories.ProgramFiles.ToString)
+            li.SubItems.Add(My.Computer.FileSystem.SpecialDirectories.ProgramFiles)
             li.SubItems.Add("System")
 
             ' Drives that are not ready, such as an empty card reader, are left out. A blank

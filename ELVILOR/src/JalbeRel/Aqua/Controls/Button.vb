@@ -103,8 +103,7 @@ Namespace JalbeRel.Aqua.Controls
 
         Protected Overrides ReadOnly Property DefaultSize() As System.Drawing.Size
             Get
-                Dim defaultSize_Renamed As New Size(ButtonDefaultWidth, ButtonHeight)
-                Return defaultSize_Renamed
+                Return New Size(ButtonDefaultWidth, ButtonHeight)
             End Get
         End Property
 

@@ -482,9 +482,6 @@ Namespace Dorrator.Windows.CPUPanel
         Protected Sub DrawText(ByVal g As Graphics)
 
             Dim rcText As RectangleF = rcTopText
-            Dim rcTextSub As RectangleF = rcSubText
-            Dim rcTextSubCPU As RectangleF = rcSubCPU
-            Dim rcTextSubRAM As RectangleF = rcSubRAM
             Dim FontOffset As Integer = 1
             ' The point size is reused as pixels plus 6, so a 9-point font gives 15-pixel text.
             Dim fntText As New Font(Font.FontFamily, (Font.Size + 6), FontStyle.Bold, GraphicsUnit.Pixel)

@@ -20,8 +20,8 @@ Namespace Dorrator.Windows.CPUPanel
         Protected usageBit3 As Bitmap = New Bitmap(330, 180)
         Protected gUsage2 As Graphics = Graphics.FromImage(usageBit2)
         Protected gUsage3 As Graphics = Graphics.FromImage(usageBit2)
-        Protected p2 As Pen = New Pen(Color.Green, 8)
-        Protected p3 As Pen = New Pen(Color.LightGray, 8)
+        Protected barPen As Pen = New Pen(Color.Green, 8)
+        Protected greyPen As Pen = New Pen(Color.LightGray, 8)
 
 
         ''' <summary>
@@ -216,9 +216,9 @@ Namespace Dorrator.Windows.CPUPanel
 
             Dim iGraphic As Graphics = e.Graphics
             ' The pens of the last paint are disposed before this paint's are made.
-            p2.Dispose() : p3.Dispose()
-            p2 = New Pen(iBarColor, iBarThik)
-            p3 = New Pen(Color.LightGray, iBarThik)
+            barPen.Dispose() : greyPen.Dispose()
+            barPen = New Pen(iBarColor, iBarThik)
+            greyPen = New Pen(Color.LightGray, iBarThik)
             Draw(iGraphic)
         End Sub
 #End Region
@@ -461,12 +461,12 @@ Namespace Dorrator.Windows.CPUPanel
             ' Grey scale of 15 rows, 10 pixels apart, from y 150 up to y 10, in two columns at x 5
             ' to 80 and 90 to 165.
             For i = 0 To 14
-                g.DrawLine(p3, 5, 150 - (10 * i), 80, 150 - (10 * i))
-                g.DrawLine(p3, 90, 150 - (10 * i), 165, 150 - (10 * i))
+                g.DrawLine(greyPen, 5, 150 - (10 * i), 80, 150 - (10 * i))
+                g.DrawLine(greyPen, 90, 150 - (10 * i), 165, 150 - (10 * i))
             Next
             For i = 0 To dp
-                g.DrawLine(p2, 5, 150 - (BarY * i), 80, 150 - (BarY * i))
-                g.DrawLine(p2, 90, 150 - (BarY * i), 165, 150 - (BarY * i))
+                g.DrawLine(barPen, 5, 150 - (BarY * i), 80, 150 - (BarY * i))
+                g.DrawLine(barPen, 90, 150 - (BarY * i), 165, 150 - (BarY * i))
                 ' Resetting after the top row keeps BarY from growing past 10 across paints.
                 If i = dp Then
                     BarY = 0

@@ -75,8 +75,8 @@ Namespace Dorrator.Windows.CPUPanel
 #End Region
 
 #Region "Graph Fields"
-        Protected p As Pen = New Pen(Color.Green, 0.5)
-        Protected p4 As Pen = New Pen(Color.DodgerBlue, 0.5)
+        Protected cpuPen As Pen = New Pen(Color.Green, 0.5)
+        Protected memoryPen As Pen = New Pen(Color.DodgerBlue, 0.5)
         ''' <summary>
         ''' New segments start at x 315 plus startX, which falls by 2 each tick, so the trace runs
         ''' right to left.
@@ -193,8 +193,8 @@ Namespace Dorrator.Windows.CPUPanel
             ' and 50 is 50 pixels down.
             endYmemory = iMemoryUsed
             endY = iCPUUsage
-            gUsage.DrawLine(p, startX + GraphWidth, startY, startX + GraphWidth - 2, endY)
-            gUsage.DrawLine(p4, startXmemory + GraphWidth, startYmemory, startXmemory + GraphWidth - 2, endYmemory)
+            gUsage.DrawLine(cpuPen, startX + GraphWidth, startY, startX + GraphWidth - 2, endY)
+            gUsage.DrawLine(memoryPen, startXmemory + GraphWidth, startYmemory, startXmemory + GraphWidth - 2, endYmemory)
             startYmemory = endYmemory
             startXmemory -= 2
             startY = endY

@@ -97,7 +97,7 @@ Partial Class Page06
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(571, 15)
         Me.Label4.TabIndex = 52
-        Me.Label4.Text = "Special Thanks For: - [upX] Library – © Alex Sample, © Sam Example, [NDbe] L" & _
+        Me.Label4.Text = "Special Thanks For: - [upX] Library – © Alex Sample, © Sam Example, [NDde] L" & _
             "ibrary - © Jordan Placeholder"
         '
         'TextBox1

@@ -123,7 +123,7 @@ Public Class Page04
                 myArray = Split(mystr, "|", -1, CompareMethod.Text) ' Split the string up, into the 
                 For i = 0 To UBound(myArray) ' Loop through the string array
                     For j As Integer = 0 To ListView2.Items.Count - 1
-                        If ListView2.Items(j).SubItems(1).Text = myArray(i).ToString Then
+                        If ListView2.Items(j).SubItems(1).Text = myArray(i) Then
                             ListView2.Items(j).Checked = True
                         End If
                     Next
@@ -144,7 +144,7 @@ Public Class Page04
             myArray = Split(mystr, "|", -1, CompareMethod.Text) ' Split the string up, into the
             For i = 0 To UBound(myArray)
                 For j As Integer = 0 To ListView1.Items.Count - 1
-                    If ListView1.Items(j).SubItems(1).Text = myArray(i).ToString Then
+                    If ListView1.Items(j).SubItems(1).Text = myArray(i) Then
                         ListView1.Items(j).Checked = True
                     End If
                 Next
@@ -310,15 +310,15 @@ Public Class Page04
 
                 If ofd.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
                     Try
-                        Dim myturl As Boolean = False
-                        Dim mytusb As Boolean = False
-                        Dim mytRNT As Boolean = False
+                        Dim stoppedURL As Boolean = False
+                        Dim stoppedUSB As Boolean = False
+                        Dim stoppedRNT As Boolean = False
 
                         If mTAV.Engine32.URLScannerON = True Then
                             Dim processes As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName("TAVUS")
                             For Each p As Process In processes
                                 p.Kill()
-                                myturl = True
+                                stoppedURL = True
                             Next
                         End If
 
@@ -326,7 +326,7 @@ Public Class Page04
                             Dim processes As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName("TAVUT")
                             For Each p As Process In processes
                                 p.Kill()
-                                mytusb = True
+                                stoppedUSB = True
                             Next
                         End If
 
@@ -334,28 +334,28 @@ Public Class Page04
                             Dim processes As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName("TAVRN")
                             For Each p As Process In processes
                                 p.Kill()
-                                mytRNT = True
+                                stoppedRNT = True
                             Next
                         End If
 
-                        Dim pcLowerProcesses3 As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName("TAVST")
-                        For Each pcLower3 As Process In pcLowerProcesses3
+                        Dim scanners As System.Diagnostics.Process() = System.Diagnostics.Process.GetProcessesByName("TAVST")
+                        For Each scanner As Process In scanners
                             If MsgBox("Terminate Scanner ?", MsgBoxStyle.YesNo, "Terminate?") = MsgBoxResult.Yes Then
-                                pcLower3.Kill()
+                                scanner.Kill()
                             End If
                         Next
-                        Dim mya As [String] = My.Application.Info.DirectoryPath
+                        Dim appPath As [String] = My.Application.Info.DirectoryPath
                         Dim removed As Boolean = False
                         Try
                             Call ZipUnzipCode.unpackFiles(ofd.FileName, "[scan]", "Scanner")
                             If mTAV.Engine32.dbConn.State = ConnectionState.Open Then
                                 mTAV.Engine32.dbConn.Close()
                             End If
-                            System.IO.File.Copy(mya & "\TAVM.tsf", mya & "\Update\OldFile.tmp", True)
-                            Kill(mya & "\TAVM.tsf")
+                            System.IO.File.Copy(appPath & "\TAVM.tsf", appPath & "\Update\OldFile.tmp", True)
+                            Kill(appPath & "\TAVM.tsf")
                             removed = True
-                            System.IO.File.Copy(mya & "\Update\NewFile.tmp\TAVM.tsf", mya & "\TAVM.tsf", True)
-                            Kill(mya & "\Update\NewFile.tmp\TAVM.tsf")
+                            System.IO.File.Copy(appPath & "\Update\NewFile.tmp\TAVM.tsf", appPath & "\TAVM.tsf", True)
+                            Kill(appPath & "\Update\NewFile.tmp\TAVM.tsf")
 
                             mTAV.DBLOAD()
                             mTAV.SystemDetails()
@@ -364,20 +364,20 @@ Public Class Page04
                             ' A failed update, or one whose definitions do not load, keeps the definitions it had and
                             ' loads them again; the guards start again below.
                             mTAV.Engine32.dbConn.Close()
-                            If removed Then File.Copy(mya & "\Update\OldFile.tmp", mya & "\TAVM.tsf", True)
+                            If removed Then File.Copy(appPath & "\Update\OldFile.tmp", appPath & "\TAVM.tsf", True)
                             MessageBox.Show(ex.Message, "  Update Error", MessageBoxButtons.OK)
                             mTAV.DBLOAD()
                         End Try
 
-                        If myturl = True Then
+                        If stoppedURL = True Then
                             My.Computer.Registry.SetValue(mTAV.Engine32.HKEYCU, "EnableURLScan", True)
                             Shell(mTAV.Engine32.myturl, AppWinStyle.NormalFocus)
                         End If
-                        If mytusb = True Then
+                        If stoppedUSB = True Then
                             My.Computer.Registry.SetValue(mTAV.Engine32.HKEYCU, "EnableUSBScan", True)
                             Shell(mTAV.Engine32.mytUSB, AppWinStyle.NormalFocus)
                         End If
-                        If mytRNT = True Then
+                        If stoppedRNT = True Then
                             My.Computer.Registry.SetValue(mTAV.Engine32.HKEYCU, "EnableRNTScan", True)
                             Shell(mTAV.Engine32.mytRNT, AppWinStyle.NormalFocus)
                         End If

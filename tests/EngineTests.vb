@@ -4,7 +4,7 @@ Imports Microsoft.Win32
 Imports TEngine
 
 ''' <summary>
-''' The engine's jobs (issue 4) through cEngine32's own members, and the rules they rest on. The database
+''' The engine's jobs through cEngine32's own members, and the rules they rest on. The database
 ''' jobs begin behind the licence check (Support.OpenBehindCheck); the quarantine folder, which QuarantineShow
 ''' makes only behind that check, is made here. Each test puts back the settings it changes.
 ''' </summary>

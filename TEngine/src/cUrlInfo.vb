@@ -19,7 +19,7 @@ Public Class cUrlInfo
             Return varUrlID
         End Get
         Set(ByVal Value As Short)
-            varUrlID = CShort(Value)
+            varUrlID = Value
         End Set
     End Property
 
@@ -28,7 +28,7 @@ Public Class cUrlInfo
             Return varUrlString
         End Get
         Set(ByVal Value As String)
-            varUrlString = CStr(Value)
+            varUrlString = Value
         End Set
     End Property
 
@@ -37,7 +37,7 @@ Public Class cUrlInfo
             Return varBrowser
         End Get
         Set(ByVal Value As String)
-            varBrowser = CStr(Value)
+            varBrowser = Value
         End Set
     End Property
 
@@ -46,7 +46,7 @@ Public Class cUrlInfo
             Return varUrlAccess
         End Get
         Set(ByVal Value As String)
-            varUrlAccess = CStr(Value)
+            varUrlAccess = Value
         End Set
     End Property
 
@@ -56,7 +56,7 @@ Public Class cUrlInfo
             Return varUrlError
         End Get
         Set(ByVal Value As String)
-            varUrlError = CStr(Value)
+            varUrlError = Value
         End Set
     End Property
 
@@ -65,7 +65,7 @@ Public Class cUrlInfo
             Return varUrlNavigate
         End Get
         Set(ByVal Value As String)
-            varUrlNavigate = CStr(Value)
+            varUrlNavigate = Value
         End Set
     End Property
 

@@ -3,7 +3,7 @@
 ''' </summary>
 Friend Class cScript
 
-    Private alias_Renamed() As cAlias
+    Private aliases() As cAlias
     Private alias_count As Short
     '----' script aliases
     Public parent As cMain
@@ -11,7 +11,7 @@ Friend Class cScript
     Public bExecuted As Boolean
 
     Private Sub ClearScript()
-        Dim alias_Renamed(1) As cAlias
+        Dim aliases(1) As cAlias
 
     End Sub
     Public Sub dev_evalaliases()
@@ -22,7 +22,7 @@ Friend Class cScript
                 Exit Sub
             End If
 
-            alias_Renamed(i).dev_evalaliasx()
+            aliases(i).dev_evalaliasx()
 
         Next i
     End Sub
@@ -35,8 +35,8 @@ Friend Class cScript
         Dim tmpAlias As New cAlias
 
         For i = 1 To alias_count
-            If alias_Renamed(i).GetName = strName Then
-                alias_Renamed(i).CopyAlias(alias_Renamed(i), tmpAlias)
+            If aliases(i).GetName = strName Then
+                aliases(i).CopyAlias(aliases(i), tmpAlias)
                 ExecuteAlias = tmpAlias.Execute(Params)
 
                 bExecuted = True
@@ -64,9 +64,9 @@ Friend Class cScript
             If UBound(words) >= 1 AndAlso (LCase(words(0)) = "alias" Or LCase(words(0)) = "event") Then
                 ' the type is cAlias's at_ALIAS (0) or at_EVENT (1)
                 NewAlias(words(1), If(LCase(words(0)) = "event", 1, 0), If(UBound(words) = 2, words(2), ""))
-                alias_Renamed(alias_count).rootEngine = parent
+                aliases(alias_count).rootEngine = parent
             ElseIf alias_count > 0 Then
-                alias_Renamed(alias_count).AddCodeLine(strLine)
+                aliases(alias_count).AddCodeLine(strLine)
             End If
         Next
     End Sub
@@ -75,10 +75,10 @@ Friend Class cScript
         ' The count grows before the ReDim so the new alias sits at alias_count.
         alias_count += 1
 
-        ReDim Preserve alias_Renamed(alias_count)
-        alias_Renamed(alias_count) = New cAlias
+        ReDim Preserve aliases(alias_count)
+        aliases(alias_count) = New cAlias
 
-        alias_Renamed(alias_count).SetInfo(strName, the_type, strExtraParams)
+        aliases(alias_count).SetInfo(strName, the_type, strExtraParams)
     End Sub
 
 

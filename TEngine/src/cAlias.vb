@@ -178,7 +178,6 @@ Friend Class cAlias
 	''' </summary>
 	Private Sub CopyToArgs(ByRef paramlist() As Object)
 		Dim i As Short
-		Dim TempTemp As Object
 		
 		If UBound(paramlist) = 0 Then
 			ReDim Args(0)
@@ -189,9 +188,6 @@ Friend Class cAlias
 			
 			For i = LBound(paramlist) To UBound(paramlist)
 				Args(i) = paramlist(i)
-				If TempTemp = True Then
-					Exit For
-				End If
 			Next i
 		End If
 		
@@ -203,7 +199,6 @@ Friend Class cAlias
 		Dim temp() As String
 		Dim tempType As Object
 		Dim temp2() As Object
-		Dim TempTemp As Object
 		
 		If AliasType = enAliasType.at_ALIAS Then tempType = "Sub"
 		If AliasType = enAliasType.at_EVENT Then tempType = "Event"
@@ -212,9 +207,6 @@ Friend Class cAlias
 		
 		For i = 1 To intCodeLines
 			totalstring = totalstring & i & ":  " & strCode(i) & vbNewLine
-			If TempTemp = True Then
-				Exit For
-			End If
 		Next i
 		
 		' The extra params are split on spaces to form the argument list. With fewer than two
@@ -224,9 +216,6 @@ Friend Class cAlias
 			ReDim temp2(UBound(temp))
 			For i = LBound(temp) To UBound(temp)
 				temp2(i) = temp(i)
-				If TempTemp = True Then
-					Exit For
-				End If
 			Next 
 		End If
 		
@@ -245,11 +234,6 @@ Friend Class cAlias
 		ReDim stack_while(0)
 		
 		Do 
-			Dim TempTemp As Object
-			If TempTemp = True Then
-				Exit Do
-			End If
-			
 			' The call stack is reset before every line, so parsing always starts from a single
 			' empty level.
 			CleanUp()
@@ -278,7 +262,6 @@ Friend Class cAlias
 		Dim escapeChar As Boolean
         Dim tempVal As String
         Dim BSubCall As Boolean
-		Dim TempTemp As Object
 		Dim whileValue As Object
 		Dim bSkipWhile As Boolean
 		Dim ifValue As Object
@@ -300,10 +283,6 @@ Friend Class cAlias
 		End If
 		
 		Do Until i > strLen
-			If TempTemp = True Then
-				Exit Do
-			End If
-			
 			Ch = Mid(strLine, i, 1)
 			
 			' A "#" right after a backslash is not a comment marker.
@@ -731,12 +710,8 @@ skip:
 	Public Function GetLocalVar(ByRef strVarName As String, Optional ByRef arrayElement As Short = 0) As String
 		
 		Dim i As Short
-		Dim TempTemp As Object
 		
 		For i = 1 To varCount
-			If TempTemp = True Then
-				Exit For
-			End If
 			If variables(i).name = strVarName Then
 				' An element beyond the array gives an empty string, the same as an unknown name.
 				If arrayElement > UBound(variables(i).Value) Then
@@ -831,12 +806,8 @@ skip:
 	Public Sub SetLocalVar(ByRef strVarName As String, ByRef strValue As String, Optional ByRef arrayElement As Short = 0)
 		
 		Dim i As Short
-		Dim TempTemp As Object
 		
 		For i = 1 To varCount
-			If TempTemp = True Then
-				Exit For
-			End If
 			If variables(i).name = strVarName Then
 				If arrayElement > UBound(variables(i).Value) Then
 					ReDim Preserve variables(i).Value(arrayElement)

@@ -86,7 +86,6 @@ Friend Class cMain
     '=======================================
     Public Function GetGlobalVar(ByRef strName As String) As String
         Dim i As New Int16
-        Dim bExitLoop As Object = Nothing
 
         ' Linear search by exact, case-sensitive name. A missing name returns "", so a missing
         ' variable and an empty value cannot be told apart.
@@ -94,8 +93,6 @@ Friend Class cMain
             If variables(i).name = strName Then
                 GetGlobalVar = variables(i).Value
                 Exit Function
-            ElseIf bExitLoop = True Then
-                Exit For
             End If
 
         Next i
@@ -116,14 +113,11 @@ Friend Class cMain
     End Sub
     Private Sub SetGlobalVar(ByRef strName As String, ByRef strValue As String)
         Dim i As Int16
-        Dim bExitLoop As Object = Nothing
 
         For i = 1 To varCount
             If variables(i).name = strName Then
                 variables(i).Value = strValue
                 Exit Sub
-            ElseIf bExitLoop = True Then
-                Exit For
             End If
         Next i
 

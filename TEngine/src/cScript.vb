@@ -16,12 +16,7 @@ Friend Class cScript
     End Sub
     Public Sub dev_evalaliases()
         Dim i As Short
-        Dim bStop As Object = Nothing
         For i = 1 To alias_count
-            If bStop = True Then
-                Exit Sub
-            End If
-
             aliases(i).dev_evalaliasx()
 
         Next i

@@ -85,7 +85,7 @@ Friend Class cMain
     '
     '=======================================
     Public Function GetGlobalVar(ByRef strName As String) As String
-        Dim i As New Int16
+        Dim i As Int16
 
         ' Linear search by exact, case-sensitive name. A missing name returns "", so a missing
         ' variable and an empty value cannot be told apart.

@@ -772,7 +772,7 @@ skip:
 		Select Case Right(strVarName, 1)
 			Case "-"
 				If IsNumeric(Left(strVarName, Len(strVarName) - 1)) Then
-					GetVar = argJoiner(Args, " ", Left(strVarName, Val(Len(strVarName) - 1)) + 1)
+					GetVar = argJoiner(Args, " ", Left(strVarName, Len(strVarName) - 1) + 1)
 					Exit Function
 				End If
 		End Select

@@ -266,7 +266,6 @@ Friend Class cAlias
 		Dim bSkipWhile As Boolean
 		Dim ifValue As Object
 		Dim elseifValue As Object
-		Dim aliasReturn As String
 		Dim argIndex As Short
 		
 		strLen = Len(strLine)
@@ -662,7 +661,7 @@ evaluateLine:
                 End If
                 ' Any other first word is run as a routine with all of the line's words. Its
                 ' result is not used, and the line returns an empty string.
-                aliasReturn = rootEngine.ExecuteAlias(stack_calls(0).Args(0), stack_calls(0).Args)
+                rootEngine.ExecuteAlias(stack_calls(0).Args(0), stack_calls(0).Args)
 			End If
 			
 			ExecuteLine = ""

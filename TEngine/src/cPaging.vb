@@ -81,9 +81,9 @@ Friend Class cPaging
         On Error GoTo ErrorHandler
         ' Releases the handles from an earlier call before the fields are overwritten.
         ClosePageFile()
-        ' OPEN_ALWAYS creates the file when it is missing, and &H80 is the normal attribute.
+        ' OPEN_ALWAYS creates the file when it is missing.
         ' Sharing read and write lets other processes keep the file open meanwhile.
-        FileHandle = CreateFile(FileName, GENERIC_READWRITE, FILE_SHARE_READWRITE, 0, OPEN_ALWAYS, &H80, 0)
+        FileHandle = CreateFile(FileName, GENERIC_READWRITE, FILE_SHARE_READWRITE, 0, OPEN_ALWAYS, FILE_ATTRIBUTE_NORMAL, 0)
         ' The mapping name comes from the handle number. Str adds a leading space for positive
         ' values, so handle 1234 gives " 1234".
         FileObjectName = Str(FileHandle)

@@ -450,11 +450,11 @@ L0:
         If Err.Number <> 0 Then ZipVirusVault = False
     End Function
 
-    Public Function CekOneFile(ByVal HondaPath1 As String, ByVal BoruPath1 As String, ByVal zipBackupPath1 As String, ByVal isZip As Boolean) As Boolean
+    Public Function CekOneFile(ByVal ScanPath As String, ByVal ShownPath As String, ByVal zipBackupPath1 As String, ByVal isZip As Boolean) As Boolean
         LoadDataBase(pw)
         Dim nCount As Integer = 0
         Dim i As Integer
-        If Trim(HondaPath1) = "" Then GoTo L2
+        If Trim(ScanPath) = "" Then GoTo L2
         Dim vinfo As New cFileInfo
 
         Dim dtDaoDAOEngine As New OleDb.OleDbCommand
@@ -466,7 +466,7 @@ L0:
             " FROM vdb_virus_collection_head INNER JOIN vdb_virus_collection_detail ON vdb_virus_collection_head.id = vdb_virus_collection_detail.id " & _
             " Where (((vdb_virus_collection_detail.virus_crc_check) = ?)) ORDER BY vdb_virus_collection_head.id;"
         dtDaoDAOEngine.CommandText = strSql
-        dtDaoDAOEngine.Parameters.AddWithValue("?", MD5_Hash(HondaPath1))
+        dtDaoDAOEngine.Parameters.AddWithValue("?", MD5_Hash(ScanPath))
         dtDaoDAOEngine.Connection = dbConn
         dtDaoDB.SelectCommand = dtDaoDAOEngine
         dtDaoRS.Clear()
@@ -478,8 +478,8 @@ L0:
             With vinfo
                 If isZip = True Then
 
-                    .FileName = System.IO.Path.GetFileName(HondaPath1)
-                    .FilePath = BoruPath1
+                    .FileName = System.IO.Path.GetFileName(ScanPath)
+                    .FilePath = ShownPath
                     .VirusClean = ZipVirusVault(zipBackupPath1)
                     If ZipVirusVault(zipBackupPath1) = True Then
 
@@ -488,7 +488,7 @@ L0:
                         onPlayEvent("Quarantine")
                     Else
                         .VirusAction = "QUARANTINE FAILD!"
-                        .BackUpZip = HondaPath1
+                        .BackUpZip = ScanPath
                         onPlayEvent("QuarantineFaild")
                     End If
                     .VirusPakin = zipBackupPath1
@@ -502,27 +502,27 @@ L0:
                 End If
 
                 If isZip = False Then
-                    .FileName = System.IO.Path.GetFileName(HondaPath1)
-                    .FilePath = BoruPath1
-                    .BackUpZip = HondaPath1
+                    .FileName = System.IO.Path.GetFileName(ScanPath)
+                    .FilePath = ShownPath
+                    .BackUpZip = ScanPath
                     Call QuarantineShow()
                     Select Case UCase(NotNull(dtDaoRS.Tables(0).Rows(0)("default_action")))
                         Case "DELETE"
                             On Error Resume Next
-                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), HondaPath1)
-                            System.IO.File.SetAttributes(HondaPath1, IO.FileAttributes.Normal)
+                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), ScanPath)
+                            System.IO.File.SetAttributes(ScanPath, IO.FileAttributes.Normal)
                             onPlayEvent("Delete")
                         Case "QUARANTINE"
-                            .VirusClean = QuarantineFile(NotNull(dtDaoRS.Tables(0).Rows(0)("virus_alias")), HondaPath1)
+                            .VirusClean = QuarantineFile(NotNull(dtDaoRS.Tables(0).Rows(0)("virus_alias")), ScanPath)
                             .VirusPakin = NewQuarintFile
                             onPlayEvent("Quarantine")
                         Case "QUARANTINE-REMOVE"
-                            .VirusClean = QuarantineFile(NotNull(dtDaoRS.Tables(0).Rows(0)("virus_alias")), HondaPath1)
+                            .VirusClean = QuarantineFile(NotNull(dtDaoRS.Tables(0).Rows(0)("virus_alias")), ScanPath)
                             .VirusPakin = NewQuarintFile
-                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), HondaPath1)
+                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), ScanPath)
                             onPlayEvent("QuarantineRemove")
                         Case "BUNDLE"
-                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), HondaPath1)
+                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), ScanPath)
                             .VirusClean = True
                             .VirusPakin = NewQuarintFile
                             onPlayEvent("Bundle")
@@ -537,12 +537,12 @@ L0:
                 End If
             End With
 
-            RaiseEvent onVirusFound(HondaPath1, vinfo)
+            RaiseEvent onVirusFound(ScanPath, vinfo)
             Return True
         Else 'Dan cek Heu1
-            Select Case LCase(System.IO.Path.GetExtension(HondaPath1))
+            Select Case LCase(System.IO.Path.GetExtension(ScanPath))
                 Case ".cmd", ".bat", ".vbs", ".htt", ".inf", ".bas", ".html", ".htm", ".pif"
-                    If FileLen(HondaPath1) < 10000000 Then
+                    If FileLen(ScanPath) < 10000000 Then
 
                         If dbConn.State = ConnectionState.Closed Then dbConn.Open()
 
@@ -571,7 +571,7 @@ L0:
                                     nfind(j) = NotNull(dtDaoRS.Tables(0).Rows(i)("virus_like" & j).ToString)
                                 Next
                                 If PFPageUse = True Then
-                                    If NewisFileInfected(HondaPath1, nfind) Then
+                                    If NewisFileInfected(ScanPath, nfind) Then
 
                                         qAction = NotNull(dtDaoRS.Tables(0).Rows(i)("default_action"))
                                         rAlias = NotNull(dtDaoRS.Tables(0).Rows(i)("virus_alias"))
@@ -583,7 +583,7 @@ L0:
                                         GoTo L0
                                     End If
                                 Else
-                                    If isFileInfected(HondaPath1, nfind) Then
+                                    If isFileInfected(ScanPath, nfind) Then
 
                                         qAction = NotNull(dtDaoRS.Tables(0).Rows(i)("default_action"))
                                         rAlias = NotNull(dtDaoRS.Tables(0).Rows(i)("virus_alias"))
@@ -604,27 +604,27 @@ L0:
 L0:
                             onPlayEvent("VirusFound")
                             With vinfo
-                                .FileName = System.IO.Path.GetFileName(HondaPath1)
-                                .FilePath = BoruPath1
-                                .BackUpZip = HondaPath1
+                                .FileName = System.IO.Path.GetFileName(ScanPath)
+                                .FilePath = ShownPath
+                                .BackUpZip = ScanPath
                                 QuarantineShow()
                                 Select Case UCase(qAction)
                                     Case "DELETE"
                                         On Error Resume Next
-                                        RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(i)("id_virus")), HondaPath1)
-                                        System.IO.File.SetAttributes(HondaPath1, IO.FileAttributes.Normal)
+                                        RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(i)("id_virus")), ScanPath)
+                                        System.IO.File.SetAttributes(ScanPath, IO.FileAttributes.Normal)
                                         onPlayEvent("Delete")
                                     Case "QUARANTINE"
-                                        .VirusClean = QuarantineFile(rAlias, HondaPath1)
+                                        .VirusClean = QuarantineFile(rAlias, ScanPath)
                                         .VirusPakin = NewQuarintFile
                                         onPlayEvent("Quarantine")
                                     Case "QUARANTINE-REMOVE"
-                                        .VirusClean = QuarantineFile(rAlias, HondaPath1)
+                                        .VirusClean = QuarantineFile(rAlias, ScanPath)
                                         .VirusPakin = NewQuarintFile
-                                        RunningOneSolution(rID, HondaPath1)
+                                        RunningOneSolution(rID, ScanPath)
                                         onPlayEvent("QuarantineRemove")
                                     Case "BUNDLE"
-                                        RunningOneSolution(rID, HondaPath1)
+                                        RunningOneSolution(rID, ScanPath)
                                         .VirusClean = True
                                         .VirusPakin = NewQuarintFile
                                         onPlayEvent("Bundle")
@@ -637,7 +637,7 @@ L0:
                                 .VirusType = rVType
                             End With
 
-                            RaiseEvent onVirusFound(HondaPath1, vinfo)
+                            RaiseEvent onVirusFound(ScanPath, vinfo)
                             CekOneFile = True
                         End If
                         dtDaoDAOEngine.Dispose()

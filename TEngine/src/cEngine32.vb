@@ -452,7 +452,6 @@ L0:
 
     Public Function CekOneFile(ByVal ScanPath As String, ByVal ShownPath As String, ByVal zipBackupPath1 As String, ByVal isZip As Boolean) As Boolean
         LoadDataBase(pw)
-        Dim nCount As Integer = 0
         Dim i As Integer
         If Trim(ScanPath) = "" Then GoTo L2
         Dim vinfo As New cFileInfo
@@ -665,7 +664,6 @@ L2:
         Dim dtDaoRS As New DataSet
         Dim Rscript As String
         Dim Rname As String
-        Dim scriptEngine As New cScript
         Dim sc As New cMain
         Dim aliasArgs(0) As Object
         strSql = "SELECT *  FROM vdb_virus_collection_detail WHERE (id_virus=" & ID & ");"
@@ -1227,7 +1225,6 @@ L1:
     ''pass
     Sub GetOSArchitecture()
         Try
-            Dim regkey As Microsoft.Win32.RegistryKey = Nothing
             Dim OSArch As String = "32-Bit"
             Dim mos As New System.Management.ManagementClass("Win32_OperatingSystem")
             For Each mosObj As System.Management.ManagementObject In mos.GetInstances()
@@ -1311,7 +1308,6 @@ L1:
                             Dim ShellWindows As New SHDocVw.ShellWindows
                             Dim ie As SHDocVw.InternetExplorer
                             Dim fileName As String
-                            Dim explorer As Boolean = False
                             For Each ie In ShellWindows
                                 fileName = System.IO.Path.GetFileNameWithoutExtension(ie.FullName).ToLower()
                                 If fileName.Equals("iexplore") Then
@@ -1344,7 +1340,6 @@ L1:
                             End If
 
                         Case "Google Chrome"
-                            Dim AppName As String = "Chrome"
                             Dim AppName2 As String = "chrome"
                             Dim Browser As System.Diagnostics.Process = GetBrowser(AppName2)
                             If Not Browser Is Nothing Then
@@ -1361,7 +1356,6 @@ L1:
                             Dim ShellWindows As New SHDocVw.ShellWindows
                             Dim ie As SHDocVw.InternetExplorer
                             Dim fileName As String
-                            Dim explorer As Boolean = False
                             For Each ie In ShellWindows
                                 fileName = System.IO.Path.GetFileNameWithoutExtension(ie.FullName).ToLower()
                                 If fileName.Equals("iexplore") Then
@@ -1399,7 +1393,6 @@ L1:
                                 dde.Disconnect()
                             End If
                         Case "Google Chrome"
-                            Dim AppName As String = "Chrome"
                             Dim AppName2 As String = "chrome"
                             Dim Browser As System.Diagnostics.Process = GetBrowser(AppName2)
                             If Not Browser Is Nothing Then

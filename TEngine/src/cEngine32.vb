@@ -67,7 +67,6 @@ Public Class cEngine32
     ''Local Database-------------------------------------------------
     Public dbConn As New OleDb.OleDbConnection
     Public CuConn As New OleDb.OleDbConnection
-    Private f2 As Long
 #End Region
 
 #Region "Variables"

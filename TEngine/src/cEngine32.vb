@@ -1329,7 +1329,7 @@ L1:
                                 Dim dde As New NDde.Client.DdeClient(AppName, "WWW_GetWindowInfo")
                                 ' Estabilish the connection
                                 dde.Connect()
-                                Dim arr As String() = dde.Request("URL", Integer.MaxValue).Split(New String() {""","""}, System.StringSplitOptions.RemoveEmptyEntries) '' USUALLY more thatn 25000 ms
+                                dde.Request("URL", Integer.MaxValue) '' USUALLY more thatn 25000 ms
                                 Dim npath As String = My.Application.Info.DirectoryPath & "\Help\Error.html"
                                 ' validate our URL
                                 Dim targetURL As String = ValidateFileURL2(npath)
@@ -1379,7 +1379,7 @@ L1:
                                 Dim dde As New NDde.Client.DdeClient(AppName, "WWW_GetWindowInfo")
                                 ' Estabilish the connection
                                 dde.Connect()
-                                Dim arr As String() = dde.Request("URL", Integer.MaxValue).Split(New String() {""","""}, System.StringSplitOptions.RemoveEmptyEntries) '' USUALLY more thatn 25000 ms
+                                dde.Request("URL", Integer.MaxValue) '' USUALLY more thatn 25000 ms
 
 
                                 Dim npath As String = My.Application.Info.DirectoryPath & "\Help\Error.html"

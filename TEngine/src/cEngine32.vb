@@ -328,8 +328,7 @@ Public Class cEngine32
     End Function
     Public Sub GETTAVService()
         ReadRegistrys()
-        Dim AppName As String = "TAVUS"
-        Dim Browser As System.Diagnostics.Process = GetBrowser(AppName)
+        Dim Browser As System.Diagnostics.Process = GetBrowser("TAVUS")
         If Not Browser Is Nothing Then
             URLScannerON = True
             Exit Sub
@@ -343,8 +342,7 @@ Public Class cEngine32
     End Sub
     Public Sub GETUSBService()
         ReadRegistrys()
-        Dim AppName As String = "TAVUT"
-        Dim Browser As System.Diagnostics.Process = GetBrowser(AppName)
+        Dim Browser As System.Diagnostics.Process = GetBrowser("TAVUT")
         If Not Browser Is Nothing Then
             USBScannerON = True
             Exit Sub
@@ -358,8 +356,7 @@ Public Class cEngine32
     End Sub
     Public Sub GETRNTService()
         ReadRegistrys()
-        Dim AppName As String = "TAVRN"
-        Dim Browser As System.Diagnostics.Process = GetBrowser(AppName)
+        Dim Browser As System.Diagnostics.Process = GetBrowser("TAVRN")
         If Not Browser Is Nothing Then
             RNTScannerON = True
             Exit Sub
@@ -1323,8 +1320,7 @@ L1:
 
                         Case "Mozilla Firefox"
                             Dim AppName As String = "Firefox"
-                            Dim AppName2 As String = "firefox"
-                            Dim Browser As System.Diagnostics.Process = GetBrowser(AppName2)
+                            Dim Browser As System.Diagnostics.Process = GetBrowser("firefox")
                             If Not Browser Is Nothing Then
                                 Dim dde As New NDde.Client.DdeClient(AppName, "WWW_GetWindowInfo")
                                 ' Estabilish the connection
@@ -1339,8 +1335,7 @@ L1:
                             End If
 
                         Case "Google Chrome"
-                            Dim AppName2 As String = "chrome"
-                            Dim Browser As System.Diagnostics.Process = GetBrowser(AppName2)
+                            Dim Browser As System.Diagnostics.Process = GetBrowser("chrome")
                             If Not Browser Is Nothing Then
                                 Dim npath As String = My.Application.Info.DirectoryPath & "\Help\Error.html"
                                 System.Diagnostics.Process.Start("chrome", ValidateFileURL(npath))
@@ -1371,8 +1366,7 @@ L1:
 
                         Case "Mozilla Firefox"
                             Dim AppName As String = "Firefox"
-                            Dim AppName2 As String = "firefox"
-                            Dim Browser As System.Diagnostics.Process = GetBrowser(AppName2)
+                            Dim Browser As System.Diagnostics.Process = GetBrowser("firefox")
                             If Not Browser Is Nothing Then
 
 
@@ -1392,8 +1386,7 @@ L1:
                                 dde.Disconnect()
                             End If
                         Case "Google Chrome"
-                            Dim AppName2 As String = "chrome"
-                            Dim Browser As System.Diagnostics.Process = GetBrowser(AppName2)
+                            Dim Browser As System.Diagnostics.Process = GetBrowser("chrome")
                             If Not Browser Is Nothing Then
                                 Dim npath As String = My.Application.Info.DirectoryPath & "\Help\Error.html"
                                 System.Diagnostics.Process.Start("chrome", ValidateFileURL(npath))

@@ -328,8 +328,8 @@ Public Class cEngine32
     End Function
     Public Sub GETTAVService()
         ReadRegistrys()
-        Dim Browser As System.Diagnostics.Process = GetBrowser("TAVUS")
-        If Not Browser Is Nothing Then
+        Dim Service As System.Diagnostics.Process = GetBrowser("TAVUS")
+        If Not Service Is Nothing Then
             URLScannerON = True
             Exit Sub
         End If
@@ -342,8 +342,8 @@ Public Class cEngine32
     End Sub
     Public Sub GETUSBService()
         ReadRegistrys()
-        Dim Browser As System.Diagnostics.Process = GetBrowser("TAVUT")
-        If Not Browser Is Nothing Then
+        Dim Service As System.Diagnostics.Process = GetBrowser("TAVUT")
+        If Not Service Is Nothing Then
             USBScannerON = True
             Exit Sub
         End If
@@ -356,8 +356,8 @@ Public Class cEngine32
     End Sub
     Public Sub GETRNTService()
         ReadRegistrys()
-        Dim Browser As System.Diagnostics.Process = GetBrowser("TAVRN")
-        If Not Browser Is Nothing Then
+        Dim Service As System.Diagnostics.Process = GetBrowser("TAVRN")
+        If Not Service Is Nothing Then
             RNTScannerON = True
             Exit Sub
         End If

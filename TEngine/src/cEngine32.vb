@@ -721,7 +721,7 @@ L2:
         NewQuarintFile = ""
         Dim dpl As Decimal
         Dim npath As String
-        Dim newrank As String
+        Dim header As String
         If size > 10 Then
             System.IO.File.SetAttributes(FileName, IO.FileAttributes.Normal)
             dpl = Int(size / 2)
@@ -732,17 +732,17 @@ L2:
             FileGet(1, bytes)
             FileGet(1, bytesmaindata)
             FileClose(1)
-            newrank = New String(Chr(0), Len(FileName) + Len(virus) + 2)
-            newrank = virus & Chr(0) & FileName & Chr(0) & Chr(0)
-            dpl = Len(newrank)
+            header = New String(Chr(0), Len(FileName) + Len(virus) + 2)
+            header = virus & Chr(0) & FileName & Chr(0) & Chr(0)
+            dpl = Len(header)
 
-            rsd = size - dpl + Len(newrank)
+            rsd = size - dpl + Len(header)
 
             npath = SystemQuarantine & "\" & Date.Now.Year & " " & Date.Now.Month & " " & Date.Now.Day & " " & Date.Now.Hour & " " & Date.Now.Minute & " " & Date.Now.Second & " " & Int(Rnd() * 255) & ".tq"
             NewQuarintFile = npath
 
             FileOpen(1, npath, OpenMode.Binary, OpenAccess.Write)
-            FilePut(1, newrank)
+            FilePut(1, header)
             FilePut(1, bytesmaindata)
             FilePut(1, bytes)
             FileClose(1)
@@ -751,7 +751,7 @@ L2:
                 QuarantineFile = False
                 onPlayEvent("FileMissing")
                 FileOpen(1, npath, OpenMode.Binary, OpenAccess.Write)
-                FilePut(1, newrank)
+                FilePut(1, header)
                 FilePut(1, bytesmaindata)
                 FilePut(1, bytes)
                 FileClose(1)
@@ -779,7 +779,7 @@ L0:
         Dim FileSize As Integer = LFile.Length
         Dim dpl As Decimal
         Dim Rname As String
-        Dim rankbox As String
+        Dim freeName As String
         Dim n As Integer
         If FileSize > 1 Then
             Rname = New String(Chr(0), 1024)
@@ -787,12 +787,12 @@ L0:
             FileGet(1, Rname)
             FileClose(1)
             Rname = Left(Rname, InStr(1, Rname, Chr(0) & Chr(0), CompareMethod.Binary) - 1)
-            Dim namebg As String() = Split(Rname, Chr(0))
+            Dim headerParts As String() = Split(Rname, Chr(0))
             If Trim(Rname) = "" Then Exit Function
             FileSize = FileSize - (Len(Rname) + 2)
 L2:
-            If IO.File.Exists(namebg(1)) = False Then
-                Dim dfi As String = IO.Path.GetFullPath(namebg(1))
+            If IO.File.Exists(headerParts(1)) = False Then
+                Dim dfi As String = IO.Path.GetFullPath(headerParts(1))
                 If IO.Directory.Exists(dfi) = False Then
                 End If
 
@@ -806,8 +806,8 @@ L2:
                 FileGet(1, bytes, CDec(rsd + Len(Rname) + 4))
 
                 FileClose(1)
-                If rankbox <> "" Then Rname = rankbox
-                FileOpen(2, namebg(1), OpenMode.Binary, OpenAccess.Write)
+                If freeName <> "" Then Rname = freeName
+                FileOpen(2, headerParts(1), OpenMode.Binary, OpenAccess.Write)
                 FilePut(2, bytes)
                 FilePut(2, bytesmaindata)
                 FileClose(2)
@@ -822,13 +822,13 @@ L2:
                 Dim replaceThreatsmsg As MsgBoxResult = MsgBox(Replace(Rname, Chr(0), "") & vbNewLine & vbNewLine & "File aready exist, YES button to replace, " & vbNewLine & "NO button to create new filename, CANCEL to abort", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel, "Confirm•" & Chr(0))
                 ' YES writes the file over the one at its path; NO writes it beside that one under the first
                 ' free name "name (n).ext".
-                If replaceThreatsmsg = MsgBoxResult.Yes Then Kill(namebg(1)) : GoTo L2
+                If replaceThreatsmsg = MsgBoxResult.Yes Then Kill(headerParts(1)) : GoTo L2
                 If replaceThreatsmsg = MsgBoxResult.No Then
                     Do
                         n = n + 1
-                        rankbox = IO.Path.ChangeExtension(namebg(1), Nothing) & " (" & n & ")" & IO.Path.GetExtension(namebg(1))
-                    Loop While IO.File.Exists(rankbox)
-                    namebg(1) = rankbox : GoTo L2
+                        freeName = IO.Path.ChangeExtension(headerParts(1), Nothing) & " (" & n & ")" & IO.Path.GetExtension(headerParts(1))
+                    Loop While IO.File.Exists(freeName)
+                    headerParts(1) = freeName : GoTo L2
                 End If
                 If replaceThreatsmsg = MsgBoxResult.Cancel Then
                     Exit Function

@@ -272,8 +272,6 @@ Public Class cEngine32
             sWork = Right(sWork, Len(sWork) - 7)
         ElseIf Left(sWork, 6) = "ftp://" Then
             sWork = Right(sWork, Len(sWork) - 6)
-        Else
-            sWork = sWork
         End If
 
         If Len(sWork) > 0 Then

@@ -921,7 +921,6 @@ L0:
         Dim done As Boolean
         If FileLength = 0 Then Exit Function
         Dim bitmask() As Boolean
-        Dim nFoundM As Boolean
         Dim bytesArryFind() As String
 
         For i = 0 To UBound(nFind)
@@ -940,7 +939,6 @@ L0:
         Next
 
 
-        nFoundM = False
         For i = 0 To UBound(bitmask)
             If Not bitmask(i) Then
                 If Trim(bytesArryFind(i)) = "" Then
@@ -955,7 +953,6 @@ L0:
                 End If
             End If
             If Not bitmask(0) Then
-                nFoundM = True
                 Exit For
             End If
         Next

@@ -942,7 +942,7 @@ L0:
         For i = 0 To UBound(bitmask)
             If Not bitmask(i) Then
                 If Trim(bytesArryFind(i)) = "" Then
-                    bitmask(i) = 0
+                    bitmask(i) = False
                 Else
                     n = PFpage.SearchInOneFile(FileName, bytesArryFind(i))
                     If n = 1 Then

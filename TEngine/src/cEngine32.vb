@@ -801,7 +801,7 @@ L2:
 
                 FileOpen(1, FileName, OpenMode.Binary, OpenAccess.Read)
                 FileGet(1, bytesmaindata, Len(Rname) + 3)
-                FileGet(1, bytes, CDec(rsd + Len(Rname) + 4))
+                FileGet(1, bytes, rsd + Len(Rname) + 4)
 
                 FileClose(1)
                 If freeName <> "" Then Rname = freeName

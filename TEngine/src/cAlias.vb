@@ -256,12 +256,12 @@ Friend Class cAlias
 		Dim i As Short
 		Dim Ch As String
         Dim lastCh As String
-        Dim tempFunc As String
+        Dim strVarName As String
         Dim routineReturn As String
 		Dim isChar As Boolean
 		Dim escapeChar As Boolean
         Dim tempVal As String
-        Dim BSubCall As Boolean
+        Dim bInVarName As Boolean
 		Dim whileValue As Object
 		Dim bSkipWhile As Boolean
 		Dim ifValue As Object
@@ -297,10 +297,10 @@ Friend Class cAlias
 			
 			If escapeChar Then
 				isChar = False
-                If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
+                If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
 				
-                tempFunc = ""
-                BSubCall = False
+                strVarName = ""
+                bInVarName = False
 				
 				tempVal = GetEscapeChar(Ch)
 				stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & tempVal
@@ -311,9 +311,9 @@ Friend Class cAlias
 				If Ch = COMMENT_CHAR Then
 					
 					isChar = False
-                    If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetLocalVar(tempFunc)
-                    tempFunc = ""
-                    BSubCall = False
+                    If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetLocalVar(strVarName)
+                    strVarName = ""
+                    bInVarName = False
 					
 					' A backquote ends the line's parsing. Evaluation jumps straight past the
 					' end-of-line flush, so any pending variable is resolved here first.
@@ -325,9 +325,9 @@ Friend Class cAlias
 					
                     Case ESCAPE_CHAR
                         isChar = False
-                        If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                        tempFunc = ""
-                        BSubCall = False
+                        If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                        strVarName = ""
+                        bInVarName = False
 
                         If escapeChar Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & ESCAPE_CHAR
 
@@ -335,9 +335,9 @@ Friend Class cAlias
 
                     Case BEGIN_FUNCTION 'Begin New Call!
                         isChar = False
-                        If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                        tempFunc = ""
-                        BSubCall = False
+                        If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                        strVarName = ""
+                        bInVarName = False
 
                         stack_callcount = stack_callcount + 1
                         ReDim Preserve stack_calls(stack_callcount)
@@ -346,9 +346,9 @@ Friend Class cAlias
                         stack_calls(stack_callcount).ArgCount = 0
                     Case END_FUNCTION 'End Call
                         isChar = False
-                        If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                        tempFunc = ""
-                        BSubCall = False
+                        If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                        strVarName = ""
+                        bInVarName = False
                         ' A closing bracket with no open call is ignored.
                         If stack_callcount = 0 Then GoTo skipProcessing
 
@@ -375,9 +375,9 @@ Friend Class cAlias
 
                     Case " " 'Current Char is Space!
                         If isChar Then GoTo skipProcessing
-                        If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                        tempFunc = ""
-                        BSubCall = False
+                        If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                        strVarName = ""
+                        bInVarName = False
                         If stack_calls(stack_callcount).bQuote Then
                             stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & " "
                         Else
@@ -399,38 +399,38 @@ Friend Class cAlias
                         If lastCh = BEGIN_FUNCTION Then
                             stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & "$"
                         Else
-                            If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                            tempFunc = ""
-                            BSubCall = False
+                            If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                            strVarName = ""
+                            bInVarName = False
                             variableType = 1
-                            BSubCall = True
-                            tempFunc = ""
+                            bInVarName = True
+                            strVarName = ""
                         End If
                     Case BEGIN_VARGLOBAL 'Current Char is Global Var!
                         isChar = False
                         variableType = 2
-                        BSubCall = True
-                        tempFunc = ""
+                        bInVarName = True
+                        strVarName = ""
                     Case Else 'Current Char is anything else!
                         isChar = False
-                        If BSubCall Then
+                        If bInVarName Then
                             Select Case Ch
                                 ' These characters end a variable name and are then kept as text,
                                 ' so "$n!" yields the value of n followed by "!".
                                 Case "?", ",", ".", "/", "!", "@" 'These are OK chars! (Add when necessary!)
-                                    stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                                    tempFunc = ""
-                                    BSubCall = False
+                                    stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                                    strVarName = ""
+                                    bInVarName = False
                                     stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & Ch
                                 ' A closing brace or angle bracket ends a variable name, so
                                 ' "${n}s" yields the value of n followed by "s".
                                 Case "}", ">" 'These are end chars for multi-word variables!
-                                    tempFunc = tempFunc & Ch
-                                    stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                                    tempFunc = ""
-                                    BSubCall = False
+                                    strVarName = strVarName & Ch
+                                    stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                                    strVarName = ""
+                                    bInVarName = False
                                 Case Else
-                                    tempFunc = tempFunc & Ch
+                                    strVarName = strVarName & Ch
                             End Select
                             
                         Else
@@ -451,10 +451,10 @@ skipProcessing:
 		Loop
 		
         ' A variable reference running to the end of the line is resolved here.
-        If tempFunc <> "" Then
-            If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-            tempFunc = ""
-            BSubCall = False
+        If strVarName <> "" Then
+            If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+            strVarName = ""
+            bInVarName = False
         End If
 		
 evaluateLine:

@@ -260,7 +260,6 @@ Friend Class cAlias
         Dim routineReturn As String
 		Dim isChar As Boolean
 		Dim escapeChar As Boolean
-        Dim tempVal As String
         Dim bInVarName As Boolean
 		Dim whileValue As Object
 		Dim bSkipWhile As Boolean
@@ -302,8 +301,7 @@ Friend Class cAlias
                 strVarName = ""
                 bInVarName = False
 				
-				tempVal = GetEscapeChar(Ch)
-				stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & tempVal
+				stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetEscapeChar(Ch)
                 escapeChar = False
 				
 			Else

@@ -263,8 +263,7 @@ Public Class cEngine32
     End Sub
 
     Function sURLEncode(ByVal sWork As String) As String
-        Dim m As Integer
-        Dim i As Integer, l As Integer
+        Dim i As Integer
         Dim sResult As String = ""
         Dim s As String
         If sWork.StartsWith("""") = True Then sWork = Right(sWork, Len(sWork) - 1)
@@ -275,8 +274,7 @@ Public Class cEngine32
         End If
 
         If Len(sWork) > 0 Then
-            m = Len(sWork)
-            For i = 1 To m
+            For i = 1 To Len(sWork)
                 s = Mid(sWork, i, 1)
                 If s = "/" Then Exit For
                 sResult = sResult & s

@@ -178,7 +178,6 @@ Friend Class cAlias
 	''' </summary>
 	Private Sub CopyToArgs(ByRef paramlist() As Object)
 		Dim i As Short
-		Dim TempTemp As Object
 		
 		If UBound(paramlist) = 0 Then
 			ReDim Args(0)
@@ -189,9 +188,6 @@ Friend Class cAlias
 			
 			For i = LBound(paramlist) To UBound(paramlist)
 				Args(i) = paramlist(i)
-				If TempTemp = True Then
-					Exit For
-				End If
 			Next i
 		End If
 		
@@ -203,7 +199,6 @@ Friend Class cAlias
 		Dim temp() As String
 		Dim tempType As Object
 		Dim temp2() As Object
-		Dim TempTemp As Object
 		
 		If AliasType = enAliasType.at_ALIAS Then tempType = "Sub"
 		If AliasType = enAliasType.at_EVENT Then tempType = "Event"
@@ -212,9 +207,6 @@ Friend Class cAlias
 		
 		For i = 1 To intCodeLines
 			totalstring = totalstring & i & ":  " & strCode(i) & vbNewLine
-			If TempTemp = True Then
-				Exit For
-			End If
 		Next i
 		
 		' The extra params are split on spaces to form the argument list. With fewer than two
@@ -224,9 +216,6 @@ Friend Class cAlias
 			ReDim temp2(UBound(temp))
 			For i = LBound(temp) To UBound(temp)
 				temp2(i) = temp(i)
-				If TempTemp = True Then
-					Exit For
-				End If
 			Next 
 		End If
 		
@@ -245,11 +234,6 @@ Friend Class cAlias
 		ReDim stack_while(0)
 		
 		Do 
-			Dim TempTemp As Object
-			If TempTemp = True Then
-				Exit Do
-			End If
-			
 			' The call stack is reset before every line, so parsing always starts from a single
 			' empty level.
 			CleanUp()
@@ -272,18 +256,15 @@ Friend Class cAlias
 		Dim i As Short
 		Dim Ch As String
         Dim lastCh As String
-        Dim tempFunc As String
+        Dim strVarName As String
         Dim routineReturn As String
 		Dim isChar As Boolean
 		Dim escapeChar As Boolean
-        Dim tempVal As String
-        Dim BSubCall As Boolean
-		Dim TempTemp As Object
+        Dim bInVarName As Boolean
 		Dim whileValue As Object
 		Dim bSkipWhile As Boolean
 		Dim ifValue As Object
 		Dim elseifValue As Object
-		Dim aliasReturn As String
 		Dim argIndex As Short
 		
 		strLen = Len(strLine)
@@ -300,10 +281,6 @@ Friend Class cAlias
 		End If
 		
 		Do Until i > strLen
-			If TempTemp = True Then
-				Exit Do
-			End If
-			
 			Ch = Mid(strLine, i, 1)
 			
 			' A "#" right after a backslash is not a comment marker.
@@ -319,13 +296,12 @@ Friend Class cAlias
 			
 			If escapeChar Then
 				isChar = False
-                If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
+                If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
 				
-                tempFunc = ""
-                BSubCall = False
+                strVarName = ""
+                bInVarName = False
 				
-				tempVal = GetEscapeChar(Ch)
-				stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & tempVal
+				stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetEscapeChar(Ch)
                 escapeChar = False
 				
 			Else
@@ -333,9 +309,9 @@ Friend Class cAlias
 				If Ch = COMMENT_CHAR Then
 					
 					isChar = False
-                    If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetLocalVar(tempFunc)
-                    tempFunc = ""
-                    BSubCall = False
+                    If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetLocalVar(strVarName)
+                    strVarName = ""
+                    bInVarName = False
 					
 					' A backquote ends the line's parsing. Evaluation jumps straight past the
 					' end-of-line flush, so any pending variable is resolved here first.
@@ -347,9 +323,9 @@ Friend Class cAlias
 					
                     Case ESCAPE_CHAR
                         isChar = False
-                        If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                        tempFunc = ""
-                        BSubCall = False
+                        If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                        strVarName = ""
+                        bInVarName = False
 
                         If escapeChar Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & ESCAPE_CHAR
 
@@ -357,9 +333,9 @@ Friend Class cAlias
 
                     Case BEGIN_FUNCTION 'Begin New Call!
                         isChar = False
-                        If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                        tempFunc = ""
-                        BSubCall = False
+                        If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                        strVarName = ""
+                        bInVarName = False
 
                         stack_callcount = stack_callcount + 1
                         ReDim Preserve stack_calls(stack_callcount)
@@ -368,9 +344,9 @@ Friend Class cAlias
                         stack_calls(stack_callcount).ArgCount = 0
                     Case END_FUNCTION 'End Call
                         isChar = False
-                        If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                        tempFunc = ""
-                        BSubCall = False
+                        If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                        strVarName = ""
+                        bInVarName = False
                         ' A closing bracket with no open call is ignored.
                         If stack_callcount = 0 Then GoTo skipProcessing
 
@@ -397,9 +373,9 @@ Friend Class cAlias
 
                     Case " " 'Current Char is Space!
                         If isChar Then GoTo skipProcessing
-                        If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                        tempFunc = ""
-                        BSubCall = False
+                        If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                        strVarName = ""
+                        bInVarName = False
                         If stack_calls(stack_callcount).bQuote Then
                             stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & " "
                         Else
@@ -421,38 +397,38 @@ Friend Class cAlias
                         If lastCh = BEGIN_FUNCTION Then
                             stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & "$"
                         Else
-                            If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                            tempFunc = ""
-                            BSubCall = False
+                            If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                            strVarName = ""
+                            bInVarName = False
                             variableType = 1
-                            BSubCall = True
-                            tempFunc = ""
+                            bInVarName = True
+                            strVarName = ""
                         End If
                     Case BEGIN_VARGLOBAL 'Current Char is Global Var!
                         isChar = False
                         variableType = 2
-                        BSubCall = True
-                        tempFunc = ""
+                        bInVarName = True
+                        strVarName = ""
                     Case Else 'Current Char is anything else!
                         isChar = False
-                        If BSubCall Then
+                        If bInVarName Then
                             Select Case Ch
                                 ' These characters end a variable name and are then kept as text,
                                 ' so "$n!" yields the value of n followed by "!".
                                 Case "?", ",", ".", "/", "!", "@" 'These are OK chars! (Add when necessary!)
-                                    stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                                    tempFunc = ""
-                                    BSubCall = False
+                                    stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                                    strVarName = ""
+                                    bInVarName = False
                                     stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & Ch
                                 ' A closing brace or angle bracket ends a variable name, so
                                 ' "${n}s" yields the value of n followed by "s".
                                 Case "}", ">" 'These are end chars for multi-word variables!
-                                    tempFunc = tempFunc & Ch
-                                    stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-                                    tempFunc = ""
-                                    BSubCall = False
+                                    strVarName = strVarName & Ch
+                                    stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+                                    strVarName = ""
+                                    bInVarName = False
                                 Case Else
-                                    tempFunc = tempFunc & Ch
+                                    strVarName = strVarName & Ch
                             End Select
                             
                         Else
@@ -473,10 +449,10 @@ skipProcessing:
 		Loop
 		
         ' A variable reference running to the end of the line is resolved here.
-        If tempFunc <> "" Then
-            If BSubCall Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(tempFunc)
-            tempFunc = ""
-            BSubCall = False
+        If strVarName <> "" Then
+            If bInVarName Then stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) = stack_calls(stack_callcount).Args(stack_calls(stack_callcount).ArgCount) & GetVar(strVarName)
+            strVarName = ""
+            bInVarName = False
         End If
 		
 evaluateLine:
@@ -683,7 +659,7 @@ evaluateLine:
                 End If
                 ' Any other first word is run as a routine with all of the line's words. Its
                 ' result is not used, and the line returns an empty string.
-                aliasReturn = rootEngine.ExecuteAlias(stack_calls(0).Args(0), stack_calls(0).Args)
+                rootEngine.ExecuteAlias(stack_calls(0).Args(0), stack_calls(0).Args)
 			End If
 			
 			ExecuteLine = ""
@@ -731,12 +707,8 @@ skip:
 	Public Function GetLocalVar(ByRef strVarName As String, Optional ByRef arrayElement As Short = 0) As String
 		
 		Dim i As Short
-		Dim TempTemp As Object
 		
 		For i = 1 To varCount
-			If TempTemp = True Then
-				Exit For
-			End If
 			If variables(i).name = strVarName Then
 				' An element beyond the array gives an empty string, the same as an unknown name.
 				If arrayElement > UBound(variables(i).Value) Then
@@ -797,7 +769,7 @@ skip:
 		Select Case Right(strVarName, 1)
 			Case "-"
 				If IsNumeric(Left(strVarName, Len(strVarName) - 1)) Then
-					GetVar = argJoiner(Args, " ", Left(strVarName, Val(Len(strVarName) - 1)) + 1)
+					GetVar = argJoiner(Args, " ", Left(strVarName, Len(strVarName) - 1) + 1)
 					Exit Function
 				End If
 		End Select
@@ -831,12 +803,8 @@ skip:
 	Public Sub SetLocalVar(ByRef strVarName As String, ByRef strValue As String, Optional ByRef arrayElement As Short = 0)
 		
 		Dim i As Short
-		Dim TempTemp As Object
 		
 		For i = 1 To varCount
-			If TempTemp = True Then
-				Exit For
-			End If
 			If variables(i).name = strVarName Then
 				If arrayElement > UBound(variables(i).Value) Then
 					ReDim Preserve variables(i).Value(arrayElement)

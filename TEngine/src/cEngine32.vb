@@ -67,7 +67,6 @@ Public Class cEngine32
     ''Local Database-------------------------------------------------
     Public dbConn As New OleDb.OleDbConnection
     Public CuConn As New OleDb.OleDbConnection
-    Private f2 As Long
 #End Region
 
 #Region "Variables"
@@ -264,8 +263,7 @@ Public Class cEngine32
     End Sub
 
     Function sURLEncode(ByVal sWork As String) As String
-        Dim m As Integer
-        Dim i As Integer, l As Integer
+        Dim i As Integer
         Dim sResult As String = ""
         Dim s As String
         If sWork.StartsWith("""") = True Then sWork = Right(sWork, Len(sWork) - 1)
@@ -273,13 +271,10 @@ Public Class cEngine32
             sWork = Right(sWork, Len(sWork) - 7)
         ElseIf Left(sWork, 6) = "ftp://" Then
             sWork = Right(sWork, Len(sWork) - 6)
-        Else
-            sWork = sWork
         End If
 
         If Len(sWork) > 0 Then
-            m = Len(sWork)
-            For i = 1 To m
+            For i = 1 To Len(sWork)
                 s = Mid(sWork, i, 1)
                 If s = "/" Then Exit For
                 sResult = sResult & s
@@ -329,9 +324,8 @@ Public Class cEngine32
     End Function
     Public Sub GETTAVService()
         ReadRegistrys()
-        Dim AppName As String = "TAVUS"
-        Dim Browser As System.Diagnostics.Process = GetBrowser(AppName)
-        If Not Browser Is Nothing Then
+        Dim Service As System.Diagnostics.Process = GetBrowser("TAVUS")
+        If Not Service Is Nothing Then
             URLScannerON = True
             Exit Sub
         End If
@@ -344,9 +338,8 @@ Public Class cEngine32
     End Sub
     Public Sub GETUSBService()
         ReadRegistrys()
-        Dim AppName As String = "TAVUT"
-        Dim Browser As System.Diagnostics.Process = GetBrowser(AppName)
-        If Not Browser Is Nothing Then
+        Dim Service As System.Diagnostics.Process = GetBrowser("TAVUT")
+        If Not Service Is Nothing Then
             USBScannerON = True
             Exit Sub
         End If
@@ -359,9 +352,8 @@ Public Class cEngine32
     End Sub
     Public Sub GETRNTService()
         ReadRegistrys()
-        Dim AppName As String = "TAVRN"
-        Dim Browser As System.Diagnostics.Process = GetBrowser(AppName)
-        If Not Browser Is Nothing Then
+        Dim Service As System.Diagnostics.Process = GetBrowser("TAVRN")
+        If Not Service Is Nothing Then
             RNTScannerON = True
             Exit Sub
         End If
@@ -450,11 +442,10 @@ L0:
         If Err.Number <> 0 Then ZipVirusVault = False
     End Function
 
-    Public Function CekOneFile(ByVal HondaPath1 As String, ByVal BoruPath1 As String, ByVal zipBackupPath1 As String, ByVal isZip As Boolean) As Boolean
+    Public Function CekOneFile(ByVal ScanPath As String, ByVal ShownPath As String, ByVal zipBackupPath1 As String, ByVal isZip As Boolean) As Boolean
         LoadDataBase(pw)
-        Dim nCount As Integer = 0
         Dim i As Integer
-        If Trim(HondaPath1) = "" Then GoTo L2
+        If Trim(ScanPath) = "" Then GoTo L2
         Dim vinfo As New cFileInfo
 
         Dim dtDaoDAOEngine As New OleDb.OleDbCommand
@@ -466,7 +457,7 @@ L0:
             " FROM vdb_virus_collection_head INNER JOIN vdb_virus_collection_detail ON vdb_virus_collection_head.id = vdb_virus_collection_detail.id " & _
             " Where (((vdb_virus_collection_detail.virus_crc_check) = ?)) ORDER BY vdb_virus_collection_head.id;"
         dtDaoDAOEngine.CommandText = strSql
-        dtDaoDAOEngine.Parameters.AddWithValue("?", MD5_Hash(HondaPath1))
+        dtDaoDAOEngine.Parameters.AddWithValue("?", MD5_Hash(ScanPath))
         dtDaoDAOEngine.Connection = dbConn
         dtDaoDB.SelectCommand = dtDaoDAOEngine
         dtDaoRS.Clear()
@@ -478,8 +469,8 @@ L0:
             With vinfo
                 If isZip = True Then
 
-                    .FileName = System.IO.Path.GetFileName(HondaPath1)
-                    .FilePath = BoruPath1
+                    .FileName = System.IO.Path.GetFileName(ScanPath)
+                    .FilePath = ShownPath
                     .VirusClean = ZipVirusVault(zipBackupPath1)
                     If ZipVirusVault(zipBackupPath1) = True Then
 
@@ -488,7 +479,7 @@ L0:
                         onPlayEvent("Quarantine")
                     Else
                         .VirusAction = "QUARANTINE FAILD!"
-                        .BackUpZip = HondaPath1
+                        .BackUpZip = ScanPath
                         onPlayEvent("QuarantineFaild")
                     End If
                     .VirusPakin = zipBackupPath1
@@ -502,27 +493,27 @@ L0:
                 End If
 
                 If isZip = False Then
-                    .FileName = System.IO.Path.GetFileName(HondaPath1)
-                    .FilePath = BoruPath1
-                    .BackUpZip = HondaPath1
+                    .FileName = System.IO.Path.GetFileName(ScanPath)
+                    .FilePath = ShownPath
+                    .BackUpZip = ScanPath
                     Call QuarantineShow()
                     Select Case UCase(NotNull(dtDaoRS.Tables(0).Rows(0)("default_action")))
                         Case "DELETE"
                             On Error Resume Next
-                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), HondaPath1)
-                            System.IO.File.SetAttributes(HondaPath1, IO.FileAttributes.Normal)
+                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), ScanPath)
+                            System.IO.File.SetAttributes(ScanPath, IO.FileAttributes.Normal)
                             onPlayEvent("Delete")
                         Case "QUARANTINE"
-                            .VirusClean = QuarantineFile(NotNull(dtDaoRS.Tables(0).Rows(0)("virus_alias")), HondaPath1)
+                            .VirusClean = QuarantineFile(NotNull(dtDaoRS.Tables(0).Rows(0)("virus_alias")), ScanPath)
                             .VirusPakin = NewQuarintFile
                             onPlayEvent("Quarantine")
                         Case "QUARANTINE-REMOVE"
-                            .VirusClean = QuarantineFile(NotNull(dtDaoRS.Tables(0).Rows(0)("virus_alias")), HondaPath1)
+                            .VirusClean = QuarantineFile(NotNull(dtDaoRS.Tables(0).Rows(0)("virus_alias")), ScanPath)
                             .VirusPakin = NewQuarintFile
-                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), HondaPath1)
+                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), ScanPath)
                             onPlayEvent("QuarantineRemove")
                         Case "BUNDLE"
-                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), HondaPath1)
+                            RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(0)("id_virus")), ScanPath)
                             .VirusClean = True
                             .VirusPakin = NewQuarintFile
                             onPlayEvent("Bundle")
@@ -537,12 +528,12 @@ L0:
                 End If
             End With
 
-            RaiseEvent onVirusFound(HondaPath1, vinfo)
+            RaiseEvent onVirusFound(ScanPath, vinfo)
             Return True
         Else 'Dan cek Heu1
-            Select Case LCase(System.IO.Path.GetExtension(HondaPath1))
+            Select Case LCase(System.IO.Path.GetExtension(ScanPath))
                 Case ".cmd", ".bat", ".vbs", ".htt", ".inf", ".bas", ".html", ".htm", ".pif"
-                    If FileLen(HondaPath1) < 10000000 Then
+                    If FileLen(ScanPath) < 10000000 Then
 
                         If dbConn.State = ConnectionState.Closed Then dbConn.Open()
 
@@ -571,7 +562,7 @@ L0:
                                     nfind(j) = NotNull(dtDaoRS.Tables(0).Rows(i)("virus_like" & j).ToString)
                                 Next
                                 If PFPageUse = True Then
-                                    If NewisFileInfected(HondaPath1, nfind) Then
+                                    If NewisFileInfected(ScanPath, nfind) Then
 
                                         qAction = NotNull(dtDaoRS.Tables(0).Rows(i)("default_action"))
                                         rAlias = NotNull(dtDaoRS.Tables(0).Rows(i)("virus_alias"))
@@ -583,7 +574,7 @@ L0:
                                         GoTo L0
                                     End If
                                 Else
-                                    If isFileInfected(HondaPath1, nfind) Then
+                                    If isFileInfected(ScanPath, nfind) Then
 
                                         qAction = NotNull(dtDaoRS.Tables(0).Rows(i)("default_action"))
                                         rAlias = NotNull(dtDaoRS.Tables(0).Rows(i)("virus_alias"))
@@ -604,27 +595,27 @@ L0:
 L0:
                             onPlayEvent("VirusFound")
                             With vinfo
-                                .FileName = System.IO.Path.GetFileName(HondaPath1)
-                                .FilePath = BoruPath1
-                                .BackUpZip = HondaPath1
+                                .FileName = System.IO.Path.GetFileName(ScanPath)
+                                .FilePath = ShownPath
+                                .BackUpZip = ScanPath
                                 QuarantineShow()
                                 Select Case UCase(qAction)
                                     Case "DELETE"
                                         On Error Resume Next
-                                        RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(i)("id_virus")), HondaPath1)
-                                        System.IO.File.SetAttributes(HondaPath1, IO.FileAttributes.Normal)
+                                        RunningOneSolution(NotNull(dtDaoRS.Tables(0).Rows(i)("id_virus")), ScanPath)
+                                        System.IO.File.SetAttributes(ScanPath, IO.FileAttributes.Normal)
                                         onPlayEvent("Delete")
                                     Case "QUARANTINE"
-                                        .VirusClean = QuarantineFile(rAlias, HondaPath1)
+                                        .VirusClean = QuarantineFile(rAlias, ScanPath)
                                         .VirusPakin = NewQuarintFile
                                         onPlayEvent("Quarantine")
                                     Case "QUARANTINE-REMOVE"
-                                        .VirusClean = QuarantineFile(rAlias, HondaPath1)
+                                        .VirusClean = QuarantineFile(rAlias, ScanPath)
                                         .VirusPakin = NewQuarintFile
-                                        RunningOneSolution(rID, HondaPath1)
+                                        RunningOneSolution(rID, ScanPath)
                                         onPlayEvent("QuarantineRemove")
                                     Case "BUNDLE"
-                                        RunningOneSolution(rID, HondaPath1)
+                                        RunningOneSolution(rID, ScanPath)
                                         .VirusClean = True
                                         .VirusPakin = NewQuarintFile
                                         onPlayEvent("Bundle")
@@ -637,7 +628,7 @@ L0:
                                 .VirusType = rVType
                             End With
 
-                            RaiseEvent onVirusFound(HondaPath1, vinfo)
+                            RaiseEvent onVirusFound(ScanPath, vinfo)
                             CekOneFile = True
                         End If
                         dtDaoDAOEngine.Dispose()
@@ -665,7 +656,6 @@ L2:
         Dim dtDaoRS As New DataSet
         Dim Rscript As String
         Dim Rname As String
-        Dim scriptEngine As New cScript
         Dim sc As New cMain
         Dim aliasArgs(0) As Object
         strSql = "SELECT *  FROM vdb_virus_collection_detail WHERE (id_virus=" & ID & ");"
@@ -727,7 +717,7 @@ L2:
         NewQuarintFile = ""
         Dim dpl As Decimal
         Dim npath As String
-        Dim newrank As String
+        Dim header As String
         If size > 10 Then
             System.IO.File.SetAttributes(FileName, IO.FileAttributes.Normal)
             dpl = Int(size / 2)
@@ -738,17 +728,17 @@ L2:
             FileGet(1, bytes)
             FileGet(1, bytesmaindata)
             FileClose(1)
-            newrank = New String(Chr(0), Len(FileName) + Len(virus) + 2)
-            newrank = virus & Chr(0) & FileName & Chr(0) & Chr(0)
-            dpl = Len(newrank)
+            header = New String(Chr(0), Len(FileName) + Len(virus) + 2)
+            header = virus & Chr(0) & FileName & Chr(0) & Chr(0)
+            dpl = Len(header)
 
-            rsd = size - dpl + Len(newrank)
+            rsd = size - dpl + Len(header)
 
             npath = SystemQuarantine & "\" & Date.Now.Year & " " & Date.Now.Month & " " & Date.Now.Day & " " & Date.Now.Hour & " " & Date.Now.Minute & " " & Date.Now.Second & " " & Int(Rnd() * 255) & ".tq"
             NewQuarintFile = npath
 
             FileOpen(1, npath, OpenMode.Binary, OpenAccess.Write)
-            FilePut(1, newrank)
+            FilePut(1, header)
             FilePut(1, bytesmaindata)
             FilePut(1, bytes)
             FileClose(1)
@@ -757,7 +747,7 @@ L2:
                 QuarantineFile = False
                 onPlayEvent("FileMissing")
                 FileOpen(1, npath, OpenMode.Binary, OpenAccess.Write)
-                FilePut(1, newrank)
+                FilePut(1, header)
                 FilePut(1, bytesmaindata)
                 FilePut(1, bytes)
                 FileClose(1)
@@ -785,7 +775,7 @@ L0:
         Dim FileSize As Integer = LFile.Length
         Dim dpl As Decimal
         Dim Rname As String
-        Dim rankbox As String
+        Dim freeName As String
         Dim n As Integer
         If FileSize > 1 Then
             Rname = New String(Chr(0), 1024)
@@ -793,12 +783,12 @@ L0:
             FileGet(1, Rname)
             FileClose(1)
             Rname = Left(Rname, InStr(1, Rname, Chr(0) & Chr(0), CompareMethod.Binary) - 1)
-            Dim namebg As String() = Split(Rname, Chr(0))
+            Dim headerParts As String() = Split(Rname, Chr(0))
             If Trim(Rname) = "" Then Exit Function
             FileSize = FileSize - (Len(Rname) + 2)
 L2:
-            If IO.File.Exists(namebg(1)) = False Then
-                Dim dfi As String = IO.Path.GetFullPath(namebg(1))
+            If IO.File.Exists(headerParts(1)) = False Then
+                Dim dfi As String = IO.Path.GetFullPath(headerParts(1))
                 If IO.Directory.Exists(dfi) = False Then
                 End If
 
@@ -809,11 +799,11 @@ L2:
 
                 FileOpen(1, FileName, OpenMode.Binary, OpenAccess.Read)
                 FileGet(1, bytesmaindata, Len(Rname) + 3)
-                FileGet(1, bytes, CDec(rsd + Len(Rname) + 4))
+                FileGet(1, bytes, rsd + Len(Rname) + 4)
 
                 FileClose(1)
-                If rankbox <> "" Then Rname = rankbox
-                FileOpen(2, namebg(1), OpenMode.Binary, OpenAccess.Write)
+                If freeName <> "" Then Rname = freeName
+                FileOpen(2, headerParts(1), OpenMode.Binary, OpenAccess.Write)
                 FilePut(2, bytes)
                 FilePut(2, bytesmaindata)
                 FileClose(2)
@@ -828,13 +818,13 @@ L2:
                 Dim replaceThreatsmsg As MsgBoxResult = MsgBox(Replace(Rname, Chr(0), "") & vbNewLine & vbNewLine & "File aready exist, YES button to replace, " & vbNewLine & "NO button to create new filename, CANCEL to abort", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel, "Confirm•" & Chr(0))
                 ' YES writes the file over the one at its path; NO writes it beside that one under the first
                 ' free name "name (n).ext".
-                If replaceThreatsmsg = MsgBoxResult.Yes Then Kill(namebg(1)) : GoTo L2
+                If replaceThreatsmsg = MsgBoxResult.Yes Then Kill(headerParts(1)) : GoTo L2
                 If replaceThreatsmsg = MsgBoxResult.No Then
                     Do
                         n = n + 1
-                        rankbox = IO.Path.ChangeExtension(namebg(1), Nothing) & " (" & n & ")" & IO.Path.GetExtension(namebg(1))
-                    Loop While IO.File.Exists(rankbox)
-                    namebg(1) = rankbox : GoTo L2
+                        freeName = IO.Path.ChangeExtension(headerParts(1), Nothing) & " (" & n & ")" & IO.Path.GetExtension(headerParts(1))
+                    Loop While IO.File.Exists(freeName)
+                    headerParts(1) = freeName : GoTo L2
                 End If
                 If replaceThreatsmsg = MsgBoxResult.Cancel Then
                     Exit Function
@@ -929,7 +919,6 @@ L0:
         Dim done As Boolean
         If FileLength = 0 Then Exit Function
         Dim bitmask() As Boolean
-        Dim nFoundM As Boolean
         Dim bytesArryFind() As String
 
         For i = 0 To UBound(nFind)
@@ -948,11 +937,10 @@ L0:
         Next
 
 
-        nFoundM = False
         For i = 0 To UBound(bitmask)
             If Not bitmask(i) Then
                 If Trim(bytesArryFind(i)) = "" Then
-                    bitmask(i) = 0
+                    bitmask(i) = False
                 Else
                     n = PFpage.SearchInOneFile(FileName, bytesArryFind(i))
                     If n = 1 Then
@@ -963,7 +951,6 @@ L0:
                 End If
             End If
             If Not bitmask(0) Then
-                nFoundM = True
                 Exit For
             End If
         Next
@@ -1227,7 +1214,6 @@ L1:
     ''pass
     Sub GetOSArchitecture()
         Try
-            Dim regkey As Microsoft.Win32.RegistryKey = Nothing
             Dim OSArch As String = "32-Bit"
             Dim mos As New System.Management.ManagementClass("Win32_OperatingSystem")
             For Each mosObj As System.Management.ManagementObject In mos.GetInstances()
@@ -1311,7 +1297,6 @@ L1:
                             Dim ShellWindows As New SHDocVw.ShellWindows
                             Dim ie As SHDocVw.InternetExplorer
                             Dim fileName As String
-                            Dim explorer As Boolean = False
                             For Each ie In ShellWindows
                                 fileName = System.IO.Path.GetFileNameWithoutExtension(ie.FullName).ToLower()
                                 If fileName.Equals("iexplore") Then
@@ -1328,13 +1313,12 @@ L1:
 
                         Case "Mozilla Firefox"
                             Dim AppName As String = "Firefox"
-                            Dim AppName2 As String = "firefox"
-                            Dim Browser As System.Diagnostics.Process = GetBrowser(AppName2)
+                            Dim Browser As System.Diagnostics.Process = GetBrowser("firefox")
                             If Not Browser Is Nothing Then
                                 Dim dde As New NDde.Client.DdeClient(AppName, "WWW_GetWindowInfo")
                                 ' Estabilish the connection
                                 dde.Connect()
-                                Dim arr As String() = dde.Request("URL", Integer.MaxValue).Split(New String() {""","""}, System.StringSplitOptions.RemoveEmptyEntries) '' USUALLY more thatn 25000 ms
+                                dde.Request("URL", Integer.MaxValue) '' USUALLY more thatn 25000 ms
                                 Dim npath As String = My.Application.Info.DirectoryPath & "\Help\Error.html"
                                 ' validate our URL
                                 Dim targetURL As String = ValidateFileURL2(npath)
@@ -1344,9 +1328,7 @@ L1:
                             End If
 
                         Case "Google Chrome"
-                            Dim AppName As String = "Chrome"
-                            Dim AppName2 As String = "chrome"
-                            Dim Browser As System.Diagnostics.Process = GetBrowser(AppName2)
+                            Dim Browser As System.Diagnostics.Process = GetBrowser("chrome")
                             If Not Browser Is Nothing Then
                                 Dim npath As String = My.Application.Info.DirectoryPath & "\Help\Error.html"
                                 System.Diagnostics.Process.Start("chrome", ValidateFileURL(npath))
@@ -1361,7 +1343,6 @@ L1:
                             Dim ShellWindows As New SHDocVw.ShellWindows
                             Dim ie As SHDocVw.InternetExplorer
                             Dim fileName As String
-                            Dim explorer As Boolean = False
                             For Each ie In ShellWindows
                                 fileName = System.IO.Path.GetFileNameWithoutExtension(ie.FullName).ToLower()
                                 If fileName.Equals("iexplore") Then
@@ -1378,15 +1359,14 @@ L1:
 
                         Case "Mozilla Firefox"
                             Dim AppName As String = "Firefox"
-                            Dim AppName2 As String = "firefox"
-                            Dim Browser As System.Diagnostics.Process = GetBrowser(AppName2)
+                            Dim Browser As System.Diagnostics.Process = GetBrowser("firefox")
                             If Not Browser Is Nothing Then
 
 
                                 Dim dde As New NDde.Client.DdeClient(AppName, "WWW_GetWindowInfo")
                                 ' Estabilish the connection
                                 dde.Connect()
-                                Dim arr As String() = dde.Request("URL", Integer.MaxValue).Split(New String() {""","""}, System.StringSplitOptions.RemoveEmptyEntries) '' USUALLY more thatn 25000 ms
+                                dde.Request("URL", Integer.MaxValue) '' USUALLY more thatn 25000 ms
 
 
                                 Dim npath As String = My.Application.Info.DirectoryPath & "\Help\Error.html"
@@ -1399,9 +1379,7 @@ L1:
                                 dde.Disconnect()
                             End If
                         Case "Google Chrome"
-                            Dim AppName As String = "Chrome"
-                            Dim AppName2 As String = "chrome"
-                            Dim Browser As System.Diagnostics.Process = GetBrowser(AppName2)
+                            Dim Browser As System.Diagnostics.Process = GetBrowser("chrome")
                             If Not Browser Is Nothing Then
                                 Dim npath As String = My.Application.Info.DirectoryPath & "\Help\Error.html"
                                 System.Diagnostics.Process.Start("chrome", ValidateFileURL(npath))

@@ -96,7 +96,6 @@ Public Class frmRNT
     Private Sub tmIE_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmIE.Tick
 
         Try
-            Dim tm As String
             Dim iAR() As String
             Dim intCounter As Int16
 
@@ -120,9 +119,7 @@ Public Class frmRNT
             tmIE.Stop()
             tmIE.Enabled = False
             If LastIEPath <> "" Then
-                tm = ""
-                tm = LastIEPath & ""
-                iAR = Split(tm, "|", , CompareMethod.Text)
+                iAR = Split(LastIEPath, "|", , CompareMethod.Text)
                 Application.DoEvents()
 
                 ' Starts at 1 to skip the empty element left by the leading separator.
@@ -174,7 +171,6 @@ Public Class frmRNT
 
         Try
 
-            Dim tm As String
             Dim iAR() As String
             Dim intCounter As Int16
 
@@ -185,9 +181,7 @@ Public Class frmRNT
                 LastIEPath = NowIEPath
 
                 If LastIEPath <> "" Then
-                    tm = ""
-                    tm = LastIEPath & ""
-                    iAR = Split(tm, "|", , CompareMethod.Text)
+                    iAR = Split(LastIEPath, "|", , CompareMethod.Text)
                     ' Lets pending messages run before the scan loop, so UserClose can change
                     ' between folders.
                     Application.DoEvents()

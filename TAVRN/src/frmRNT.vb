@@ -61,7 +61,7 @@ Public Class frmRNT
         Try
             nowScanne = True
             Me.Focus()
-            inCounter += 1S
+            inCounter += 1
             NCount += 1
             If Engine32.CekOneFile(nFileInfo.FilePath, nFileInfo.FilePath, nFileInfo.BackUpZip, False) = False Then
                 AlertWindow.Display(inCounter, nFileInfo.FilePath, "no")
@@ -260,7 +260,7 @@ Public Class frmRNT
             uadp.Fill(udts)
             With nFileInfo
                 ' Counted before the insert, so a failed write still increments infound2.
-                infound2 += 1S
+                infound2 += 1
                 AlertWindow.Display(infound2, .FilePath, "yes")
                 Dim cb As New OleDb.OleDbCommandBuilder(uadp)
                 Dim dr As DataRow

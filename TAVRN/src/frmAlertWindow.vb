@@ -49,9 +49,7 @@ Friend Class frmAlertWindow
             m_lScrnBottom = My.Computer.Screen.WorkingArea.Bottom - 5
             ' This leaves a 5 px right margin for the 320-wide form. Example: Right = 1920 gives X
             ' = 1595.
-            Dim m_lScrnRight As Integer = My.Computer.Screen.WorkingArea.Right - 325
-
-            Me.SetBounds(m_lScrnRight, m_lScrnBottom, 320, 29)
+            Me.SetBounds(My.Computer.Screen.WorkingArea.Right - 325, m_lScrnBottom, 320, 29)
             m_lWindowCount = 1
             Me.TopMost = True
 

@@ -118,7 +118,7 @@ Friend Class frmAlertWindow
         End Set
     End Property
 
-    Public Sub Display(ByVal sCount As Integer, ByVal nUrl As String, ByVal state As String)
+    Public Sub Display(ByVal sCount As Integer, ByVal nPath As String, ByVal state As String)
         Try
             Me.Show()
 
@@ -133,14 +133,14 @@ Friend Class frmAlertWindow
                     ' Refresh repaints at once, so each scan shows even while the UI thread stays
                     ' busy.
                     lblScan.Refresh()
-                    lblURL.Text = nUrl
+                    lblURL.Text = nPath
                     lblURL.Refresh()
                     Return
                 Case "yes"
                     Me.BackgroundImage = New Bitmap(picYes)
                     lblScan.Text = "Found [" & sCount & "]"
                     lblScan.Refresh()
-                    lblURL.Text = nUrl
+                    lblURL.Text = nPath
                     lblURL.Refresh()
                     Return
             End Select

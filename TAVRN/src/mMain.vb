@@ -63,8 +63,8 @@ Module mMain
         dInfo.SetAccessControl(dSecurity)
     End Sub
 
-    Private a1 As Long
-    Private a3 As Long
+    Private StartMillisecond As Long
+    Private StartSecond As Long
     Private a2 As Long
     Private f1 As Long
     Private f2 As Long
@@ -80,10 +80,10 @@ Module mMain
         Dim RegEntry As Boolean
         Try
             RegEntry = False
-            a1 = 0
-            a1 = DateTime.Now.Millisecond
-            a3 = 0
-            a3 = DateTime.Now.Second
+            StartMillisecond = 0
+            StartMillisecond = DateTime.Now.Millisecond
+            StartSecond = 0
+            StartSecond = DateTime.Now.Second
             Using FILE_NAME As New StreamReader(Application.StartupPath + "\regbase.txt")
                 Dim TextLine2 As String
                 Dim SearchChar2 As Integer

@@ -72,11 +72,11 @@ Module mMain
 
 
     ''' <summary>
-    ''' True if any line of regbase.txt contains SearchChar3, ignoring case. For example, "abc.exe"
+    ''' True if any line of regbase.txt contains SearchText, ignoring case. For example, "abc.exe"
     ''' matches a line "X ABC.EXE". A missing or unreadable file shows a message box and returns
     ''' False.
     ''' </summary>
-    Public Function yes_vir_registry(ByVal SearchChar3 As String) As Boolean
+    Public Function yes_vir_registry(ByVal SearchText As String) As Boolean
         Dim RegEntry As Boolean
         Try
             RegEntry = False
@@ -84,25 +84,25 @@ Module mMain
             StartMillisecond = DateTime.Now.Millisecond
             StartSecond = 0
             StartSecond = DateTime.Now.Second
-            Using FILE_NAME As New StreamReader(Application.StartupPath + "\regbase.txt")
-                Dim TextLine2 As String
-                Dim SearchChar2 As Integer
+            Using Reader As New StreamReader(Application.StartupPath + "\regbase.txt")
+                Dim TextLine As String
+                Dim FoundAt As Integer
                 Do
-                    TextLine2 = FILE_NAME.ReadLine()
+                    TextLine = Reader.ReadLine()
                     ' The match is checked before the end-of-file test, and at end of file the
                     ' line is Nothing, which gives 0 here, so the loop ends without a match.
-                    SearchChar2 = InStr(1, UCase(TextLine2), UCase(SearchChar3))
-                    If SearchChar2 <> 0 Then
-                        Dim lvi As New ListViewItem(SearchChar3, 0)
+                    FoundAt = InStr(1, UCase(TextLine), UCase(SearchText))
+                    If FoundAt <> 0 Then
+                        Dim lvi As New ListViewItem(SearchText, 0)
                         lvi.SubItems.Add("HKLM\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Image File Execution Options")
                         lvi.SubItems.Add("Delete")
                         lvi.SubItems.Add("Registry")
                         RegEntry = True
-                        FILE_NAME.Close()
+                        Reader.Close()
                         Exit Do
                     End If
-                    If TextLine2 Is Nothing Then
-                        FILE_NAME.Close()
+                    If TextLine Is Nothing Then
+                        Reader.Close()
                         Exit Do
                     End If
                 Loop

@@ -49,9 +49,7 @@ Friend Class frmAlertWindow
             m_lScrnBottom = My.Computer.Screen.WorkingArea.Bottom - 5
             ' This leaves a 5 px right margin for the 320-wide form. Example: Right = 1920 gives X
             ' = 1595.
-            Dim m_lScrnRight As Integer = My.Computer.Screen.WorkingArea.Right - 325
-
-            Me.SetBounds(m_lScrnRight, m_lScrnBottom, 320, 29)
+            Me.SetBounds(My.Computer.Screen.WorkingArea.Right - 325, m_lScrnBottom, 320, 29)
             m_lWindowCount = 1
             Me.TopMost = True
 
@@ -120,7 +118,7 @@ Friend Class frmAlertWindow
         End Set
     End Property
 
-    Public Sub Display(ByVal sCount As Integer, ByVal nUrl As String, ByVal state As String)
+    Public Sub Display(ByVal sCount As Integer, ByVal nPath As String, ByVal state As String)
         Try
             Me.Show()
 
@@ -135,14 +133,14 @@ Friend Class frmAlertWindow
                     ' Refresh repaints at once, so each scan shows even while the UI thread stays
                     ' busy.
                     lblScan.Refresh()
-                    lblURL.Text = nUrl
+                    lblURL.Text = nPath
                     lblURL.Refresh()
                     Return
                 Case "yes"
                     Me.BackgroundImage = New Bitmap(picYes)
                     lblScan.Text = "Found [" & sCount & "]"
                     lblScan.Refresh()
-                    lblURL.Text = nUrl
+                    lblURL.Text = nPath
                     lblURL.Refresh()
                     Return
             End Select

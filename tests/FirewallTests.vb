@@ -45,17 +45,23 @@ Public Class FirewallTests
 
     <Fact>
     Public Sub ProcessListsHoldTheRunningProcesses()
-        Dim self As Process = Process.GetCurrentProcess()
-        Dim firewall As New TFirewall.TFireWallClass()
-        Dim view As New ListView
-        firewall.enumproc(view)
-        Dim row As ListViewItem = view.Items.Cast(Of ListViewItem)().Single(Function(r) r.SubItems(1).Text = CStr(self.Id))
-        Assert.Equal(self.ProcessName, row.Text)
-        Assert.Equal(CStr(self.Threads.Count), row.SubItems(2).Text)
-        Assert.Equal(self.MainModule.FileName, row.SubItems(3).Text)
-        Dim combo As New ComboBox
-        firewall.GetprocCMB(combo)
-        Assert.Contains(self.ProcessName, combo.Items.Cast(Of String)())
+        ' A process of one thread, whose count cannot change while the list is read.
+        Using listed As Process = Process.Start("/bin/sleep", "60")
+            Try
+                Dim firewall As New TFirewall.TFireWallClass()
+                Dim view As New ListView
+                firewall.enumproc(view)
+                Dim row As ListViewItem = view.Items.Cast(Of ListViewItem)().Single(Function(r) r.SubItems(1).Text = CStr(listed.Id))
+                Assert.Equal(listed.ProcessName, row.Text)
+                Assert.Equal("1", row.SubItems(2).Text)
+                Assert.Equal(listed.MainModule.FileName, row.SubItems(3).Text)
+                Dim combo As New ComboBox
+                firewall.GetprocCMB(combo)
+                Assert.Contains(listed.ProcessName, combo.Items.Cast(Of String)())
+            Finally
+                listed.Kill()
+            End Try
+        End Using
     End Sub
 
     ''' <summary>

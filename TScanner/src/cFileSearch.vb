@@ -103,7 +103,7 @@ Public Class cFileSearch
             '[File Scanning]
 
             For Each xfil As String In .GetFiles(SearchPath)
-                Engine32.onScanLog("File Scanning true:", xfil.ToString)
+                Engine32.onScanLog("File Scanning true:", xfil)
 
                 If stop_Scan Then Exit Sub
 
@@ -715,16 +715,16 @@ Public Class cFileSearch
         If LCase(ab) <> LCase("0") And LCase(ab) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp", "Disabled", "0")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp"
                 .FixState = "Disabled"
                 .ExpandValue = ab & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp"
                 .FixState = "Disabled"
                 .ExpandValue = ab & " - Scan"
             End With
@@ -736,16 +736,16 @@ Public Class cFileSearch
         If LCase(AA) <> LCase("0") And LCase(AA) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegistryTools", "0")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Registry Tools"
                 .ExpandValue = AA & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Registry Tools"
                 .ExpandValue = AA & " - Scan"
             End With
@@ -757,16 +757,16 @@ Public Class cFileSearch
         If LCase(sss) <> LCase("0") And LCase(sss) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableTaskMgr", "0")
             With cRegdat 'stores in cregdat class
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
                 .ExpandValue = sss & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
             With cRegdat 'stores in cregdat class
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
                 .ExpandValue = sss & " - Scan"
             End With
@@ -778,16 +778,16 @@ Public Class cFileSearch
         If LCase(ss4) <> LCase("0") And LCase(ss4) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegedit", "0")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Regedit Tool"
                 .ExpandValue = ss4 & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Regedit Tool"
                 .ExpandValue = ss4 & " - Scan"
             End With
@@ -798,16 +798,16 @@ Public Class cFileSearch
         If LCase(sss6) <> LCase("0") And LCase(sss6) <> LCase("00000000") Then
             Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Policies\Explorer", "restrictrun", "0")
             With cRegdat
-                .UserRootKey = "HKEY_CURRENT_USER".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer".ToString
+                .UserRootKey = "HKEY_CURRENT_USER"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer"
                 .FixState = "Restrict Run"
                 .ExpandValue = sss6 & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_CURRENT_USER".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer".ToString
+                .UserRootKey = "HKEY_CURRENT_USER"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer"
                 .FixState = "Restrict Run"
                 .ExpandValue = sss6 & " - Scan"
             End With
@@ -887,16 +887,16 @@ Public Class cFileSearch
             Err.Clear()
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Shell", "Explorer.exe")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Explorer"
                 .ExpandValue = ab & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
             RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Explorer"
                 .ExpandValue = ab & " - Scan"
             End With
@@ -911,16 +911,16 @@ Public Class cFileSearch
             Err.Clear()
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Userinit", "userinit.exe")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Userinit"
                 .ExpandValue = a2 & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
             RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Userinit"
                 .ExpandValue = a2 & " - Scan"
             End With
@@ -934,16 +934,16 @@ Public Class cFileSearch
             Err.Clear()
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "UIHost", "logonui.exe")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "logonui"
                 .ExpandValue = aa4 & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
             RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "logonui"
                 .ExpandValue = aa4 & " - Scan"
             End With
@@ -955,8 +955,8 @@ Public Class cFileSearch
         My.Computer.Registry.CurrentUser.DeleteSubKeyTree("Software\Microsoft\Windows\CurrentVersion\Explorer\MountPoints2")
         My.Computer.Registry.CurrentUser.Close()
         With cRegdat
-            .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-            .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+            .UserRootKey = "HKEY_LOCAL_MACHINE"
+            .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
             .FixState = "Explorer\MountPoints2"
             .ExpandValue = ab & " - Delete"
         End With
@@ -964,8 +964,8 @@ Public Class cFileSearch
         My.Computer.Registry.Users.DeleteSubKeyTree(".DEFAULT\Software\Microsoft\Windows\CurrentVersion\Explorer\MountPoints2")
         My.Computer.Registry.Users.Close()
         With cRegdat
-            .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-            .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+            .UserRootKey = "HKEY_LOCAL_MACHINE"
+            .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
             .FixState = "Explorer\MountPoints2"
             .ExpandValue = ab & " - Delete"
         End With
@@ -1006,7 +1006,7 @@ Public Class cFileSearch
         With My.Computer.FileSystem
             If stop_Scan Then Exit Sub
             For Each xfilz As String In .GetFiles(SearchFolder)
-                Engine32.onScanLog("Folder Scanning true:", xfilz.ToString)
+                Engine32.onScanLog("Folder Scanning true:", xfilz)
 
                 If stop_Scan Then Exit Sub
                 If gt_extension_zip(IO.Path.GetExtension(xfilz)) Then

@@ -82,7 +82,6 @@ Public Class cFileSearch
         rimDir = SearchPath
 
         Dim di As IO.DirectoryInfo
-        Dim fi As IO.FileInfo
         Dim cFInfo As New cFileInfo
         Dim diFile As IO.FileInfo
         di = My.Computer.FileSystem.GetDirectoryInfo(SearchPath)
@@ -339,8 +338,6 @@ Public Class cFileSearch
     ''' </summary>
     Public Function gt_extension_link(ByVal ag As String) As Boolean
         On Error GoTo 200
-        Dim vvz As String = LCase(ag)
-        Dim dd2 As Boolean = False
         Dim v2 As String = LCase(ag)
         Select Case v2
             Case LCase(".lnk")
@@ -490,7 +487,6 @@ Public Class cFileSearch
     Public Sub ReadlnkFiles(ByVal linktfile As String, ByVal pr1 As String, ByVal Component1 As String)
         On Error GoTo 100
 
-        Dim sf As New cFileInfo
         Dim path As String
         Dim ext As String
         Dim name As String
@@ -675,14 +671,11 @@ Public Class cFileSearch
 
     End Sub
     Shared Sub PrintKeys(ByVal rkey As Microsoft.Win32.RegistryKey)
-        Dim c As Integer
         Dim skey As String
         Dim N_skey() As String
         N_skey = rkey.GetSubKeyNames()
-        c = 0
         For Each skey In N_skey
             chk_debug(skey)
-            c = c + 1
         Next skey
 
     End Sub
@@ -984,7 +977,6 @@ Public Class cFileSearch
     Public Function lnk_Access_FileSystem(ByVal ag As String) As Boolean
         On Error GoTo 200
 
-        Dim dd3 As Boolean = False
         Dim v3 As String = ag
         If v3.Contains("cmd.exe") Then Return True
         If v3.Contains("regsvr32.exe") Then Return True

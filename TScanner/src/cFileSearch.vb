@@ -316,9 +316,7 @@ Public Class cFileSearch
         ' entries must be lowercase with a leading dot to match. An empty list means nothing is
         ' treated as an archive.
         If UnpackFormats <> "" Then
-            Dim CurExt As String = ""
-            CurExt = UnpackFormats & ""
-            arrExt = Split(CurExt, "|", , CompareMethod.Text)
+            arrExt = Split(UnpackFormats, "|", , CompareMethod.Text)
             Dim lngCount As Short
             For lngCount = 0 To UBound(arrExt)
                 If vvz = arrExt(lngCount) Then
@@ -338,8 +336,7 @@ Public Class cFileSearch
     ''' </summary>
     Public Function gt_extension_link(ByVal ag As String) As Boolean
         On Error GoTo 200
-        Dim v2 As String = LCase(ag)
-        Select Case v2
+        Select Case LCase(ag)
             Case LCase(".lnk")
                 Return True
         End Select
@@ -977,10 +974,9 @@ Public Class cFileSearch
     Public Function lnk_Access_FileSystem(ByVal ag As String) As Boolean
         On Error GoTo 200
 
-        Dim v3 As String = ag
-        If v3.Contains("cmd.exe") Then Return True
-        If v3.Contains("regsvr32.exe") Then Return True
-        If v3.Contains("rundll32.exe") Then Return True
+        If ag.Contains("cmd.exe") Then Return True
+        If ag.Contains("regsvr32.exe") Then Return True
+        If ag.Contains("rundll32.exe") Then Return True
 
         Exit Function
 
@@ -1052,8 +1048,7 @@ Public Class cFileSearch
     Public Function gt_exe(ByVal ag As String) As Boolean
         Try
             gt_exe = False
-            Dim v3 As String = LCase(ag)
-            Select Case v3
+            Select Case LCase(ag)
 
                 Case LCase(".exe")
                     gt_exe = True

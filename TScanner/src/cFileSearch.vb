@@ -199,14 +199,14 @@ Public Class cFileSearch
 200:
         Resume Next
     End Sub
-    Public Function getmyfileatr(ByVal diFile As String) As Boolean
+    Public Function getmyfileatr(ByVal FilePath As String) As Boolean
         Try
 
             ' The branches go from the widest attribute combination to the narrowest, and the
             ' first match exits. Each readable file therefore adds exactly one to mintTotalFiles
             ' and lands in one bucket. Example: Hidden+System+Archive without Compressed takes the
             ' Hidden+System branch, so mintArchive is not incremented.
-            If (IO.File.GetAttributes(diFile) And (IO.FileAttributes.Hidden Or IO.FileAttributes.System Or IO.FileAttributes.Archive Or IO.FileAttributes.Compressed)) = (IO.FileAttributes.Hidden Or IO.FileAttributes.System Or IO.FileAttributes.Archive Or IO.FileAttributes.Compressed) Then
+            If (IO.File.GetAttributes(FilePath) And (IO.FileAttributes.Hidden Or IO.FileAttributes.System Or IO.FileAttributes.Archive Or IO.FileAttributes.Compressed)) = (IO.FileAttributes.Hidden Or IO.FileAttributes.System Or IO.FileAttributes.Archive Or IO.FileAttributes.Compressed) Then
                 mMain.mintCompressedFiles = mMain.mintCompressedFiles + 1
                 mMain.mintHiddenFiles = mMain.mintHiddenFiles + 1
                 mMain.mintSystemFiles = mMain.mintSystemFiles + 1
@@ -218,7 +218,7 @@ Public Class cFileSearch
             End If
 
 
-            If (IO.File.GetAttributes(diFile) And (IO.FileAttributes.Hidden Or IO.FileAttributes.System)) = (IO.FileAttributes.Hidden Or IO.FileAttributes.System) Then
+            If (IO.File.GetAttributes(FilePath) And (IO.FileAttributes.Hidden Or IO.FileAttributes.System)) = (IO.FileAttributes.Hidden Or IO.FileAttributes.System) Then
                 mMain.mintHiddenFiles = mMain.mintHiddenFiles + 1
                 mMain.mintSystemFiles = mMain.mintSystemFiles + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
@@ -227,7 +227,7 @@ Public Class cFileSearch
 
             End If
 
-            If (IO.File.GetAttributes(diFile) And IO.FileAttributes.Hidden) = IO.FileAttributes.Hidden Then
+            If (IO.File.GetAttributes(FilePath) And IO.FileAttributes.Hidden) = IO.FileAttributes.Hidden Then
                 mMain.mintHiddenFiles = mMain.mintHiddenFiles + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
                 getmyfileatr = True
@@ -235,7 +235,7 @@ Public Class cFileSearch
 
             End If
 
-            If (IO.File.GetAttributes(diFile) And IO.FileAttributes.System) = IO.FileAttributes.System Then
+            If (IO.File.GetAttributes(FilePath) And IO.FileAttributes.System) = IO.FileAttributes.System Then
 
                 mMain.mintSystemFiles = mMain.mintSystemFiles + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
@@ -244,7 +244,7 @@ Public Class cFileSearch
 
             End If
 
-            If (IO.File.GetAttributes(diFile) And IO.FileAttributes.Archive) = IO.FileAttributes.Archive Then
+            If (IO.File.GetAttributes(FilePath) And IO.FileAttributes.Archive) = IO.FileAttributes.Archive Then
                 mMain.mintArchive = mMain.mintArchive + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
                 getmyfileatr = True
@@ -252,7 +252,7 @@ Public Class cFileSearch
 
             End If
 
-            If (IO.File.GetAttributes(diFile) And IO.FileAttributes.Compressed) = IO.FileAttributes.Compressed Then
+            If (IO.File.GetAttributes(FilePath) And IO.FileAttributes.Compressed) = IO.FileAttributes.Compressed Then
 
                 mMain.mintCompressedFiles = mMain.mintCompressedFiles + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
@@ -262,7 +262,7 @@ Public Class cFileSearch
 
             End If
 
-            If (IO.File.GetAttributes(diFile) And IO.FileAttributes.Encrypted) = IO.FileAttributes.Encrypted Then
+            If (IO.File.GetAttributes(FilePath) And IO.FileAttributes.Encrypted) = IO.FileAttributes.Encrypted Then
                 mMain.mintEncr = mMain.mintEncr + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
                 getmyfileatr = True
@@ -283,16 +283,16 @@ Public Class cFileSearch
         End Try
     End Function
     ''' <summary>
-    ''' ag must include the leading dot, as Path.GetExtension returns it. Matching is exact after
+    ''' Extension must include the leading dot, as Path.GetExtension returns it. Matching is exact after
     ''' lowercasing, and an empty extension matches nothing.
     ''' </summary>
-    Public Function gt_extension_Scan(ByVal ag As String) As Boolean
+    Public Function gt_extension_Scan(ByVal Extension As String) As Boolean
         Try
             Dim isValid As Boolean = False
-            Dim CurExt As String = LCase(".386|.BAT|.BIN|.BTM|.CLA|.COM|.CSC|.DLL|.DRV|.EXE|.EX_|.OCX|.OV?|.PIF|.SYS|.VXD|.CSH|.DOC|.DOT|.HLP|.HTA|.HTM|.HTML|.HTT|.INF|.INI|.JS|.JSE|.JTD|.MDB|.MP?|.MSO|.ODB|.OBT|.PL|.PM|.POT|.PPS|.PPT|.RTF|.SH|.SHB|.SHS|.SMM|.VBE|.VBS|.VSD|.VSS|.VST|.WSF|.WSH|.XLA|.XLS|.SCR|.SC_|.TMP|.JPG|.REG|.PIF|.LNK|.CPL")
-            Dim cur_ext As String = LCase(ag)
+            Dim ExtList As String = LCase(".386|.BAT|.BIN|.BTM|.CLA|.COM|.CSC|.DLL|.DRV|.EXE|.EX_|.OCX|.OV?|.PIF|.SYS|.VXD|.CSH|.DOC|.DOT|.HLP|.HTA|.HTM|.HTML|.HTT|.INF|.INI|.JS|.JSE|.JTD|.MDB|.MP?|.MSO|.ODB|.OBT|.PL|.PM|.POT|.PPS|.PPT|.RTF|.SH|.SHB|.SHS|.SMM|.VBE|.VBS|.VSD|.VSS|.VST|.WSF|.WSH|.XLA|.XLS|.SCR|.SC_|.TMP|.JPG|.REG|.PIF|.LNK|.CPL")
+            Dim cur_ext As String = LCase(Extension)
             gt_extension_Scan = False
-            Dim arrExt() As String = Split(CurExt, "|", , CompareMethod.Text)
+            Dim arrExt() As String = Split(ExtList, "|", , CompareMethod.Text)
             Dim lngCount As Short
             For lngCount = 0 To UBound(arrExt)
                 If cur_ext = arrExt(lngCount) Then
@@ -307,11 +307,11 @@ Public Class cFileSearch
     ''' <summary>
     ''' Returns True only for an exact match against one UnpackFormats entry.
     ''' </summary>
-    Public Function gt_extension_zip(ByVal ag As String) As Boolean
+    Public Function gt_extension_zip(ByVal Extension As String) As Boolean
         On Error GoTo 200
-        Dim vvz As String = LCase(ag)
+        Dim cur_ext As String = LCase(Extension)
         Dim arrExt() As String
-        Dim dd2 As Boolean = False
+        Dim isValid As Boolean = False
         ' UnpackFormats is a "|"-separated list. Only the incoming extension is lowercased, so its
         ' entries must be lowercase with a leading dot to match. An empty list means nothing is
         ' treated as an archive.
@@ -319,14 +319,14 @@ Public Class cFileSearch
             arrExt = Split(UnpackFormats, "|", , CompareMethod.Text)
             Dim lngCount As Short
             For lngCount = 0 To UBound(arrExt)
-                If vvz = arrExt(lngCount) Then
-                    dd2 = True
+                If cur_ext = arrExt(lngCount) Then
+                    isValid = True
                 End If
             Next
         Else
-            dd2 = False
+            isValid = False
         End If
-        Return dd2
+        Return isValid
 200:
         If Err.Number > 0 Then Engine32.onLog("TScanner : gt extension zip", Err.Description)
     End Function
@@ -334,9 +334,9 @@ Public Class cFileSearch
     ''' Only ".lnk" in any letter case gives True. Every other extension, including empty, gives
     ''' False.
     ''' </summary>
-    Public Function gt_extension_link(ByVal ag As String) As Boolean
+    Public Function gt_extension_link(ByVal Extension As String) As Boolean
         On Error GoTo 200
-        Select Case LCase(ag)
+        Select Case LCase(Extension)
             Case LCase(".lnk")
                 Return True
         End Select
@@ -971,12 +971,12 @@ Public Class cFileSearch
     ''' Case-sensitive substring tests anywhere in the path, so "CMD.EXE" does not match. Returns
     ''' False when none of the three names appears.
     ''' </summary>
-    Public Function lnk_Access_FileSystem(ByVal ag As String) As Boolean
+    Public Function lnk_Access_FileSystem(ByVal TargetPath As String) As Boolean
         On Error GoTo 200
 
-        If ag.Contains("cmd.exe") Then Return True
-        If ag.Contains("regsvr32.exe") Then Return True
-        If ag.Contains("rundll32.exe") Then Return True
+        If TargetPath.Contains("cmd.exe") Then Return True
+        If TargetPath.Contains("regsvr32.exe") Then Return True
+        If TargetPath.Contains("rundll32.exe") Then Return True
 
         Exit Function
 
@@ -1045,10 +1045,10 @@ Public Class cFileSearch
     ''' Accepts seven extensions, each with its leading dot, in any letter case. Any other value,
     ''' including empty, returns False.
     ''' </summary>
-    Public Function gt_exe(ByVal ag As String) As Boolean
+    Public Function gt_exe(ByVal Extension As String) As Boolean
         Try
             gt_exe = False
-            Select Case LCase(ag)
+            Select Case LCase(Extension)
 
                 Case LCase(".exe")
                     gt_exe = True

@@ -349,54 +349,54 @@ Public Class cFileSearch
     Public Sub unpackFiles(ByVal zipetfile As String, ByVal pr1 As String, ByVal Component1 As String)
 
         On Error GoTo 100
-        Dim fstrFirstPass, fstrSecndPass As String
-        fstrFirstPass = System.IO.Path.GetFileNameWithoutExtension(zipetfile)
+        Dim ArchiveName, ExtractionFolder As String
+        ArchiveName = System.IO.Path.GetFileNameWithoutExtension(zipetfile)
         ' The extraction folder is %TEMP%\tav\ plus the archive name without extension. Two
         ' archives with the same base name, such as a.zip and a.rar, share %TEMP%\tav\a.
-        fstrSecndPass = My.Application.GetEnvironmentVariable("TEMP") & "\tav\" & fstrFirstPass
+        ExtractionFolder = My.Application.GetEnvironmentVariable("TEMP") & "\tav\" & ArchiveName
         Dim sf As New cFileInfo
         Dim di0 As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(zipetfile)
-        Dim ff As String = ""
-        Dim filesx As String
+        Dim ArchiveTag As String = ""
+        Dim ExtractedFile As String
         Select Case LCase(System.IO.Path.GetExtension(zipetfile))
 
             Case LCase(".zip")
-                ff = "UPZip//"
+                ArchiveTag = "UPZip//"
             Case LCase(".rar")
-                ff = "UPRar//"
+                ArchiveTag = "UPRar//"
             Case LCase(".LZH")
-                ff = "UPLzh//"
+                ArchiveTag = "UPLzh//"
             Case LCase(".LHA")
-                ff = "UPLha//"
+                ArchiveTag = "UPLha//"
             Case LCase(".cab")
-                ff = "UPCab//"
+                ArchiveTag = "UPCab//"
             Case LCase(".GZIP")
-                ff = "UPGzip//"
+                ArchiveTag = "UPGzip//"
             Case LCase(".TAR")
-                ff = "UPTar//"
+                ArchiveTag = "UPTar//"
             Case LCase(".ARJ")
-                ff = "UPArj//"
+                ArchiveTag = "UPArj//"
             Case LCase(".WIM")
-                ff = "UPWim//"
+                ArchiveTag = "UPWim//"
 
             Case LCase(".EXE")
-                ff = "UPX//"
+                ArchiveTag = "UPX//"
             Case LCase(".7z")
-                ff = "UP7z//"
+                ArchiveTag = "UP7z//"
             Case LCase(".iso")
-                ff = "UPIso//"
+                ArchiveTag = "UPIso//"
             Case LCase(".nrg")
-                ff = "UPNrg//"
+                ArchiveTag = "UPNrg//"
             Case LCase(".daa")
-                ff = "UPDaa//"
+                ArchiveTag = "UPDaa//"
             Case LCase(".ace")
-                ff = "UPAce//"
+                ArchiveTag = "UPAce//"
             Case LCase(".bz2")
-                ff = "UPBz2//"
+                ArchiveTag = "UPBz2//"
             Case LCase(".gz")
-                ff = "UPGz//"
+                ArchiveTag = "UPGz//"
             Case LCase(".uue")
-                ff = "UPUue//"
+                ArchiveTag = "UPUue//"
 
         End Select
 
@@ -407,7 +407,7 @@ Public Class cFileSearch
         ' From here on, errors resume at the next statement instead of being logged through label
         ' 100.
         On Error GoTo 200
-        Dim X1 As New SevenZipExtractor(zipetfile)
+        Dim extractor As New SevenZipExtractor(zipetfile)
         With sf
             .FileName = zipetfile
             .FilePath = zipetfile & "//"
@@ -415,24 +415,24 @@ Public Class cFileSearch
             .VirusScan = True
         End With
 
-        RaiseEvent onUPX(ff, sf)
+        RaiseEvent onUPX(ArchiveTag, sf)
         If stop_Scan Then Exit Sub
 
-        Dim X2 As Integer = 0
-        For X2 = 0 To X1.ArchiveFileData.Count - 1
-            ' Entries that would land outside fstrSecndPass are never extracted or reported.
-            If Not EntryStaysInFolder(fstrSecndPass, X1.ArchiveFileData(X2).FileName) Then Continue For
+        Dim EntryIndex As Integer = 0
+        For EntryIndex = 0 To extractor.ArchiveFileData.Count - 1
+            ' Entries that would land outside ExtractionFolder are never extracted or reported.
+            If Not EntryStaysInFolder(ExtractionFolder, extractor.ArchiveFileData(EntryIndex).FileName) Then Continue For
             ' Extracts one entry at a time by its archive index, so each file is on disk before
             ' its onSearch event is raised.
-            X1.ExtractFiles(fstrSecndPass, New Int32() {X1.ArchiveFileData(X2).Index})
-            filesx = fstrSecndPass & "\" & X1.ArchiveFileData(X2).FileName
+            extractor.ExtractFiles(ExtractionFolder, New Int32() {extractor.ArchiveFileData(EntryIndex).Index})
+            ExtractedFile = ExtractionFolder & "\" & extractor.ArchiveFileData(EntryIndex).FileName
 
             With sf 'stores in cfile class
-                .FileName = System.IO.Path.GetFileName(filesx)
+                .FileName = System.IO.Path.GetFileName(ExtractedFile)
                 ' FilePath is a display path "archive//entry". FileZipPath is the real extracted
                 ' file and BackUpZip the archive it came from.
-                .FilePath = zipetfile & "//" & X1.ArchiveFileData(X2).FileName
-                .FileZipPath = filesx
+                .FilePath = zipetfile & "//" & extractor.ArchiveFileData(EntryIndex).FileName
+                .FileZipPath = ExtractedFile
                 .BackUpZip = zipetfile
                 .FileZipFile = True
                 ' This holds the archive's length, so every entry of one archive reports the same
@@ -440,7 +440,7 @@ Public Class cFileSearch
                 .FileSize = di0.Length
                 .VirusScan = True
             End With
-            RaiseEvent onSearch(ff & X1.ArchiveFileData(X2).FileName, sf)
+            RaiseEvent onSearch(ArchiveTag & extractor.ArchiveFileData(EntryIndex).FileName, sf)
 
             ' Waits 10 ms per entry, so an archive of 1000 entries takes at least 10 seconds.
             System.Threading.Thread.Sleep(10)
@@ -448,7 +448,7 @@ Public Class cFileSearch
         Next
 200:
         Resume Next
-        DeletePermantly(fstrSecndPass)
+        DeletePermantly(ExtractionFolder)
         Exit Sub
 100:
         If Err.Number > 0 Then Engine32.onLog("TScanner : unpack Files", Err.Description)

@@ -690,25 +690,25 @@ Public Class cFileSearch
 
         ' One cRegInfo instance is refilled and raised for every check in this method.
         Dim cRegdat As New cRegInfo
-        Dim ab As String
-        Dim AA As String
-        Dim sss As String
-        Dim ss4 As String
-        Dim ss5 As String
-        Dim sss6 As String
-        Dim ss6 As String
+        Dim winOldAppDisabled As String
+        Dim disableRegistryTools As String
+        Dim disableTaskMgr As String
+        Dim disableRegedit As String
+        Dim userDisableTaskMgr As String
+        Dim restrictRun As String
+        Dim disableSR As String
 
-        ab = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp", "Disabled", "0"), String)
+        winOldAppDisabled = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp", "Disabled", "0"), String)
 
         ' A missing value reads as the default "0". Both "0" and "00000000" count as unset, and
         ' anything else is overwritten with the string "0".
-        If LCase(ab) <> LCase("0") And LCase(ab) <> LCase("00000000") Then
+        If LCase(winOldAppDisabled) <> LCase("0") And LCase(winOldAppDisabled) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp", "Disabled", "0")
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp"
                 .FixState = "Disabled"
-                .ExpandValue = ab & " - Fixed"
+                .ExpandValue = winOldAppDisabled & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -716,20 +716,20 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp"
                 .FixState = "Disabled"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = winOldAppDisabled & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        AA = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegistryTools", "0"), String)
+        disableRegistryTools = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegistryTools", "0"), String)
 
-        If LCase(AA) <> LCase("0") And LCase(AA) <> LCase("00000000") Then
+        If LCase(disableRegistryTools) <> LCase("0") And LCase(disableRegistryTools) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegistryTools", "0")
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Registry Tools"
-                .ExpandValue = AA & " - Fixed"
+                .ExpandValue = disableRegistryTools & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -737,20 +737,20 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Registry Tools"
-                .ExpandValue = AA & " - Scan"
+                .ExpandValue = disableRegistryTools & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        sss = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableTaskMgr", "0"), String)
+        disableTaskMgr = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableTaskMgr", "0"), String)
 
-        If LCase(sss) <> LCase("0") And LCase(sss) <> LCase("00000000") Then
+        If LCase(disableTaskMgr) <> LCase("0") And LCase(disableTaskMgr) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableTaskMgr", "0")
             With cRegdat 'stores in cregdat class
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
-                .ExpandValue = sss & " - Fixed"
+                .ExpandValue = disableTaskMgr & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -758,20 +758,20 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
-                .ExpandValue = sss & " - Scan"
+                .ExpandValue = disableTaskMgr & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        ss4 = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegedit", "0"), String)
+        disableRegedit = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegedit", "0"), String)
 
-        If LCase(ss4) <> LCase("0") And LCase(ss4) <> LCase("00000000") Then
+        If LCase(disableRegedit) <> LCase("0") And LCase(disableRegedit) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegedit", "0")
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Regedit Tool"
-                .ExpandValue = ss4 & " - Fixed"
+                .ExpandValue = disableRegedit & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -779,19 +779,19 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Regedit Tool"
-                .ExpandValue = ss4 & " - Scan"
+                .ExpandValue = disableRegedit & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        sss6 = CType(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Policies\Explorer", "restrictrun", "0"), String)
-        If LCase(sss6) <> LCase("0") And LCase(sss6) <> LCase("00000000") Then
+        restrictRun = CType(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Policies\Explorer", "restrictrun", "0"), String)
+        If LCase(restrictRun) <> LCase("0") And LCase(restrictRun) <> LCase("00000000") Then
             Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Policies\Explorer", "restrictrun", "0")
             With cRegdat
                 .UserRootKey = "HKEY_CURRENT_USER"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer"
                 .FixState = "Restrict Run"
-                .ExpandValue = sss6 & " - Fixed"
+                .ExpandValue = restrictRun & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -799,13 +799,13 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_CURRENT_USER"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer"
                 .FixState = "Restrict Run"
-                .ExpandValue = sss6 & " - Scan"
+                .ExpandValue = restrictRun & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        ss5 = CType(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableTaskMgr", "0"), String)
-        If LCase(ss5) <> LCase("0") And LCase(ss5) <> LCase("00000000") Then
+        userDisableTaskMgr = CType(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableTaskMgr", "0"), String)
+        If LCase(userDisableTaskMgr) <> LCase("0") And LCase(userDisableTaskMgr) <> LCase("00000000") Then
             Dim k As Microsoft.Win32.RegistryKey
             ' CreateSubKey opens the key, or creates it if absent, before the value is written.
             k = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Policies\System")
@@ -816,7 +816,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_CURRENT_USER"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
-                .ExpandValue = ss5 & " - Fixed"
+                .ExpandValue = userDisableTaskMgr & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
 
@@ -825,22 +825,22 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_CURRENT_USER"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
-                .ExpandValue = ss5 & " - Scan"
+                .ExpandValue = userDisableTaskMgr & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
 
-        ss6 = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore", "DisableSR", "0"), String)
+        disableSR = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore", "DisableSR", "0"), String)
 
-        If LCase(ss6) <> LCase("0") And LCase(ss6) <> LCase("00000000") Then
+        If LCase(disableSR) <> LCase("0") And LCase(disableSR) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore", "DisableSR", "0")
 
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore"
                 .FixState = "Disable SR"
-                .ExpandValue = ss6 & " - Fixed"
+                .ExpandValue = disableSR & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -848,7 +848,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore"
                 .FixState = "Disable SR"
-                .ExpandValue = ss6 & " - Scan"
+                .ExpandValue = disableSR & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
@@ -864,14 +864,14 @@ Public Class cFileSearch
         ' one runs.
         On Error Resume Next
         Dim cRegdat As New cRegInfo
-        Dim ab As String
+        Dim winlogonShell As String
         ' The default "hello" is used when Shell is missing. It never equals an accepted form, so
         ' a missing value is rewritten. Accepted forms are "explorer.exe" and
         ' %windir%\explorer.exe, compared case-insensitively.
-        ab = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Shell", "hello"), String)
+        winlogonShell = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Shell", "hello"), String)
 
 
-        If LCase(ab) <> LCase("Explorer.exe") And LCase(ab) <> LCase(My.Application.GetEnvironmentVariable("windir") & "\explorer.exe") Then
+        If LCase(winlogonShell) <> LCase("Explorer.exe") And LCase(winlogonShell) <> LCase(My.Application.GetEnvironmentVariable("windir") & "\explorer.exe") Then
             ' Without the right to write the machine's values (an account that is not an administrator)
             ' the write fails and the value stays as it was: it is then reported as Failed, not Fixed.
             Err.Clear()
@@ -880,7 +880,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Explorer"
-                .ExpandValue = ab & If(Err.Number = 0, " - Fixed", " - Failed")
+                .ExpandValue = winlogonShell & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
             RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
@@ -888,15 +888,15 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Explorer"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = winlogonShell & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
 
-        Dim a2 As String
-        a2 = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Userinit", "hello"), String)
-        If LCase(a2) <> LCase("userinit.exe") And LCase(a2) <> LCase(My.Application.GetEnvironmentVariable("windir") & "\system32\userinit.exe") Then
+        Dim userinit As String
+        userinit = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Userinit", "hello"), String)
+        If LCase(userinit) <> LCase("userinit.exe") And LCase(userinit) <> LCase(My.Application.GetEnvironmentVariable("windir") & "\system32\userinit.exe") Then
 
             Err.Clear()
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Userinit", "userinit.exe")
@@ -904,7 +904,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Userinit"
-                .ExpandValue = a2 & If(Err.Number = 0, " - Fixed", " - Failed")
+                .ExpandValue = userinit & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
             RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
@@ -912,22 +912,22 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Userinit"
-                .ExpandValue = a2 & " - Scan"
+                .ExpandValue = userinit & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        Dim aa4 As String
-        aa4 = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "UIHost", "hello"), String)
+        Dim uiHost As String
+        uiHost = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "UIHost", "hello"), String)
 
-        If LCase(aa4) <> LCase("logonui.exe") Then
+        If LCase(uiHost) <> LCase("logonui.exe") Then
             Err.Clear()
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "UIHost", "logonui.exe")
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "logonui"
-                .ExpandValue = aa4 & If(Err.Number = 0, " - Fixed", " - Failed")
+                .ExpandValue = uiHost & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
             RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
@@ -935,7 +935,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "logonui"
-                .ExpandValue = aa4 & " - Scan"
+                .ExpandValue = uiHost & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
@@ -948,7 +948,7 @@ Public Class cFileSearch
             .UserRootKey = "HKEY_LOCAL_MACHINE"
             .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
             .FixState = "Explorer\MountPoints2"
-            .ExpandValue = ab & " - Delete"
+            .ExpandValue = winlogonShell & " - Delete"
         End With
         RaiseEvent onRegFix("Delete", cRegdat)
         My.Computer.Registry.Users.DeleteSubKeyTree(".DEFAULT\Software\Microsoft\Windows\CurrentVersion\Explorer\MountPoints2")
@@ -957,7 +957,7 @@ Public Class cFileSearch
             .UserRootKey = "HKEY_LOCAL_MACHINE"
             .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
             .FixState = "Explorer\MountPoints2"
-            .ExpandValue = ab & " - Delete"
+            .ExpandValue = winlogonShell & " - Delete"
         End With
         RaiseEvent onRegFix("Delete", cRegdat)
 

@@ -597,10 +597,10 @@ Public Class cFileSearch
     Public Sub SystemVolumeInformation(ByVal Dir As String)
         Try
             Dim oUser As String = ""
-            Dim of1 As String = ""
+            Dim ParentDir As String = ""
 
-            of1 = System.IO.Path.GetDirectoryName(Dir)
-            Dim di As New IO.DirectoryInfo(of1)
+            ParentDir = System.IO.Path.GetDirectoryName(Dir)
+            Dim di As New IO.DirectoryInfo(ParentDir)
             Dim UserIDRef As System.Security.Principal.IdentityReference = di.GetAccessControl.GetOwner(GetType(System.Security.Principal.NTAccount))
             oUser = UserIDRef.ToString
 
@@ -616,10 +616,10 @@ Public Class cFileSearch
     Public Sub SystemSecurityFile(ByVal Files As String)
         Try
             Dim oUser As String = ""
-            Dim of1 As String = ""
+            Dim FullPath As String = ""
 
-            of1 = System.IO.Path.GetFullPath(Files)
-            Dim di As New IO.FileInfo(of1)
+            FullPath = System.IO.Path.GetFullPath(Files)
+            Dim di As New IO.FileInfo(FullPath)
             Dim UserIDRef As System.Security.Principal.IdentityReference = di.GetAccessControl.GetOwner(GetType(System.Security.Principal.NTAccount))
             oUser = UserIDRef.ToString
 

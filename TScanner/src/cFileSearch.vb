@@ -82,7 +82,6 @@ Public Class cFileSearch
         rimDir = SearchPath
 
         Dim di As IO.DirectoryInfo
-        Dim fi As IO.FileInfo
         Dim cFInfo As New cFileInfo
         Dim diFile As IO.FileInfo
         di = My.Computer.FileSystem.GetDirectoryInfo(SearchPath)
@@ -103,7 +102,7 @@ Public Class cFileSearch
             '[File Scanning]
 
             For Each xfil As String In .GetFiles(SearchPath)
-                Engine32.onScanLog("File Scanning true:", xfil.ToString)
+                Engine32.onScanLog("File Scanning true:", xfil)
 
                 If stop_Scan Then Exit Sub
 
@@ -200,14 +199,14 @@ Public Class cFileSearch
 200:
         Resume Next
     End Sub
-    Public Function getmyfileatr(ByVal diFile As String) As Boolean
+    Public Function getmyfileatr(ByVal FilePath As String) As Boolean
         Try
 
             ' The branches go from the widest attribute combination to the narrowest, and the
             ' first match exits. Each readable file therefore adds exactly one to mintTotalFiles
             ' and lands in one bucket. Example: Hidden+System+Archive without Compressed takes the
             ' Hidden+System branch, so mintArchive is not incremented.
-            If (IO.File.GetAttributes(diFile) And (IO.FileAttributes.Hidden Or IO.FileAttributes.System Or IO.FileAttributes.Archive Or IO.FileAttributes.Compressed)) = (IO.FileAttributes.Hidden Or IO.FileAttributes.System Or IO.FileAttributes.Archive Or IO.FileAttributes.Compressed) Then
+            If (IO.File.GetAttributes(FilePath) And (IO.FileAttributes.Hidden Or IO.FileAttributes.System Or IO.FileAttributes.Archive Or IO.FileAttributes.Compressed)) = (IO.FileAttributes.Hidden Or IO.FileAttributes.System Or IO.FileAttributes.Archive Or IO.FileAttributes.Compressed) Then
                 mMain.mintCompressedFiles = mMain.mintCompressedFiles + 1
                 mMain.mintHiddenFiles = mMain.mintHiddenFiles + 1
                 mMain.mintSystemFiles = mMain.mintSystemFiles + 1
@@ -219,7 +218,7 @@ Public Class cFileSearch
             End If
 
 
-            If (IO.File.GetAttributes(diFile) And (IO.FileAttributes.Hidden Or IO.FileAttributes.System)) = (IO.FileAttributes.Hidden Or IO.FileAttributes.System) Then
+            If (IO.File.GetAttributes(FilePath) And (IO.FileAttributes.Hidden Or IO.FileAttributes.System)) = (IO.FileAttributes.Hidden Or IO.FileAttributes.System) Then
                 mMain.mintHiddenFiles = mMain.mintHiddenFiles + 1
                 mMain.mintSystemFiles = mMain.mintSystemFiles + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
@@ -228,7 +227,7 @@ Public Class cFileSearch
 
             End If
 
-            If (IO.File.GetAttributes(diFile) And IO.FileAttributes.Hidden) = IO.FileAttributes.Hidden Then
+            If (IO.File.GetAttributes(FilePath) And IO.FileAttributes.Hidden) = IO.FileAttributes.Hidden Then
                 mMain.mintHiddenFiles = mMain.mintHiddenFiles + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
                 getmyfileatr = True
@@ -236,7 +235,7 @@ Public Class cFileSearch
 
             End If
 
-            If (IO.File.GetAttributes(diFile) And IO.FileAttributes.System) = IO.FileAttributes.System Then
+            If (IO.File.GetAttributes(FilePath) And IO.FileAttributes.System) = IO.FileAttributes.System Then
 
                 mMain.mintSystemFiles = mMain.mintSystemFiles + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
@@ -245,7 +244,7 @@ Public Class cFileSearch
 
             End If
 
-            If (IO.File.GetAttributes(diFile) And IO.FileAttributes.Archive) = IO.FileAttributes.Archive Then
+            If (IO.File.GetAttributes(FilePath) And IO.FileAttributes.Archive) = IO.FileAttributes.Archive Then
                 mMain.mintArchive = mMain.mintArchive + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
                 getmyfileatr = True
@@ -253,7 +252,7 @@ Public Class cFileSearch
 
             End If
 
-            If (IO.File.GetAttributes(diFile) And IO.FileAttributes.Compressed) = IO.FileAttributes.Compressed Then
+            If (IO.File.GetAttributes(FilePath) And IO.FileAttributes.Compressed) = IO.FileAttributes.Compressed Then
 
                 mMain.mintCompressedFiles = mMain.mintCompressedFiles + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
@@ -263,7 +262,7 @@ Public Class cFileSearch
 
             End If
 
-            If (IO.File.GetAttributes(diFile) And IO.FileAttributes.Encrypted) = IO.FileAttributes.Encrypted Then
+            If (IO.File.GetAttributes(FilePath) And IO.FileAttributes.Encrypted) = IO.FileAttributes.Encrypted Then
                 mMain.mintEncr = mMain.mintEncr + 1
                 mMain.mintTotalFiles = mMain.mintTotalFiles + 1
                 getmyfileatr = True
@@ -284,16 +283,16 @@ Public Class cFileSearch
         End Try
     End Function
     ''' <summary>
-    ''' ag must include the leading dot, as Path.GetExtension returns it. Matching is exact after
+    ''' Extension must include the leading dot, as Path.GetExtension returns it. Matching is exact after
     ''' lowercasing, and an empty extension matches nothing.
     ''' </summary>
-    Public Function gt_extension_Scan(ByVal ag As String) As Boolean
+    Public Function gt_extension_Scan(ByVal Extension As String) As Boolean
         Try
             Dim isValid As Boolean = False
-            Dim CurExt As String = LCase(".386|.BAT|.BIN|.BTM|.CLA|.COM|.CSC|.DLL|.DRV|.EXE|.EX_|.OCX|.OV?|.PIF|.SYS|.VXD|.CSH|.DOC|.DOT|.HLP|.HTA|.HTM|.HTML|.HTT|.INF|.INI|.JS|.JSE|.JTD|.MDB|.MP?|.MSO|.ODB|.OBT|.PL|.PM|.POT|.PPS|.PPT|.RTF|.SH|.SHB|.SHS|.SMM|.VBE|.VBS|.VSD|.VSS|.VST|.WSF|.WSH|.XLA|.XLS|.SCR|.SC_|.TMP|.JPG|.REG|.PIF|.LNK|.CPL")
-            Dim cur_ext As String = LCase(ag)
+            Dim ExtList As String = LCase(".386|.BAT|.BIN|.BTM|.CLA|.COM|.CSC|.DLL|.DRV|.EXE|.EX_|.OCX|.OV?|.PIF|.SYS|.VXD|.CSH|.DOC|.DOT|.HLP|.HTA|.HTM|.HTML|.HTT|.INF|.INI|.JS|.JSE|.JTD|.MDB|.MP?|.MSO|.ODB|.OBT|.PL|.PM|.POT|.PPS|.PPT|.RTF|.SH|.SHB|.SHS|.SMM|.VBE|.VBS|.VSD|.VSS|.VST|.WSF|.WSH|.XLA|.XLS|.SCR|.SC_|.TMP|.JPG|.REG|.PIF|.LNK|.CPL")
+            Dim cur_ext As String = LCase(Extension)
             gt_extension_Scan = False
-            Dim arrExt() As String = Split(CurExt, "|", , CompareMethod.Text)
+            Dim arrExt() As String = Split(ExtList, "|", , CompareMethod.Text)
             Dim lngCount As Short
             For lngCount = 0 To UBound(arrExt)
                 If cur_ext = arrExt(lngCount) Then
@@ -308,28 +307,26 @@ Public Class cFileSearch
     ''' <summary>
     ''' Returns True only for an exact match against one UnpackFormats entry.
     ''' </summary>
-    Public Function gt_extension_zip(ByVal ag As String) As Boolean
+    Public Function gt_extension_zip(ByVal Extension As String) As Boolean
         On Error GoTo 200
-        Dim vvz As String = LCase(ag)
+        Dim cur_ext As String = LCase(Extension)
         Dim arrExt() As String
-        Dim dd2 As Boolean = False
+        Dim isValid As Boolean = False
         ' UnpackFormats is a "|"-separated list. Only the incoming extension is lowercased, so its
         ' entries must be lowercase with a leading dot to match. An empty list means nothing is
         ' treated as an archive.
         If UnpackFormats <> "" Then
-            Dim CurExt As String = ""
-            CurExt = UnpackFormats & ""
-            arrExt = Split(CurExt, "|", , CompareMethod.Text)
+            arrExt = Split(UnpackFormats, "|", , CompareMethod.Text)
             Dim lngCount As Short
             For lngCount = 0 To UBound(arrExt)
-                If vvz = arrExt(lngCount) Then
-                    dd2 = True
+                If cur_ext = arrExt(lngCount) Then
+                    isValid = True
                 End If
             Next
         Else
-            dd2 = False
+            isValid = False
         End If
-        Return dd2
+        Return isValid
 200:
         If Err.Number > 0 Then Engine32.onLog("TScanner : gt extension zip", Err.Description)
     End Function
@@ -337,12 +334,9 @@ Public Class cFileSearch
     ''' Only ".lnk" in any letter case gives True. Every other extension, including empty, gives
     ''' False.
     ''' </summary>
-    Public Function gt_extension_link(ByVal ag As String) As Boolean
+    Public Function gt_extension_link(ByVal Extension As String) As Boolean
         On Error GoTo 200
-        Dim vvz As String = LCase(ag)
-        Dim dd2 As Boolean = False
-        Dim v2 As String = LCase(ag)
-        Select Case v2
+        Select Case LCase(Extension)
             Case LCase(".lnk")
                 Return True
         End Select
@@ -355,54 +349,54 @@ Public Class cFileSearch
     Public Sub unpackFiles(ByVal zipetfile As String, ByVal pr1 As String, ByVal Component1 As String)
 
         On Error GoTo 100
-        Dim fstrFirstPass, fstrSecndPass As String
-        fstrFirstPass = System.IO.Path.GetFileNameWithoutExtension(zipetfile)
+        Dim ArchiveName, ExtractionFolder As String
+        ArchiveName = System.IO.Path.GetFileNameWithoutExtension(zipetfile)
         ' The extraction folder is %TEMP%\tav\ plus the archive name without extension. Two
         ' archives with the same base name, such as a.zip and a.rar, share %TEMP%\tav\a.
-        fstrSecndPass = My.Application.GetEnvironmentVariable("TEMP") & "\tav\" & fstrFirstPass
+        ExtractionFolder = My.Application.GetEnvironmentVariable("TEMP") & "\tav\" & ArchiveName
         Dim sf As New cFileInfo
         Dim di0 As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(zipetfile)
-        Dim ff As String = ""
-        Dim filesx As String
+        Dim ArchiveTag As String = ""
+        Dim ExtractedFile As String
         Select Case LCase(System.IO.Path.GetExtension(zipetfile))
 
             Case LCase(".zip")
-                ff = "UPZip//"
+                ArchiveTag = "UPZip//"
             Case LCase(".rar")
-                ff = "UPRar//"
+                ArchiveTag = "UPRar//"
             Case LCase(".LZH")
-                ff = "UPLzh//"
+                ArchiveTag = "UPLzh//"
             Case LCase(".LHA")
-                ff = "UPLha//"
+                ArchiveTag = "UPLha//"
             Case LCase(".cab")
-                ff = "UPCab//"
+                ArchiveTag = "UPCab//"
             Case LCase(".GZIP")
-                ff = "UPGzip//"
+                ArchiveTag = "UPGzip//"
             Case LCase(".TAR")
-                ff = "UPTar//"
+                ArchiveTag = "UPTar//"
             Case LCase(".ARJ")
-                ff = "UPArj//"
+                ArchiveTag = "UPArj//"
             Case LCase(".WIM")
-                ff = "UPWim//"
+                ArchiveTag = "UPWim//"
 
             Case LCase(".EXE")
-                ff = "UPX//"
+                ArchiveTag = "UPX//"
             Case LCase(".7z")
-                ff = "UP7z//"
+                ArchiveTag = "UP7z//"
             Case LCase(".iso")
-                ff = "UPIso//"
+                ArchiveTag = "UPIso//"
             Case LCase(".nrg")
-                ff = "UPNrg//"
+                ArchiveTag = "UPNrg//"
             Case LCase(".daa")
-                ff = "UPDaa//"
+                ArchiveTag = "UPDaa//"
             Case LCase(".ace")
-                ff = "UPAce//"
+                ArchiveTag = "UPAce//"
             Case LCase(".bz2")
-                ff = "UPBz2//"
+                ArchiveTag = "UPBz2//"
             Case LCase(".gz")
-                ff = "UPGz//"
+                ArchiveTag = "UPGz//"
             Case LCase(".uue")
-                ff = "UPUue//"
+                ArchiveTag = "UPUue//"
 
         End Select
 
@@ -413,7 +407,7 @@ Public Class cFileSearch
         ' From here on, errors resume at the next statement instead of being logged through label
         ' 100.
         On Error GoTo 200
-        Dim X1 As New SevenZipExtractor(zipetfile)
+        Dim extractor As New SevenZipExtractor(zipetfile)
         With sf
             .FileName = zipetfile
             .FilePath = zipetfile & "//"
@@ -421,24 +415,24 @@ Public Class cFileSearch
             .VirusScan = True
         End With
 
-        RaiseEvent onUPX(ff, sf)
+        RaiseEvent onUPX(ArchiveTag, sf)
         If stop_Scan Then Exit Sub
 
-        Dim X2 As Integer = 0
-        For X2 = 0 To X1.ArchiveFileData.Count - 1
-            ' Entries that would land outside fstrSecndPass are never extracted or reported.
-            If Not EntryStaysInFolder(fstrSecndPass, X1.ArchiveFileData(X2).FileName) Then Continue For
+        Dim EntryIndex As Integer = 0
+        For EntryIndex = 0 To extractor.ArchiveFileData.Count - 1
+            ' Entries that would land outside ExtractionFolder are never extracted or reported.
+            If Not EntryStaysInFolder(ExtractionFolder, extractor.ArchiveFileData(EntryIndex).FileName) Then Continue For
             ' Extracts one entry at a time by its archive index, so each file is on disk before
             ' its onSearch event is raised.
-            X1.ExtractFiles(fstrSecndPass, New Int32() {X1.ArchiveFileData(X2).Index})
-            filesx = fstrSecndPass & "\" & X1.ArchiveFileData(X2).FileName
+            extractor.ExtractFiles(ExtractionFolder, New Int32() {extractor.ArchiveFileData(EntryIndex).Index})
+            ExtractedFile = ExtractionFolder & "\" & extractor.ArchiveFileData(EntryIndex).FileName
 
             With sf 'stores in cfile class
-                .FileName = System.IO.Path.GetFileName(filesx)
+                .FileName = System.IO.Path.GetFileName(ExtractedFile)
                 ' FilePath is a display path "archive//entry". FileZipPath is the real extracted
                 ' file and BackUpZip the archive it came from.
-                .FilePath = zipetfile & "//" & X1.ArchiveFileData(X2).FileName
-                .FileZipPath = filesx
+                .FilePath = zipetfile & "//" & extractor.ArchiveFileData(EntryIndex).FileName
+                .FileZipPath = ExtractedFile
                 .BackUpZip = zipetfile
                 .FileZipFile = True
                 ' This holds the archive's length, so every entry of one archive reports the same
@@ -446,7 +440,7 @@ Public Class cFileSearch
                 .FileSize = di0.Length
                 .VirusScan = True
             End With
-            RaiseEvent onSearch(ff & X1.ArchiveFileData(X2).FileName, sf)
+            RaiseEvent onSearch(ArchiveTag & extractor.ArchiveFileData(EntryIndex).FileName, sf)
 
             ' Waits 10 ms per entry, so an archive of 1000 entries takes at least 10 seconds.
             System.Threading.Thread.Sleep(10)
@@ -454,7 +448,7 @@ Public Class cFileSearch
         Next
 200:
         Resume Next
-        DeletePermantly(fstrSecndPass)
+        DeletePermantly(ExtractionFolder)
         Exit Sub
 100:
         If Err.Number > 0 Then Engine32.onLog("TScanner : unpack Files", Err.Description)
@@ -490,7 +484,6 @@ Public Class cFileSearch
     Public Sub ReadlnkFiles(ByVal linktfile As String, ByVal pr1 As String, ByVal Component1 As String)
         On Error GoTo 100
 
-        Dim sf As New cFileInfo
         Dim path As String
         Dim ext As String
         Dim name As String
@@ -604,10 +597,10 @@ Public Class cFileSearch
     Public Sub SystemVolumeInformation(ByVal Dir As String)
         Try
             Dim oUser As String = ""
-            Dim of1 As String = ""
+            Dim ParentDir As String = ""
 
-            of1 = System.IO.Path.GetDirectoryName(Dir)
-            Dim di As New IO.DirectoryInfo(of1)
+            ParentDir = System.IO.Path.GetDirectoryName(Dir)
+            Dim di As New IO.DirectoryInfo(ParentDir)
             Dim UserIDRef As System.Security.Principal.IdentityReference = di.GetAccessControl.GetOwner(GetType(System.Security.Principal.NTAccount))
             oUser = UserIDRef.ToString
 
@@ -623,10 +616,10 @@ Public Class cFileSearch
     Public Sub SystemSecurityFile(ByVal Files As String)
         Try
             Dim oUser As String = ""
-            Dim of1 As String = ""
+            Dim FullPath As String = ""
 
-            of1 = System.IO.Path.GetFullPath(Files)
-            Dim di As New IO.FileInfo(of1)
+            FullPath = System.IO.Path.GetFullPath(Files)
+            Dim di As New IO.FileInfo(FullPath)
             Dim UserIDRef As System.Security.Principal.IdentityReference = di.GetAccessControl.GetOwner(GetType(System.Security.Principal.NTAccount))
             oUser = UserIDRef.ToString
 
@@ -675,14 +668,11 @@ Public Class cFileSearch
 
     End Sub
     Shared Sub PrintKeys(ByVal rkey As Microsoft.Win32.RegistryKey)
-        Dim c As Integer
         Dim skey As String
         Dim N_skey() As String
         N_skey = rkey.GetSubKeyNames()
-        c = 0
         For Each skey In N_skey
             chk_debug(skey)
-            c = c + 1
         Next skey
 
     End Sub
@@ -700,122 +690,122 @@ Public Class cFileSearch
 
         ' One cRegInfo instance is refilled and raised for every check in this method.
         Dim cRegdat As New cRegInfo
-        Dim ab As String
-        Dim AA As String
-        Dim sss As String
-        Dim ss4 As String
-        Dim ss5 As String
-        Dim sss6 As String
-        Dim ss6 As String
+        Dim winOldAppDisabled As String
+        Dim disableRegistryTools As String
+        Dim disableTaskMgr As String
+        Dim disableRegedit As String
+        Dim userDisableTaskMgr As String
+        Dim restrictRun As String
+        Dim disableSR As String
 
-        ab = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp", "Disabled", "0"), String)
+        winOldAppDisabled = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp", "Disabled", "0"), String)
 
         ' A missing value reads as the default "0". Both "0" and "00000000" count as unset, and
         ' anything else is overwritten with the string "0".
-        If LCase(ab) <> LCase("0") And LCase(ab) <> LCase("00000000") Then
+        If LCase(winOldAppDisabled) <> LCase("0") And LCase(winOldAppDisabled) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp", "Disabled", "0")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp"
                 .FixState = "Disabled"
-                .ExpandValue = ab & " - Fixed"
+                .ExpandValue = winOldAppDisabled & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows\CurrentVersion\policies\WinOldApp"
                 .FixState = "Disabled"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = winOldAppDisabled & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        AA = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegistryTools", "0"), String)
+        disableRegistryTools = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegistryTools", "0"), String)
 
-        If LCase(AA) <> LCase("0") And LCase(AA) <> LCase("00000000") Then
+        If LCase(disableRegistryTools) <> LCase("0") And LCase(disableRegistryTools) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegistryTools", "0")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Registry Tools"
-                .ExpandValue = AA & " - Fixed"
+                .ExpandValue = disableRegistryTools & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Registry Tools"
-                .ExpandValue = AA & " - Scan"
+                .ExpandValue = disableRegistryTools & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        sss = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableTaskMgr", "0"), String)
+        disableTaskMgr = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableTaskMgr", "0"), String)
 
-        If LCase(sss) <> LCase("0") And LCase(sss) <> LCase("00000000") Then
+        If LCase(disableTaskMgr) <> LCase("0") And LCase(disableTaskMgr) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableTaskMgr", "0")
             With cRegdat 'stores in cregdat class
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
-                .ExpandValue = sss & " - Fixed"
+                .ExpandValue = disableTaskMgr & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
             With cRegdat 'stores in cregdat class
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
-                .ExpandValue = sss & " - Scan"
+                .ExpandValue = disableTaskMgr & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        ss4 = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegedit", "0"), String)
+        disableRegedit = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegedit", "0"), String)
 
-        If LCase(ss4) <> LCase("0") And LCase(ss4) <> LCase("00000000") Then
+        If LCase(disableRegedit) <> LCase("0") And LCase(disableRegedit) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableRegedit", "0")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Regedit Tool"
-                .ExpandValue = ss4 & " - Fixed"
+                .ExpandValue = disableRegedit & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable Regedit Tool"
-                .ExpandValue = ss4 & " - Scan"
+                .ExpandValue = disableRegedit & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        sss6 = CType(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Policies\Explorer", "restrictrun", "0"), String)
-        If LCase(sss6) <> LCase("0") And LCase(sss6) <> LCase("00000000") Then
+        restrictRun = CType(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Policies\Explorer", "restrictrun", "0"), String)
+        If LCase(restrictRun) <> LCase("0") And LCase(restrictRun) <> LCase("00000000") Then
             Registry.SetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Policies\Explorer", "restrictrun", "0")
             With cRegdat
-                .UserRootKey = "HKEY_CURRENT_USER".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer".ToString
+                .UserRootKey = "HKEY_CURRENT_USER"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer"
                 .FixState = "Restrict Run"
-                .ExpandValue = sss6 & " - Fixed"
+                .ExpandValue = restrictRun & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_CURRENT_USER".ToString
-                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer".ToString
+                .UserRootKey = "HKEY_CURRENT_USER"
+                .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\Explorer"
                 .FixState = "Restrict Run"
-                .ExpandValue = sss6 & " - Scan"
+                .ExpandValue = restrictRun & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        ss5 = CType(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableTaskMgr", "0"), String)
-        If LCase(ss5) <> LCase("0") And LCase(ss5) <> LCase("00000000") Then
+        userDisableTaskMgr = CType(Registry.GetValue("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Policies\System", "DisableTaskMgr", "0"), String)
+        If LCase(userDisableTaskMgr) <> LCase("0") And LCase(userDisableTaskMgr) <> LCase("00000000") Then
             Dim k As Microsoft.Win32.RegistryKey
             ' CreateSubKey opens the key, or creates it if absent, before the value is written.
             k = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Policies\System")
@@ -826,7 +816,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_CURRENT_USER"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
-                .ExpandValue = ss5 & " - Fixed"
+                .ExpandValue = userDisableTaskMgr & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
 
@@ -835,22 +825,22 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_CURRENT_USER"
                 .SubKey = "Software\Microsoft\Windows\CurrentVersion\Policies\System"
                 .FixState = "Disable TaskManager"
-                .ExpandValue = ss5 & " - Scan"
+                .ExpandValue = userDisableTaskMgr & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
 
-        ss6 = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore", "DisableSR", "0"), String)
+        disableSR = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore", "DisableSR", "0"), String)
 
-        If LCase(ss6) <> LCase("0") And LCase(ss6) <> LCase("00000000") Then
+        If LCase(disableSR) <> LCase("0") And LCase(disableSR) <> LCase("00000000") Then
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore", "DisableSR", "0")
 
             With cRegdat
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore"
                 .FixState = "Disable SR"
-                .ExpandValue = ss6 & " - Fixed"
+                .ExpandValue = disableSR & " - Fixed"
             End With
             RaiseEvent onRegFix("Fixed", cRegdat)
         Else
@@ -858,7 +848,7 @@ Public Class cFileSearch
                 .UserRootKey = "HKEY_LOCAL_MACHINE"
                 .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\SystemRestore"
                 .FixState = "Disable SR"
-                .ExpandValue = ss6 & " - Scan"
+                .ExpandValue = disableSR & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
@@ -874,78 +864,78 @@ Public Class cFileSearch
         ' one runs.
         On Error Resume Next
         Dim cRegdat As New cRegInfo
-        Dim ab As String
+        Dim winlogonShell As String
         ' The default "hello" is used when Shell is missing. It never equals an accepted form, so
         ' a missing value is rewritten. Accepted forms are "explorer.exe" and
         ' %windir%\explorer.exe, compared case-insensitively.
-        ab = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Shell", "hello"), String)
+        winlogonShell = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Shell", "hello"), String)
 
 
-        If LCase(ab) <> LCase("Explorer.exe") And LCase(ab) <> LCase(My.Application.GetEnvironmentVariable("windir") & "\explorer.exe") Then
+        If LCase(winlogonShell) <> LCase("Explorer.exe") And LCase(winlogonShell) <> LCase(My.Application.GetEnvironmentVariable("windir") & "\explorer.exe") Then
             ' Without the right to write the machine's values (an account that is not an administrator)
             ' the write fails and the value stays as it was: it is then reported as Failed, not Fixed.
             Err.Clear()
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Shell", "Explorer.exe")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Explorer"
-                .ExpandValue = ab & If(Err.Number = 0, " - Fixed", " - Failed")
+                .ExpandValue = winlogonShell & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
             RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Explorer"
-                .ExpandValue = ab & " - Scan"
+                .ExpandValue = winlogonShell & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
 
-        Dim a2 As String
-        a2 = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Userinit", "hello"), String)
-        If LCase(a2) <> LCase("userinit.exe") And LCase(a2) <> LCase(My.Application.GetEnvironmentVariable("windir") & "\system32\userinit.exe") Then
+        Dim userinit As String
+        userinit = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Userinit", "hello"), String)
+        If LCase(userinit) <> LCase("userinit.exe") And LCase(userinit) <> LCase(My.Application.GetEnvironmentVariable("windir") & "\system32\userinit.exe") Then
 
             Err.Clear()
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "Userinit", "userinit.exe")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Userinit"
-                .ExpandValue = a2 & If(Err.Number = 0, " - Fixed", " - Failed")
+                .ExpandValue = userinit & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
             RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "Userinit"
-                .ExpandValue = a2 & " - Scan"
+                .ExpandValue = userinit & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
 
-        Dim aa4 As String
-        aa4 = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "UIHost", "hello"), String)
+        Dim uiHost As String
+        uiHost = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "UIHost", "hello"), String)
 
-        If LCase(aa4) <> LCase("logonui.exe") Then
+        If LCase(uiHost) <> LCase("logonui.exe") Then
             Err.Clear()
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon", "UIHost", "logonui.exe")
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "logonui"
-                .ExpandValue = aa4 & If(Err.Number = 0, " - Fixed", " - Failed")
+                .ExpandValue = uiHost & If(Err.Number = 0, " - Fixed", " - Failed")
             End With
             RaiseEvent onRegFix(If(Err.Number = 0, "Fixed", "Failed"), cRegdat)
         Else
             With cRegdat
-                .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+                .UserRootKey = "HKEY_LOCAL_MACHINE"
+                .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
                 .FixState = "logonui"
-                .ExpandValue = aa4 & " - Scan"
+                .ExpandValue = uiHost & " - Scan"
             End With
             RaiseEvent onRegFix("Scan", cRegdat)
         End If
@@ -955,19 +945,19 @@ Public Class cFileSearch
         My.Computer.Registry.CurrentUser.DeleteSubKeyTree("Software\Microsoft\Windows\CurrentVersion\Explorer\MountPoints2")
         My.Computer.Registry.CurrentUser.Close()
         With cRegdat
-            .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-            .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+            .UserRootKey = "HKEY_LOCAL_MACHINE"
+            .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
             .FixState = "Explorer\MountPoints2"
-            .ExpandValue = ab & " - Delete"
+            .ExpandValue = winlogonShell & " - Delete"
         End With
         RaiseEvent onRegFix("Delete", cRegdat)
         My.Computer.Registry.Users.DeleteSubKeyTree(".DEFAULT\Software\Microsoft\Windows\CurrentVersion\Explorer\MountPoints2")
         My.Computer.Registry.Users.Close()
         With cRegdat
-            .UserRootKey = "HKEY_LOCAL_MACHINE".ToString
-            .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon".ToString
+            .UserRootKey = "HKEY_LOCAL_MACHINE"
+            .SubKey = "SOFTWARE\Microsoft\Windows NT\CurrentVersion\Winlogon"
             .FixState = "Explorer\MountPoints2"
-            .ExpandValue = ab & " - Delete"
+            .ExpandValue = winlogonShell & " - Delete"
         End With
         RaiseEvent onRegFix("Delete", cRegdat)
 
@@ -981,14 +971,12 @@ Public Class cFileSearch
     ''' Case-sensitive substring tests anywhere in the path, so "CMD.EXE" does not match. Returns
     ''' False when none of the three names appears.
     ''' </summary>
-    Public Function lnk_Access_FileSystem(ByVal ag As String) As Boolean
+    Public Function lnk_Access_FileSystem(ByVal TargetPath As String) As Boolean
         On Error GoTo 200
 
-        Dim dd3 As Boolean = False
-        Dim v3 As String = ag
-        If v3.Contains("cmd.exe") Then Return True
-        If v3.Contains("regsvr32.exe") Then Return True
-        If v3.Contains("rundll32.exe") Then Return True
+        If TargetPath.Contains("cmd.exe") Then Return True
+        If TargetPath.Contains("regsvr32.exe") Then Return True
+        If TargetPath.Contains("rundll32.exe") Then Return True
 
         Exit Function
 
@@ -1006,7 +994,7 @@ Public Class cFileSearch
         With My.Computer.FileSystem
             If stop_Scan Then Exit Sub
             For Each xfilz As String In .GetFiles(SearchFolder)
-                Engine32.onScanLog("Folder Scanning true:", xfilz.ToString)
+                Engine32.onScanLog("Folder Scanning true:", xfilz)
 
                 If stop_Scan Then Exit Sub
                 If gt_extension_zip(IO.Path.GetExtension(xfilz)) Then
@@ -1057,11 +1045,10 @@ Public Class cFileSearch
     ''' Accepts seven extensions, each with its leading dot, in any letter case. Any other value,
     ''' including empty, returns False.
     ''' </summary>
-    Public Function gt_exe(ByVal ag As String) As Boolean
+    Public Function gt_exe(ByVal Extension As String) As Boolean
         Try
             gt_exe = False
-            Dim v3 As String = LCase(ag)
-            Select Case v3
+            Select Case LCase(Extension)
 
                 Case LCase(".exe")
                     gt_exe = True

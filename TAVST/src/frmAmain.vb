@@ -111,14 +111,12 @@ Public Class frmAmain
             Dim Y As Integer
             Dim Wide As Integer
             Dim Tall As Integer
-            Dim Gap As Integer
             ' Note the roles here: Wide and Tall set the cancel button's position (390,100), while
             ' X and Y set its size (100x25).
             Wide = 390
             Tall = 100
             X = 100
             Y = 25
-            Gap = 55
             Dim butpos As New Point
             Dim bounds As New Size
 

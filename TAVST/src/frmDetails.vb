@@ -22,14 +22,13 @@ Public Class frmDetails
     Private Sub frmDetails_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Engine32 = New TEngine.cEngine32()
         SearchFile = New TScanner.cFileSearch()
-        Dim x, x0, Y, Ysize, Lx, Ly, xsize As Integer
+        Dim x, Y, Ysize, xsize As Integer
         ' Y is used as the horizontal and x as the vertical coordinate: Restore sits at (290, 205)
         ' and Delete at (395, 205), which leaves a 5 px gap between the two 100 px wide buttons.
         Y = 290
         x = 205
         xsize = 100
         Ysize = 25
-        Lx = 55
 
         exit1 = New JalbeRel.Aqua.Controls.TopControls()
         Me.Controls.Add(exit1)

@@ -107,16 +107,14 @@ Public Class frmAmain
             Engine32 = New TEngine.cEngine32
             SearchFile = New TScanner.cFileSearch
 
-            Dim X As Integer
-            Dim Y As Integer
-            Dim Wide As Integer
-            Dim Tall As Integer
-            ' Note the roles here: Wide and Tall set the cancel button's position (390,100), while
-            ' X and Y set its size (100x25).
-            Wide = 390
-            Tall = 100
-            X = 100
-            Y = 25
+            Dim butWidth As Integer
+            Dim butHeight As Integer
+            Dim butLeft As Integer
+            Dim butTop As Integer
+            butLeft = 390
+            butTop = 100
+            butWidth = 100
+            butHeight = 25
             Dim butpos As New Point
             Dim bounds As New Size
 
@@ -165,11 +163,11 @@ Public Class frmAmain
             Me.Controls.Add(Me.cmdScanner)
             Me.cmdScanner.Press = True
             Me.cmdScanner.BackColor = Color.LightGray
-            butpos.X = Wide
-            butpos.Y = Tall
+            butpos.X = butLeft
+            butpos.Y = butTop
             Me.cmdScanner.Location = butpos
             Me.cmdScanner.Name = "but1"
-            bounds = New Size(X, Y)
+            bounds = New Size(butWidth, butHeight)
             Me.cmdScanner.Size = bounds
             Me.cmdScanner.TabIndex = 1
             Me.cmdScanner.Text = "Cancel Scan"

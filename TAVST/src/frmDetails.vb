@@ -22,13 +22,13 @@ Public Class frmDetails
     Private Sub frmDetails_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Engine32 = New TEngine.cEngine32()
         SearchFile = New TScanner.cFileSearch()
-        Dim x, Y, Ysize, xsize As Integer
-        ' Y is used as the horizontal and x as the vertical coordinate: Restore sits at (290, 205)
-        ' and Delete at (395, 205), which leaves a 5 px gap between the two 100 px wide buttons.
-        Y = 290
-        x = 205
-        xsize = 100
-        Ysize = 25
+        Dim butTop, butLeft, butHeight, butWidth As Integer
+        ' Restore sits at (290, 205) and Delete at (395, 205), which leaves a 5 px gap between the
+        ' two 100 px wide buttons.
+        butLeft = 290
+        butTop = 205
+        butWidth = 100
+        butHeight = 25
 
         exit1 = New JalbeRel.Aqua.Controls.TopControls()
         Me.Controls.Add(exit1)
@@ -60,12 +60,12 @@ Public Class frmDetails
         cmdRestore = New JalbeRel.Aqua.Controls.Button()
         Me.Controls.Add(cmdRestore)
         cmdRestore.BackColor = Color.LightGray
-        cmdRestore.Location = New Point(Y, x)
+        cmdRestore.Location = New Point(butLeft, butTop)
         cmdRestore.Name = "but1"
         ' Both buttons start disabled and are enabled by loadlist only when the history table has
         ' at least one row.
         cmdRestore.Enabled = False
-        cmdRestore.Size = New Size(xsize, Ysize)
+        cmdRestore.Size = New Size(butWidth, butHeight)
         cmdRestore.TabIndex = 1
         cmdRestore.Text = "Restore"
         cmdRestore.Font = New Font("Microsoft Sans Serif", 9, FontStyle.Regular)
@@ -75,10 +75,10 @@ Public Class frmDetails
         cmdDelete = New JalbeRel.Aqua.Controls.Button()
         Me.Controls.Add(cmdDelete)
         cmdDelete.BackColor = Color.LightGray
-        cmdDelete.Location = New Point(Y + 105, x)
+        cmdDelete.Location = New Point(butLeft + 105, butTop)
         cmdDelete.Name = "but1"
         cmdDelete.Enabled = False
-        cmdDelete.Size = New Size(xsize, Ysize)
+        cmdDelete.Size = New Size(butWidth, butHeight)
         cmdDelete.TabIndex = 1
         cmdDelete.Text = "Delete"
         cmdDelete.Font = New Font("Microsoft Sans Serif", 9, FontStyle.Regular)

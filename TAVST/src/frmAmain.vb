@@ -632,15 +632,15 @@ Public Class frmAmain
     ''' The item is counted before the existence check, so a path that no longer exists still adds
     ''' to inCounter.
     ''' </summary>
-    Public Sub chk_EXENow(ByVal a2 As String, ByVal z3 As Long)
+    Public Sub chk_EXENow(ByVal FilePath As String, ByVal Pid As Long)
         If stop_Scan Then Exit Sub
-        lblDrive.Text = "Processes file [ " & Path.GetFileName(a2) & " ]"
+        lblDrive.Text = "Processes file [ " & Path.GetFileName(FilePath) & " ]"
         lblDrive.Refresh()
         On Error GoTo 100
-        Me.messageMY(a2)
+        Me.messageMY(FilePath)
         inCounter = inCounter + 1
-        If File.Exists(a2) = False Then Exit Sub
-        SearchFile.DoCmdSearchOneFile(a2)
+        If File.Exists(FilePath) = False Then Exit Sub
+        SearchFile.DoCmdSearchOneFile(FilePath)
 100:
         ' This label is also reached on normal completion. Err.Number is 0 then, so no message
         ' appears.
@@ -648,15 +648,15 @@ Public Class frmAmain
             MsgBox(Err.Description)
         End If
     End Sub
-    Public Sub chk_Rootkit(ByVal a3 As String, ByVal zid As Long)
+    Public Sub chk_Rootkit(ByVal FilePath As String, ByVal Pid As Long)
         If stop_Scan Then Exit Sub
-        lblDrive.Text = "Rootkit file [ " & Path.GetFileName(a3) & " ]"
+        lblDrive.Text = "Rootkit file [ " & Path.GetFileName(FilePath) & " ]"
         lblDrive.Refresh()
         On Error GoTo 100
-        Me.messageMY(a3)
+        Me.messageMY(FilePath)
         inCounter = inCounter + 1
-        If File.Exists(a3) = False Then Exit Sub
-        SearchFile.DoCmdSearchOneFile(a3)
+        If File.Exists(FilePath) = False Then Exit Sub
+        SearchFile.DoCmdSearchOneFile(FilePath)
 100:
         If Err.Number Then
             MsgBox(Err.Description)
@@ -687,7 +687,7 @@ Public Class frmAmain
     ''' %windir%. Example: "c:\windows\System32\NTDLL.DLL" matches "C:\WINDOWS\system32\ntdll.dll".
     ''' A match only adds to mintlbluncheck and is not scanned.
     ''' </summary>
-    Public Sub chk_dllNow(ByVal a1 As String)
+    Public Sub chk_dllNow(ByVal FilePath As String)
         On Error GoTo 100
         If stop_Scan Then Exit Sub
         Application.DoEvents()
@@ -762,14 +762,14 @@ Public Class frmAmain
             Application.DoEvents()
             ' The comparison is on the whole path, so the same file name in another folder does
             ' not match.
-            If LCase(S32(u)) = LCase(a1) Then
+            If LCase(S32(u)) = LCase(FilePath) Then
                 mintlbluncheck = mintlbluncheck + 1
                 Exit Sub
             End If
         Next u
-        Me.messageMY(a1)
-        If File.Exists(a1) = False Then Exit Sub
-        SearchFile.DoCmdSearchOneFile(a1)
+        Me.messageMY(FilePath)
+        If File.Exists(FilePath) = False Then Exit Sub
+        SearchFile.DoCmdSearchOneFile(FilePath)
 100:
         If Err.Number > 0 Then
         End If

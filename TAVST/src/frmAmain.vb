@@ -605,7 +605,7 @@ Public Class frmAmain
                         lblSTitle.Text = " Reading..."
                         lblLetter.Text = strSpl1(s)
                         lblLetter.Refresh()
-                        lblDrive.Text = Me.messageMY(strSpl1(s))
+                        lblDrive.Text = Me.GetShortPath(strSpl1(s))
                         lblDrive.Refresh()
                         cmdScanner.Enabled = True
                         Call SubtractFromCounter()
@@ -637,7 +637,7 @@ Public Class frmAmain
         lblDrive.Text = "Processes file [ " & Path.GetFileName(FilePath) & " ]"
         lblDrive.Refresh()
         On Error GoTo 100
-        Me.messageMY(FilePath)
+        Me.GetShortPath(FilePath)
         inCounter = inCounter + 1
         If File.Exists(FilePath) = False Then Exit Sub
         SearchFile.DoCmdSearchOneFile(FilePath)
@@ -653,7 +653,7 @@ Public Class frmAmain
         lblDrive.Text = "Rootkit file [ " & Path.GetFileName(FilePath) & " ]"
         lblDrive.Refresh()
         On Error GoTo 100
-        Me.messageMY(FilePath)
+        Me.GetShortPath(FilePath)
         inCounter = inCounter + 1
         If File.Exists(FilePath) = False Then Exit Sub
         SearchFile.DoCmdSearchOneFile(FilePath)
@@ -667,20 +667,20 @@ Public Class frmAmain
     ''' short names. An empty input returns "". If the API fails it returns 0, and the result is
     ''' then an empty string.
     ''' </summary>
-    Public Function messageMY(ByVal FindMedia As String) As String
+    Public Function GetShortPath(ByVal LongPath As String) As String
         On Error Resume Next
         Dim ShortPath As String
         Dim buffer As String
         Dim length As Integer
-        If FindMedia = "" Then
-            messageMY = "" : Exit Function
+        If LongPath = "" Then
+            GetShortPath = "" : Exit Function
         End If
         buffer = Space(800)
         ' The ANSI API gets an 800-character buffer. Left keeps only the length the API reports as
         ' written.
-        length = GetShortPathName(FindMedia, buffer, Len(buffer))
+        length = GetShortPathName(LongPath, buffer, Len(buffer))
         ShortPath = Strings.Left(buffer, length)
-        messageMY = ShortPath
+        GetShortPath = ShortPath
     End Function
     ''' <summary>
     ''' Module paths are compared case-insensitively against full system32 paths built from
@@ -767,7 +767,7 @@ Public Class frmAmain
                 Exit Sub
             End If
         Next u
-        Me.messageMY(FilePath)
+        Me.GetShortPath(FilePath)
         If File.Exists(FilePath) = False Then Exit Sub
         SearchFile.DoCmdSearchOneFile(FilePath)
 100:
@@ -835,7 +835,7 @@ Public Class frmAmain
         ' Only the file-based scans set nRunText. The process and rootkit scans write their own
         ' text into lblDrive, and that text must not be overwritten here.
         If nRunText = "QuickScan" Or nRunText = "FullScan" Or nRunText = "USBScan" Or nRunText = "CustomScan" Then
-            lblDrive.Text = Me.messageMY(System.IO.Path.GetFullPath(nFileInfo.FilePath))
+            lblDrive.Text = Me.GetShortPath(System.IO.Path.GetFullPath(nFileInfo.FilePath))
             lblDrive.Refresh()
         End If
         ' Sizes over 1024 bytes are shown rounded with VB rounding. Examples: 5,000 bytes gives

@@ -356,7 +356,7 @@ Public Class frmAmain
                 ' The command line is split on "|", and element 0, the switch, is skipped.
                 ' Example: "/cussc|D:\|E:\a.exe" gives {"/cussc","D:\","E:\a.exe"}, so s runs from
                 ' 1 to 2. With no "|" at all, UBound is 0 and nothing is scanned.
-                j = Command().ToString() & ""
+                j = Command()
                 strSpl = Split(j, "|", -1, CompareMethod.Text)
                 System.Windows.Forms.Application.DoEvents()
                 For s = 1 To UBound(strSpl)
@@ -500,7 +500,7 @@ Public Class frmAmain
                 tmrScan.Enabled = True
                 elasped = Environment.TickCount
                 clear_Statist()
-                j = Command().ToString() & ""
+                j = Command()
                 strSpl = Split(j, "|", -1, CompareMethod.Text)
                 System.Windows.Forms.Application.DoEvents()
                 For s = 1 To UBound(strSpl)
@@ -578,7 +578,7 @@ Public Class frmAmain
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.StartMenu) & "|" & _
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.Startup) & "|" & _
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.System) & "|" & _
-                System.Environment.GetFolderPath(System.Environment.SpecialFolder.Templates) & ""
+                System.Environment.GetFolderPath(System.Environment.SpecialFolder.Templates)
 
                 Dim strSpl1() As String
                 Dim s As Short

@@ -112,7 +112,7 @@ Public Class frmLocate
             ScanningMode = "Customscan"
 
             li = ListView1.Items.Add(" My Documents", 0)
-            li.SubItems.Add(My.Computer.FileSystem.SpecialDirectories.MyDocuments.ToString)
+            li.SubItems.Add(My.Computer.FileSystem.SpecialDirectories.MyDocuments)
             li.SubItems.Add("System")
 
             li = ListView1.Items.Add(" Desktop", 0)
@@ -396,12 +396,12 @@ Public Class frmLocate
                 For Each dr In ds.Tables(0).Rows
                     ' A user row's label is its own path with a leading space. This matches the
                     ' padding used on the system rows.
-                    li = ListView1.Items.Add("" & " " & NotNull(CStr(dr.Item("Path"))), 0)
+                    li = ListView1.Items.Add(" " & NotNull(CStr(dr.Item("Path"))), 0)
                     li.SubItems.Add(dr.Item("Path"))
                     li.SubItems.Add("User")
                     ' SubItems(3) holds the tblLocate ID as text. Add2_Click converts it back with
                     ' CInt for the DELETE.
-                    li.SubItems.Add("" & NotNull(CStr(dr.Item("ID"))) & "")
+                    li.SubItems.Add(NotNull(CStr(dr.Item("ID"))))
                 Next
             End If
             Engine32.CloseScanHandle()

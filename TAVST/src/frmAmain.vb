@@ -348,7 +348,6 @@ Public Class frmAmain
                 nRunText = "CustomScan"
                 Dim strSpl() As String
                 Dim s As Short
-                Dim j As String = ""
                 stop_Scan = False
                 tmrScan.Enabled = True
                 elasped = Environment.TickCount
@@ -356,8 +355,7 @@ Public Class frmAmain
                 ' The command line is split on "|", and element 0, the switch, is skipped.
                 ' Example: "/cussc|D:\|E:\a.exe" gives {"/cussc","D:\","E:\a.exe"}, so s runs from
                 ' 1 to 2. With no "|" at all, UBound is 0 and nothing is scanned.
-                j = Command()
-                strSpl = Split(j, "|", -1, CompareMethod.Text)
+                strSpl = Split(Command(), "|", -1, CompareMethod.Text)
                 System.Windows.Forms.Application.DoEvents()
                 For s = 1 To UBound(strSpl)
                     ' An empty segment, as in "/cussc|", opens the locate dialog. If nothing is
@@ -495,13 +493,11 @@ Public Class frmAmain
                 nRunText = "USBScan"
                 Dim strSpl() As String
                 Dim s As Short
-                Dim j As String = ""
                 stop_Scan = False
                 tmrScan.Enabled = True
                 elasped = Environment.TickCount
                 clear_Statist()
-                j = Command()
-                strSpl = Split(j, "|", -1, CompareMethod.Text)
+                strSpl = Split(Command(), "|", -1, CompareMethod.Text)
                 System.Windows.Forms.Application.DoEvents()
                 For s = 1 To UBound(strSpl)
                     If strSpl(s) = "" Then
@@ -669,7 +665,6 @@ Public Class frmAmain
     ''' </summary>
     Public Function GetShortPath(ByVal LongPath As String) As String
         On Error Resume Next
-        Dim ShortPath As String
         Dim buffer As String
         Dim length As Integer
         If LongPath = "" Then
@@ -679,8 +674,7 @@ Public Class frmAmain
         ' The ANSI API gets an 800-character buffer. Left keeps only the length the API reports as
         ' written.
         length = GetShortPathName(LongPath, buffer, Len(buffer))
-        ShortPath = Strings.Left(buffer, length)
-        GetShortPath = ShortPath
+        GetShortPath = Strings.Left(buffer, length)
     End Function
     ''' <summary>
     ''' Module paths are compared case-insensitively against full system32 paths built from

@@ -164,11 +164,10 @@ Public Class frmDetails
             Dim Backup As String
             Dim xidx As Integer
             Dim VirusPakin As String
-            Dim k, j As Integer
-            j = selectid
-            If j = -1 Then Exit Sub
+            Dim k As Integer
+            If selectid = -1 Then Exit Sub
 
-            uSQL = "SELECT * From tblHistory WHERE(ThreatID = " & j & ");"
+            uSQL = "SELECT * From tblHistory WHERE(ThreatID = " & selectid & ");"
             ucmd.CommandText = uSQL
             ucmd.Connection = Engine32.CuConn
             uadp.SelectCommand = ucmd
@@ -176,7 +175,6 @@ Public Class frmDetails
             uadp.Fill(udts)
             If udts.Tables(0).Rows.Count > 0 Then
                 k = udts.Tables(0).Rows.Count - 1
-                Dim uNode As New TreeNode
                 ' If several rows came back, the values from the last one are used.
                 For i As Integer = 0 To k
                     With udts.Tables(0)
@@ -218,11 +216,10 @@ Public Class frmDetails
             Dim VirusPakin As String
             Dim isZipFile As Boolean
             Dim xidx As Integer
-            Dim k, j As Integer
-            j = selectid
-            If j = -1 Then Exit Sub
+            Dim k As Integer
+            If selectid = -1 Then Exit Sub
 
-            uSQL = "SELECT * From tblHistory WHERE(ThreatID = " & j & ");"
+            uSQL = "SELECT * From tblHistory WHERE(ThreatID = " & selectid & ");"
             ucmd.CommandText = uSQL
             ucmd.Connection = Engine32.CuConn
             uadp.SelectCommand = ucmd
@@ -230,7 +227,6 @@ Public Class frmDetails
             uadp.Fill(udts)
             If udts.Tables(0).Rows.Count > 0 Then
                 k = udts.Tables(0).Rows.Count - 1
-                Dim uNode As New TreeNode
                 For i As Integer = 0 To k
                     With udts.Tables(0)
                         xidx = .Rows(i).Item("ThreatID")
@@ -239,7 +235,6 @@ Public Class frmDetails
                         Backup = .Rows(i).Item("FileBackup")
                         uPath = .Rows(i).Item("FilePath")
                         isZipFile = .Rows(i).Item("isZipFile")
-                        Dim path As String = .Rows(i).Item("FileBackup")
                     End With
                 Next
             End If

@@ -553,11 +553,11 @@ Public Class frmAmain
                 elasped = Environment.TickCount
                 clear_Statist()
                 nRunText = "QuickScan"
-                Dim j As String = ""
+                Dim Folders As String = ""
                 ' GetFolderPath returns an empty string for a special folder that does not exist
                 ' on this system. Such an empty segment then opens the locate dialog, just as in
                 ' the custom scan.
-                j = System.Environment.CurrentDirectory & "|" & System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) & "|" & _
+                Folders = System.Environment.CurrentDirectory & "|" & System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) & "|" & _
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) & "|" & _
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonProgramFiles) & "|" & _
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.Cookies) & "|" & _
@@ -576,12 +576,12 @@ Public Class frmAmain
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.System) & "|" & _
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.Templates)
 
-                Dim strSpl1() As String
+                Dim strSpl() As String
                 Dim s As Short
-                strSpl1 = Split(j, "|", -1, CompareMethod.Text)
+                strSpl = Split(Folders, "|", -1, CompareMethod.Text)
                 System.Windows.Forms.Application.DoEvents()
-                For s = 1 To UBound(strSpl1)
-                    If strSpl1(s) = "" Then
+                For s = 1 To UBound(strSpl)
+                    If strSpl(s) = "" Then
                         frmLocate.LoadLocate()
                         frmLocate.ShowDialog() : frmLocate.Dispose()
                         If nNewSelectDisk = "" Then Exit For
@@ -597,11 +597,11 @@ Public Class frmAmain
                             lblSTitle.Text = " Quick Scanning..."
                             Call SearchFile.DoCmdSearchFile(lblLetter.Text)
                         End If
-                    ElseIf Not strSpl1(s) = "" Then
+                    ElseIf Not strSpl(s) = "" Then
                         lblSTitle.Text = " Reading..."
-                        lblLetter.Text = strSpl1(s)
+                        lblLetter.Text = strSpl(s)
                         lblLetter.Refresh()
-                        lblDrive.Text = Me.GetShortPath(strSpl1(s))
+                        lblDrive.Text = Me.GetShortPath(strSpl(s))
                         lblDrive.Refresh()
                         cmdScanner.Enabled = True
                         Call SubtractFromCounter()

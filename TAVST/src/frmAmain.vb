@@ -263,7 +263,7 @@ Public Class frmAmain
     ''' Cancel click run in the middle of a scan. If stop_Scan is set by then, the process ends here
     ''' and control never goes back to the scan loop.
     ''' </summary>
-    Public Sub SubtractFromCounter()
+    Public Sub CheckStopScan()
         System.Windows.Forms.Application.DoEvents()
         If stop_Scan Then
             Me.cmdScanner.Enabled = False
@@ -286,7 +286,7 @@ Public Class frmAmain
         End If
     End Sub
     ''' <summary>
-    ''' stop_Scan is set before SubtractFromCounter is called, so that call takes the stop branch
+    ''' stop_Scan is set before CheckStopScan is called, so that call takes the stop branch
     ''' and ends the process. This handler usually runs nested inside a DoEvents call made from the
     ''' scan itself.
     ''' </summary>
@@ -297,7 +297,7 @@ Public Class frmAmain
         cmdScanner.Enabled = False
         lblSTitle.Text = "    Scanning interrupted..."
         Engine32.onPlayEvent("AbortScan")
-        Call SubtractFromCounter()
+        Call CheckStopScan()
     End Sub
     ''' <summary>
     ''' Elapsed time is the current tick count minus the start value in elasped. Example: a
@@ -309,7 +309,7 @@ Public Class frmAmain
     End Sub
     ''' <summary>
     ''' Runs the chosen scan on the UI thread, so the window stays responsive only through the
-    ''' DoEvents calls in the loops and in SubtractFromCounter. Any untrapped runtime error jumps to
+    ''' DoEvents calls in the loops and in CheckStopScan. Any untrapped runtime error jumps to
     ''' label 500 and the sub returns without a message. Every case except RegistryScan, and a USB
     ''' scan that offers the Explore link, ends the process with End once its work is done.
     ''' </summary>
@@ -332,7 +332,7 @@ Public Class frmAmain
                 Drives = IO.Directory.GetLogicalDrives
                 ' Called once before the loop so the bar is already in marquee mode and the timer
                 ' is running while the first drive is searched.
-                Call SubtractFromCounter()
+                Call CheckStopScan()
                 For Each d In Drives
                     lblLetter.Text = d
                     Call SearchFile.DoCmdSearchFile(lblLetter.Text)
@@ -370,7 +370,7 @@ Public Class frmAmain
                         lblLetter.Text = nNewSelectDisk
                         lblDrive.Text = nNewSelectDisk
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         ' A path naming an existing file is scanned as that one file. Anything
                         ' else, including a folder or drive root, goes to the folder search.
                         If File.Exists(lblLetter.Text) Then
@@ -385,7 +385,7 @@ Public Class frmAmain
                         lblLetter.Text = strSpl(s)
                         lblDrive.Text = strSpl(s)
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         If File.Exists(lblLetter.Text) Then
                             lblSTitle.Text = " Custom Disk Scanning..."
                             Call SearchFile.DoCmdSearchOneFile(lblLetter.Text)
@@ -508,7 +508,7 @@ Public Class frmAmain
                         lblLetter.Text = nNewSelectDisk
                         lblDrive.Text = nNewSelectDisk
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         If File.Exists(lblLetter.Text) Then
                             lblSTitle.Text = " USB Disk Scanning..."
                             Call SearchFile.DoCmdSearchOneFile(lblLetter.Text)
@@ -521,7 +521,7 @@ Public Class frmAmain
                         lblLetter.Text = strSpl(s)
                         lblDrive.Text = strSpl(s)
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         If File.Exists(lblLetter.Text) Then
                             lblSTitle.Text = " USB Disk Scanning..."
                             Call SearchFile.DoCmdSearchOneFile(lblLetter.Text)
@@ -589,7 +589,7 @@ Public Class frmAmain
                         lblLetter.Text = nNewSelectDisk
                         lblDrive.Text = nNewSelectDisk
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         If File.Exists(lblLetter.Text) Then
                             lblSTitle.Text = " Quick Scanning..."
                             Call SearchFile.DoCmdSearchOneFile(lblLetter.Text)
@@ -604,7 +604,7 @@ Public Class frmAmain
                         lblDrive.Text = Me.GetShortPath(strSpl(s))
                         lblDrive.Refresh()
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         If File.Exists(lblLetter.Text) Then
                             lblSTitle.Text = " Quick Scanning..."
                             Call SearchFile.DoCmdSearchOneFile(lblLetter.Text)
@@ -780,7 +780,7 @@ Public Class frmAmain
     ''' <summary>
     ''' Each search event bumps the counter and repaints the labels straight away, since the UI
     ''' thread is busy scanning and would not paint them otherwise. It then calls
-    ''' SubtractFromCounter so a cancel is seen between items.
+    ''' CheckStopScan so a cancel is seen between items.
     ''' </summary>
     Private Sub SearchFile_onLNK(ByRef nPath As String, ByRef nFullLNKPath As String, ByRef nLNKArg As String) Handles SearchFile.onLNK
         Me.Focus()
@@ -795,7 +795,7 @@ Public Class frmAmain
         lblFilename.Refresh()
         lblLocation.Text = nLNKArg
         lblLocation.Refresh()
-        Call Me.SubtractFromCounter()
+        Call Me.CheckStopScan()
     End Sub
     Private Sub SearchFile_onRegFix(ByRef nEventName As String, ByRef nRegInfo As TScanner.cRegInfo) Handles SearchFile.onRegFix
         Me.Focus()
@@ -857,7 +857,7 @@ Public Class frmAmain
                 Engine32.CekOneFile(nFileInfo.FilePath, nFileInfo.FilePath, nFileInfo.BackUpZip, False)
             End If
         End If
-        Call Me.SubtractFromCounter()
+        Call Me.CheckStopScan()
     End Sub
     ''' <summary>
     ''' This handler counts into inUPXCured, and that count replaces the number shown in
@@ -890,7 +890,7 @@ Public Class frmAmain
             lblfSize.Text = nFileInfo.FileSize & " byte(s)"
             lblfSize.Refresh()
         End If
-        Call Me.SubtractFromCounter()
+        Call Me.CheckStopScan()
     End Sub
 
     ''' <summary>

@@ -107,18 +107,14 @@ Public Class frmAmain
             Engine32 = New TEngine.cEngine32
             SearchFile = New TScanner.cFileSearch
 
-            Dim X As Integer
-            Dim Y As Integer
-            Dim Wide As Integer
-            Dim Tall As Integer
-            Dim Gap As Integer
-            ' Note the roles here: Wide and Tall set the cancel button's position (390,100), while
-            ' X and Y set its size (100x25).
-            Wide = 390
-            Tall = 100
-            X = 100
-            Y = 25
-            Gap = 55
+            Dim butWidth As Integer
+            Dim butHeight As Integer
+            Dim butLeft As Integer
+            Dim butTop As Integer
+            butLeft = 390
+            butTop = 100
+            butWidth = 100
+            butHeight = 25
             Dim butpos As New Point
             Dim bounds As New Size
 
@@ -167,11 +163,11 @@ Public Class frmAmain
             Me.Controls.Add(Me.cmdScanner)
             Me.cmdScanner.Press = True
             Me.cmdScanner.BackColor = Color.LightGray
-            butpos.X = Wide
-            butpos.Y = Tall
+            butpos.X = butLeft
+            butpos.Y = butTop
             Me.cmdScanner.Location = butpos
             Me.cmdScanner.Name = "but1"
-            bounds = New Size(X, Y)
+            bounds = New Size(butWidth, butHeight)
             Me.cmdScanner.Size = bounds
             Me.cmdScanner.TabIndex = 1
             Me.cmdScanner.Text = "Cancel Scan"
@@ -267,7 +263,7 @@ Public Class frmAmain
     ''' Cancel click run in the middle of a scan. If stop_Scan is set by then, the process ends here
     ''' and control never goes back to the scan loop.
     ''' </summary>
-    Public Sub SubtractFromCounter()
+    Public Sub CheckStopScan()
         System.Windows.Forms.Application.DoEvents()
         If stop_Scan Then
             Me.cmdScanner.Enabled = False
@@ -290,7 +286,7 @@ Public Class frmAmain
         End If
     End Sub
     ''' <summary>
-    ''' stop_Scan is set before SubtractFromCounter is called, so that call takes the stop branch
+    ''' stop_Scan is set before CheckStopScan is called, so that call takes the stop branch
     ''' and ends the process. This handler usually runs nested inside a DoEvents call made from the
     ''' scan itself.
     ''' </summary>
@@ -301,7 +297,7 @@ Public Class frmAmain
         cmdScanner.Enabled = False
         lblSTitle.Text = "    Scanning interrupted..."
         Engine32.onPlayEvent("AbortScan")
-        Call SubtractFromCounter()
+        Call CheckStopScan()
     End Sub
     ''' <summary>
     ''' Elapsed time is the current tick count minus the start value in elasped. Example: a
@@ -313,7 +309,7 @@ Public Class frmAmain
     End Sub
     ''' <summary>
     ''' Runs the chosen scan on the UI thread, so the window stays responsive only through the
-    ''' DoEvents calls in the loops and in SubtractFromCounter. Any untrapped runtime error jumps to
+    ''' DoEvents calls in the loops and in CheckStopScan. Any untrapped runtime error jumps to
     ''' label 500 and the sub returns without a message. Every case except RegistryScan, and a USB
     ''' scan that offers the Explore link, ends the process with End once its work is done.
     ''' </summary>
@@ -336,7 +332,7 @@ Public Class frmAmain
                 Drives = IO.Directory.GetLogicalDrives
                 ' Called once before the loop so the bar is already in marquee mode and the timer
                 ' is running while the first drive is searched.
-                Call SubtractFromCounter()
+                Call CheckStopScan()
                 For Each d In Drives
                     lblLetter.Text = d
                     Call SearchFile.DoCmdSearchFile(lblLetter.Text)
@@ -352,7 +348,6 @@ Public Class frmAmain
                 nRunText = "CustomScan"
                 Dim strSpl() As String
                 Dim s As Short
-                Dim j As String = ""
                 stop_Scan = False
                 tmrScan.Enabled = True
                 elasped = Environment.TickCount
@@ -360,8 +355,7 @@ Public Class frmAmain
                 ' The command line is split on "|", and element 0, the switch, is skipped.
                 ' Example: "/cussc|D:\|E:\a.exe" gives {"/cussc","D:\","E:\a.exe"}, so s runs from
                 ' 1 to 2. With no "|" at all, UBound is 0 and nothing is scanned.
-                j = Command().ToString() & ""
-                strSpl = Split(j, "|", -1, CompareMethod.Text)
+                strSpl = Split(Command(), "|", -1, CompareMethod.Text)
                 System.Windows.Forms.Application.DoEvents()
                 For s = 1 To UBound(strSpl)
                     ' An empty segment, as in "/cussc|", opens the locate dialog. If nothing is
@@ -376,7 +370,7 @@ Public Class frmAmain
                         lblLetter.Text = nNewSelectDisk
                         lblDrive.Text = nNewSelectDisk
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         ' A path naming an existing file is scanned as that one file. Anything
                         ' else, including a folder or drive root, goes to the folder search.
                         If File.Exists(lblLetter.Text) Then
@@ -391,7 +385,7 @@ Public Class frmAmain
                         lblLetter.Text = strSpl(s)
                         lblDrive.Text = strSpl(s)
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         If File.Exists(lblLetter.Text) Then
                             lblSTitle.Text = " Custom Disk Scanning..."
                             Call SearchFile.DoCmdSearchOneFile(lblLetter.Text)
@@ -499,13 +493,11 @@ Public Class frmAmain
                 nRunText = "USBScan"
                 Dim strSpl() As String
                 Dim s As Short
-                Dim j As String = ""
                 stop_Scan = False
                 tmrScan.Enabled = True
                 elasped = Environment.TickCount
                 clear_Statist()
-                j = Command().ToString() & ""
-                strSpl = Split(j, "|", -1, CompareMethod.Text)
+                strSpl = Split(Command(), "|", -1, CompareMethod.Text)
                 System.Windows.Forms.Application.DoEvents()
                 For s = 1 To UBound(strSpl)
                     If strSpl(s) = "" Then
@@ -516,7 +508,7 @@ Public Class frmAmain
                         lblLetter.Text = nNewSelectDisk
                         lblDrive.Text = nNewSelectDisk
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         If File.Exists(lblLetter.Text) Then
                             lblSTitle.Text = " USB Disk Scanning..."
                             Call SearchFile.DoCmdSearchOneFile(lblLetter.Text)
@@ -529,7 +521,7 @@ Public Class frmAmain
                         lblLetter.Text = strSpl(s)
                         lblDrive.Text = strSpl(s)
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         If File.Exists(lblLetter.Text) Then
                             lblSTitle.Text = " USB Disk Scanning..."
                             Call SearchFile.DoCmdSearchOneFile(lblLetter.Text)
@@ -561,11 +553,11 @@ Public Class frmAmain
                 elasped = Environment.TickCount
                 clear_Statist()
                 nRunText = "QuickScan"
-                Dim j As String = ""
+                Dim Folders As String = ""
                 ' GetFolderPath returns an empty string for a special folder that does not exist
                 ' on this system. Such an empty segment then opens the locate dialog, just as in
                 ' the custom scan.
-                j = System.Environment.CurrentDirectory & "|" & System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) & "|" & _
+                Folders = System.Environment.CurrentDirectory & "|" & System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData) & "|" & _
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData) & "|" & _
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonProgramFiles) & "|" & _
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.Cookies) & "|" & _
@@ -582,14 +574,14 @@ Public Class frmAmain
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.StartMenu) & "|" & _
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.Startup) & "|" & _
                 System.Environment.GetFolderPath(System.Environment.SpecialFolder.System) & "|" & _
-                System.Environment.GetFolderPath(System.Environment.SpecialFolder.Templates) & ""
+                System.Environment.GetFolderPath(System.Environment.SpecialFolder.Templates)
 
-                Dim strSpl1() As String
+                Dim strSpl() As String
                 Dim s As Short
-                strSpl1 = Split(j, "|", -1, CompareMethod.Text)
+                strSpl = Split(Folders, "|", -1, CompareMethod.Text)
                 System.Windows.Forms.Application.DoEvents()
-                For s = 1 To UBound(strSpl1)
-                    If strSpl1(s) = "" Then
+                For s = 1 To UBound(strSpl)
+                    If strSpl(s) = "" Then
                         frmLocate.LoadLocate()
                         frmLocate.ShowDialog() : frmLocate.Dispose()
                         If nNewSelectDisk = "" Then Exit For
@@ -597,7 +589,7 @@ Public Class frmAmain
                         lblLetter.Text = nNewSelectDisk
                         lblDrive.Text = nNewSelectDisk
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         If File.Exists(lblLetter.Text) Then
                             lblSTitle.Text = " Quick Scanning..."
                             Call SearchFile.DoCmdSearchOneFile(lblLetter.Text)
@@ -605,14 +597,14 @@ Public Class frmAmain
                             lblSTitle.Text = " Quick Scanning..."
                             Call SearchFile.DoCmdSearchFile(lblLetter.Text)
                         End If
-                    ElseIf Not strSpl1(s) = "" Then
+                    ElseIf Not strSpl(s) = "" Then
                         lblSTitle.Text = " Reading..."
-                        lblLetter.Text = strSpl1(s)
+                        lblLetter.Text = strSpl(s)
                         lblLetter.Refresh()
-                        lblDrive.Text = Me.messageMY(strSpl1(s))
+                        lblDrive.Text = Me.GetShortPath(strSpl(s))
                         lblDrive.Refresh()
                         cmdScanner.Enabled = True
-                        Call SubtractFromCounter()
+                        Call CheckStopScan()
                         If File.Exists(lblLetter.Text) Then
                             lblSTitle.Text = " Quick Scanning..."
                             Call SearchFile.DoCmdSearchOneFile(lblLetter.Text)
@@ -636,15 +628,15 @@ Public Class frmAmain
     ''' The item is counted before the existence check, so a path that no longer exists still adds
     ''' to inCounter.
     ''' </summary>
-    Public Sub chk_EXENow(ByVal a2 As String, ByVal z3 As Long)
+    Public Sub chk_EXENow(ByVal FilePath As String, ByVal Pid As Long)
         If stop_Scan Then Exit Sub
-        lblDrive.Text = "Processes file [ " & Path.GetFileName(a2) & " ]"
+        lblDrive.Text = "Processes file [ " & Path.GetFileName(FilePath) & " ]"
         lblDrive.Refresh()
         On Error GoTo 100
-        Me.messageMY(a2)
+        Me.GetShortPath(FilePath)
         inCounter = inCounter + 1
-        If File.Exists(a2) = False Then Exit Sub
-        SearchFile.DoCmdSearchOneFile(a2)
+        If File.Exists(FilePath) = False Then Exit Sub
+        SearchFile.DoCmdSearchOneFile(FilePath)
 100:
         ' This label is also reached on normal completion. Err.Number is 0 then, so no message
         ' appears.
@@ -652,15 +644,15 @@ Public Class frmAmain
             MsgBox(Err.Description)
         End If
     End Sub
-    Public Sub chk_Rootkit(ByVal a3 As String, ByVal zid As Long)
+    Public Sub chk_Rootkit(ByVal FilePath As String, ByVal Pid As Long)
         If stop_Scan Then Exit Sub
-        lblDrive.Text = "Rootkit file [ " & Path.GetFileName(a3) & " ]"
+        lblDrive.Text = "Rootkit file [ " & Path.GetFileName(FilePath) & " ]"
         lblDrive.Refresh()
         On Error GoTo 100
-        Me.messageMY(a3)
+        Me.GetShortPath(FilePath)
         inCounter = inCounter + 1
-        If File.Exists(a3) = False Then Exit Sub
-        SearchFile.DoCmdSearchOneFile(a3)
+        If File.Exists(FilePath) = False Then Exit Sub
+        SearchFile.DoCmdSearchOneFile(FilePath)
 100:
         If Err.Number Then
             MsgBox(Err.Description)
@@ -671,27 +663,25 @@ Public Class frmAmain
     ''' short names. An empty input returns "". If the API fails it returns 0, and the result is
     ''' then an empty string.
     ''' </summary>
-    Public Function messageMY(ByVal FindMedia As String) As String
+    Public Function GetShortPath(ByVal LongPath As String) As String
         On Error Resume Next
-        Dim ShortPath As String
         Dim buffer As String
         Dim length As Integer
-        If FindMedia = "" Then
-            messageMY = "" : Exit Function
+        If LongPath = "" Then
+            GetShortPath = "" : Exit Function
         End If
         buffer = Space(800)
         ' The ANSI API gets an 800-character buffer. Left keeps only the length the API reports as
         ' written.
-        length = GetShortPathName(FindMedia, buffer, Len(buffer))
-        ShortPath = Strings.Left(buffer, length)
-        messageMY = ShortPath
+        length = GetShortPathName(LongPath, buffer, Len(buffer))
+        GetShortPath = Strings.Left(buffer, length)
     End Function
     ''' <summary>
     ''' Module paths are compared case-insensitively against full system32 paths built from
     ''' %windir%. Example: "c:\windows\System32\NTDLL.DLL" matches "C:\WINDOWS\system32\ntdll.dll".
     ''' A match only adds to mintlbluncheck and is not scanned.
     ''' </summary>
-    Public Sub chk_dllNow(ByVal a1 As String)
+    Public Sub chk_dllNow(ByVal FilePath As String)
         On Error GoTo 100
         If stop_Scan Then Exit Sub
         Application.DoEvents()
@@ -766,14 +756,14 @@ Public Class frmAmain
             Application.DoEvents()
             ' The comparison is on the whole path, so the same file name in another folder does
             ' not match.
-            If LCase(S32(u)) = LCase(a1) Then
+            If LCase(S32(u)) = LCase(FilePath) Then
                 mintlbluncheck = mintlbluncheck + 1
                 Exit Sub
             End If
         Next u
-        Me.messageMY(a1)
-        If File.Exists(a1) = False Then Exit Sub
-        SearchFile.DoCmdSearchOneFile(a1)
+        Me.GetShortPath(FilePath)
+        If File.Exists(FilePath) = False Then Exit Sub
+        SearchFile.DoCmdSearchOneFile(FilePath)
 100:
         If Err.Number > 0 Then
         End If
@@ -790,7 +780,7 @@ Public Class frmAmain
     ''' <summary>
     ''' Each search event bumps the counter and repaints the labels straight away, since the UI
     ''' thread is busy scanning and would not paint them otherwise. It then calls
-    ''' SubtractFromCounter so a cancel is seen between items.
+    ''' CheckStopScan so a cancel is seen between items.
     ''' </summary>
     Private Sub SearchFile_onLNK(ByRef nPath As String, ByRef nFullLNKPath As String, ByRef nLNKArg As String) Handles SearchFile.onLNK
         Me.Focus()
@@ -805,7 +795,7 @@ Public Class frmAmain
         lblFilename.Refresh()
         lblLocation.Text = nLNKArg
         lblLocation.Refresh()
-        Call Me.SubtractFromCounter()
+        Call Me.CheckStopScan()
     End Sub
     Private Sub SearchFile_onRegFix(ByRef nEventName As String, ByRef nRegInfo As TScanner.cRegInfo) Handles SearchFile.onRegFix
         Me.Focus()
@@ -839,7 +829,7 @@ Public Class frmAmain
         ' Only the file-based scans set nRunText. The process and rootkit scans write their own
         ' text into lblDrive, and that text must not be overwritten here.
         If nRunText = "QuickScan" Or nRunText = "FullScan" Or nRunText = "USBScan" Or nRunText = "CustomScan" Then
-            lblDrive.Text = Me.messageMY(System.IO.Path.GetFullPath(nFileInfo.FilePath))
+            lblDrive.Text = Me.GetShortPath(System.IO.Path.GetFullPath(nFileInfo.FilePath))
             lblDrive.Refresh()
         End If
         ' Sizes over 1024 bytes are shown rounded with VB rounding. Examples: 5,000 bytes gives
@@ -867,7 +857,7 @@ Public Class frmAmain
                 Engine32.CekOneFile(nFileInfo.FilePath, nFileInfo.FilePath, nFileInfo.BackUpZip, False)
             End If
         End If
-        Call Me.SubtractFromCounter()
+        Call Me.CheckStopScan()
     End Sub
     ''' <summary>
     ''' This handler counts into inUPXCured, and that count replaces the number shown in
@@ -900,7 +890,7 @@ Public Class frmAmain
             lblfSize.Text = nFileInfo.FileSize & " byte(s)"
             lblfSize.Refresh()
         End If
-        Call Me.SubtractFromCounter()
+        Call Me.CheckStopScan()
     End Sub
 
     ''' <summary>

@@ -35,7 +35,7 @@ Module mMain
    Public Function NotNull(ByVal objStr As String) As String
       ' VB string equality treats Nothing and "" alike, so both return "". Any other text is
       ' returned unchanged.
-      If objStr = CType(Nothing, String) Then
+      If objStr = Nothing Then
          NotNull = ""
       Else
          NotNull = objStr

@@ -91,7 +91,6 @@ Public Class frmUrl
         Find()
     End Sub
     Sub Find()
-        Dim browser1, browser2, browser3 As String
         Dim browser11, browser22, browser33 As Boolean
         Dim urls, urls2, urls3 As String
 
@@ -99,19 +98,14 @@ Public Class frmUrl
             browser11 = False
             browser22 = False
             browser33 = False
-            browser1 = ""
-            browser2 = ""
-            browser3 = ""
-            Dim tmpbrowsers As String = ""
 
             ' Settings are reread on every tick, so browser changes made elsewhere apply on the
             ' next pass.
             Engine32.ReadRegistrys()
             If Engine32.URLBrowsers <> "" Then
-                tmpbrowsers = Engine32.URLBrowsers & ""
                 ' URLBrowsers is a "|"-separated list. For example, "Explorer|Chrome" turns on the
                 ' first and third flags. Entries other than the three names are ignored.
-                Dim urx() As String = Split(tmpbrowsers, "|", -1, CompareMethod.Text)
+                Dim urx() As String = Split(Engine32.URLBrowsers, "|", -1, CompareMethod.Text)
                 For a As Int16 = 0 To UBound(urx)
                     If urx(a) = "Explorer" Then
                         browser11 = True
@@ -125,12 +119,9 @@ Public Class frmUrl
                         End If
                     End If
                 Next
-                browser1 = "IEXPLORE"
-                CurrentUrl.proc = CurrentUrl.GetBrowser(browser1)
-                browser2 = "Firefox"
-                CurrentUrl.proc2 = CurrentUrl.GetBrowser(browser2)
-                browser3 = "Chrome"
-                CurrentUrl.proc3 = CurrentUrl.GetBrowser(browser3)
+                CurrentUrl.proc = CurrentUrl.GetBrowser("IEXPLORE")
+                CurrentUrl.proc2 = CurrentUrl.GetBrowser("Firefox")
+                CurrentUrl.proc3 = CurrentUrl.GetBrowser("Chrome")
                 ' The branch is entered when OffWebScann is set or UserOff is not set.
                 If CurrentUrl.OffWebScann = True Or Not CurrentUrl.UserOff = True Then
                     If browser11 = True Then
@@ -202,9 +193,7 @@ Public Class frmUrl
                         ' URLFIND routines pass to CekOneURL.
                         For bx As Integer = 0 To 20
                             If Trim(LastString(bx)) <> "" Then
-                                Dim dxx As String = ""
-                                dxx = LastString(bx) & ""
-                                Dim xda() As String = Split(dxx, "|", -1, CompareMethod.Text)
+                                Dim xda() As String = Split(LastString(bx), "|", -1, CompareMethod.Text)
                                 ' Every stored key was written with "|", so index 1 exists.
                                 If xda(1) = "Internet Explorer" And CurrentUrl.proc Is Nothing Then
                                     LastString(bx) = ""
@@ -222,9 +211,7 @@ Public Class frmUrl
                     Else
                         For bx As Integer = 0 To 20
                             If Trim(LastString(bx)) <> "" Then
-                                Dim dxx As String = ""
-                                dxx = LastString(bx) & ""
-                                Dim xda() As String = Split(dxx, "|", -1, CompareMethod.Text)
+                                Dim xda() As String = Split(LastString(bx), "|", -1, CompareMethod.Text)
                                 If xda(1) = "Internet Explorer" And CurrentUrl.proc Is Nothing Then
                                     LastString(bx) = ""
                                 Else
@@ -300,9 +287,7 @@ Public Class frmUrl
             browser11 = False
             browser22 = False
             browser33 = False
-            Dim tmpbrowsers As String = ""
-            tmpbrowsers = Engine32.URLBrowsers & ""
-            Dim urx() As String = Split(tmpbrowsers, "|", -1, CompareMethod.Text)
+            Dim urx() As String = Split(Engine32.URLBrowsers, "|", -1, CompareMethod.Text)
             For a As Int16 = 0 To UBound(urx)
                 If urx(a) = "Explorer" Then
                     browser11 = True
@@ -316,14 +301,10 @@ Public Class frmUrl
                     End If
                 End If
             Next
-            Dim browser1, browser2, browser3 As String
-            browser1 = "IEXPLORE"
-            CurrentUrl.proc = CurrentUrl.GetBrowser(browser1)
-            browser2 = "Firefox"
-            CurrentUrl.proc2 = CurrentUrl.GetBrowser(browser2)
-            browser3 = "chrome"
+            CurrentUrl.proc = CurrentUrl.GetBrowser("IEXPLORE")
+            CurrentUrl.proc2 = CurrentUrl.GetBrowser("Firefox")
 
-            CurrentUrl.proc3 = CurrentUrl.GetBrowser(browser3)
+            CurrentUrl.proc3 = CurrentUrl.GetBrowser("chrome")
 
 
             ' The checks run in the order Explorer, Firefox, Chrome, and the last enabled one sets

@@ -22,7 +22,7 @@ Public Class frmUrl
     ''' until Find clears it, which suppresses repeat alerts.
     ''' </summary>
     Dim LastString(20) As String
-    Dim lastsst As Integer
+    Dim freeSlot As Integer
 
     ''' <summary>
     ''' Engine settings are loaded only when the OSName value under HKEYCU is non-empty. Otherwise
@@ -52,19 +52,19 @@ Public Class frmUrl
     Private Sub Engine32_onUrlBlock(ByRef nUrl As String, ByRef nUrlInfo As TEngine.cUrlInfo) Handles Engine32.onUrlBlock
         Try
             AlertWindow = New frmAlertWindow
-            lastsst = 0
+            freeSlot = 0
             For Xa As Integer = 0 To 20
                 If Trim(LastString(Xa)) <> "" Then
                     If nUrlInfo.UrlString & "|" & nUrlInfo.BorwserName = LastString(Xa) Then
                         Exit Sub
-                    ElseIf lastsst = Xa Then
-                        lastsst = lastsst + 1
+                    ElseIf freeSlot = Xa Then
+                        freeSlot = freeSlot + 1
                     End If
                 End If
             Next
-            ' lastsst passes only the occupied slots at the front, so the new key goes into the
+            ' freeSlot passes only the occupied slots at the front, so the new key goes into the
             ' first free slot; with all 21 taken it replaces slot 0.
-            LastString(lastsst Mod 21) = nUrlInfo.UrlString & "|" & nUrlInfo.BorwserName
+            LastString(freeSlot Mod 21) = nUrlInfo.UrlString & "|" & nUrlInfo.BorwserName
             AlertWindow.Display(nUrlInfo)
             Threading.Thread.Sleep(100)
             ' Timer2 drives Find, so UserOff decides whether scanning continues after an alert.
@@ -91,13 +91,13 @@ Public Class frmUrl
         Find()
     End Sub
     Sub Find()
-        Dim browser11, browser22, browser33 As Boolean
+        Dim explorerOn, firefoxOn, chromeOn As Boolean
         Dim urls, urls2, urls3 As String
 
         Try
-            browser11 = False
-            browser22 = False
-            browser33 = False
+            explorerOn = False
+            firefoxOn = False
+            chromeOn = False
 
             ' Settings are reread on every tick, so browser changes made elsewhere apply on the
             ' next pass.
@@ -105,16 +105,16 @@ Public Class frmUrl
             If Engine32.URLBrowsers <> "" Then
                 ' URLBrowsers is a "|"-separated list. For example, "Explorer|Chrome" turns on the
                 ' first and third flags. Entries other than the three names are ignored.
-                Dim urx() As String = Split(Engine32.URLBrowsers, "|", -1, CompareMethod.Text)
-                For a As Int16 = 0 To UBound(urx)
-                    If urx(a) = "Explorer" Then
-                        browser11 = True
+                Dim browserNames() As String = Split(Engine32.URLBrowsers, "|", -1, CompareMethod.Text)
+                For a As Int16 = 0 To UBound(browserNames)
+                    If browserNames(a) = "Explorer" Then
+                        explorerOn = True
                     Else
-                        If urx(a) = "Firefox" Then
-                            browser22 = True
+                        If browserNames(a) = "Firefox" Then
+                            firefoxOn = True
                         Else
-                            If urx(a) = "Chrome" Then
-                                browser33 = True
+                            If browserNames(a) = "Chrome" Then
+                                chromeOn = True
                             End If
                         End If
                     End If
@@ -124,7 +124,7 @@ Public Class frmUrl
                 CurrentUrl.proc3 = CurrentUrl.GetBrowser("Chrome")
                 ' The branch is entered when OffWebScann is set or UserOff is not set.
                 If CurrentUrl.OffWebScann = True Or Not CurrentUrl.UserOff = True Then
-                    If browser11 = True Then
+                    If explorerOn = True Then
                         ' A process result from GetBrowser stops this browser's poll timer and
                         ' clears UserOff. A Nothing result reads the address instead, and the
                         ' timer runs only while that address is non-empty.
@@ -147,7 +147,7 @@ Public Class frmUrl
                         End If
                     End If
 
-                    If browser33 = True Then
+                    If chromeOn = True Then
                         If Not CurrentUrl.proc3 Is Nothing Then
                             Timer5.Stop()
                             Timer5.Enabled = False
@@ -168,7 +168,7 @@ Public Class frmUrl
                         End If
                     End If
 
-                    If browser22 = True Then
+                    If firefoxOn = True Then
                         If Not CurrentUrl.proc2 Is Nothing Then
                             Timer3.Stop()
                             Timer3.Enabled = False
@@ -193,15 +193,15 @@ Public Class frmUrl
                         ' URLFIND routines pass to CekOneURL.
                         For bx As Integer = 0 To 20
                             If Trim(LastString(bx)) <> "" Then
-                                Dim xda() As String = Split(LastString(bx), "|", -1, CompareMethod.Text)
+                                Dim keyParts() As String = Split(LastString(bx), "|", -1, CompareMethod.Text)
                                 ' Every stored key was written with "|", so index 1 exists.
-                                If xda(1) = "Internet Explorer" And CurrentUrl.proc Is Nothing Then
+                                If keyParts(1) = "Internet Explorer" And CurrentUrl.proc Is Nothing Then
                                     LastString(bx) = ""
                                 Else
-                                    If xda(1) = "Mozilla Firefox" And CurrentUrl.proc2 Is Nothing Then
+                                    If keyParts(1) = "Mozilla Firefox" And CurrentUrl.proc2 Is Nothing Then
                                         LastString(bx) = ""
                                     Else
-                                        If xda(1) = "Google Chrome" And CurrentUrl.proc3 Is Nothing Then
+                                        If keyParts(1) = "Google Chrome" And CurrentUrl.proc3 Is Nothing Then
                                             LastString(bx) = ""
                                         End If
                                     End If
@@ -211,14 +211,14 @@ Public Class frmUrl
                     Else
                         For bx As Integer = 0 To 20
                             If Trim(LastString(bx)) <> "" Then
-                                Dim xda() As String = Split(LastString(bx), "|", -1, CompareMethod.Text)
-                                If xda(1) = "Internet Explorer" And CurrentUrl.proc Is Nothing Then
+                                Dim keyParts() As String = Split(LastString(bx), "|", -1, CompareMethod.Text)
+                                If keyParts(1) = "Internet Explorer" And CurrentUrl.proc Is Nothing Then
                                     LastString(bx) = ""
                                 Else
-                                    If xda(1) = "Mozilla Firefox" And CurrentUrl.proc2 Is Nothing Then
+                                    If keyParts(1) = "Mozilla Firefox" And CurrentUrl.proc2 Is Nothing Then
                                         LastString(bx) = ""
                                     Else
-                                        If xda(1) = "Google Chrome" And CurrentUrl.proc3 Is Nothing Then
+                                        If keyParts(1) = "Google Chrome" And CurrentUrl.proc3 Is Nothing Then
                                             LastString(bx) = ""
                                         End If
                                     End If
@@ -283,20 +283,20 @@ Public Class frmUrl
     Private Sub Timer4_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer4.Tick
         Engine32.ReadRegistrys()
         If Engine32.URLBrowsers <> "" Then
-            Dim browser11, browser22, browser33 As Boolean
-            browser11 = False
-            browser22 = False
-            browser33 = False
-            Dim urx() As String = Split(Engine32.URLBrowsers, "|", -1, CompareMethod.Text)
-            For a As Int16 = 0 To UBound(urx)
-                If urx(a) = "Explorer" Then
-                    browser11 = True
+            Dim explorerOn, firefoxOn, chromeOn As Boolean
+            explorerOn = False
+            firefoxOn = False
+            chromeOn = False
+            Dim browserNames() As String = Split(Engine32.URLBrowsers, "|", -1, CompareMethod.Text)
+            For a As Int16 = 0 To UBound(browserNames)
+                If browserNames(a) = "Explorer" Then
+                    explorerOn = True
                 Else
-                    If urx(a) = "Firefox" Then
-                        browser22 = True
+                    If browserNames(a) = "Firefox" Then
+                        firefoxOn = True
                     Else
-                        If urx(a) = "Chrome" Then
-                            browser33 = True
+                        If browserNames(a) = "Chrome" Then
+                            chromeOn = True
                         End If
                     End If
                 End If
@@ -310,21 +310,21 @@ Public Class frmUrl
             ' The checks run in the order Explorer, Firefox, Chrome, and the last enabled one sets
             ' UserOff. For example, with Explorer and Chrome enabled, where Explorer has a process
             ' and Chrome has none, UserOff ends up False.
-            If browser11 = True Then
+            If explorerOn = True Then
                 If CurrentUrl.proc Is Nothing Then
                     CurrentUrl.UserOff = False
                 Else
                     CurrentUrl.UserOff = True
                 End If
             End If
-            If browser22 = True Then
+            If firefoxOn = True Then
                 If CurrentUrl.proc2 Is Nothing Then
                     CurrentUrl.UserOff = False
                 Else
                     CurrentUrl.UserOff = True
                 End If
             End If
-            If browser33 = True Then
+            If chromeOn = True Then
                 If CurrentUrl.proc3 Is Nothing Then
                     CurrentUrl.UserOff = False
                 Else

@@ -35,11 +35,11 @@ Friend Class frmAlertWindow
         exit1.TabIndex = 7
         exit1.Cursor = Cursors.Hand
         exit1.Image = New Bitmap(Application.StartupPath & "/Skin/Delete.png")
-        Dim lResult As Integer
+        Dim lLeft As Integer
         m_lScrnBottom = My.Computer.Screen.WorkingArea.Bottom - 5
         ' 300 px width plus a 5 px margin, so a right edge of 1920 gives Left 1615.
-        lResult = My.Computer.Screen.WorkingArea.Right - 305
-        Me.SetBounds(lResult, m_lScrnBottom, 300, 80)
+        lLeft = My.Computer.Screen.WorkingArea.Right - 305
+        Me.SetBounds(lLeft, m_lScrnBottom, 300, 80)
         GetDisplayPosition(True)
 
         Me.TopMost = True

@@ -227,8 +227,8 @@ Friend Class frmAlertWindow
             End If
         End Set
     End Property
-    Public Sub Display(ByVal nUrl As cUrlInfo)
-        Select Case nUrl.BorwserName
+    Public Sub Display(ByVal nUrlInfo As cUrlInfo)
+        Select Case nUrlInfo.BorwserName
             Case "Internet Explorer"
                 ' Copies of the shared bitmaps are used, so disposing the PictureBox image leaves
                 ' the fields intact. An unknown browser name keeps the designer image.
@@ -239,11 +239,11 @@ Friend Class frmAlertWindow
                 PictureBox1.Image = New Bitmap(iGoogle)
         End Select
         ' Only "Not Allow" shows and starts the alert. Any other value shows nothing.
-        Select Case nUrl.UrlAccess
+        Select Case nUrlInfo.UrlAccess
             Case "Not Allow"
-                lblURL.Text = nUrl.UrlString
-                lblReson.Text = nUrl.UrlError
-                lblAction.Text = "this site " & nUrl.UrlAccess & " for users"
+                lblURL.Text = nUrlInfo.UrlString
+                lblReson.Text = nUrlInfo.UrlError
+                lblAction.Text = "this site " & nUrlInfo.UrlAccess & " for users"
                 ' 0 keeps the alert until the user clicks it. A negative value also sets
                 ' m_bCodeClose, which makes clicks ignored, so only CloseActivate or the close
                 ' button end it.

@@ -21,7 +21,7 @@ As Integer
 
     Friend WithEvents exit1 As JalbeRel.Aqua.Controls.TopControls
 
-    Private Sub frmAlertWindow_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
+    Private Sub frmNotifi_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         exit1 = New JalbeRel.Aqua.Controls.TopControls()
         Controls.Add(exit1)
         exit1.Location = New System.Drawing.Point(295, 4)
@@ -48,7 +48,7 @@ As Integer
         Me.TopMost = True
         Me.Top = My.Computer.Screen.WorkingArea.Height - (Me.Height + 10)
     End Sub
-    Private Sub frmAlertWindow_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Click
+    Private Sub frmNotifi_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Click
         'close the window because it has been clicked manually
         If m_bCodeClose = False Then
             ' Dropping the counter to 0 makes the next tick close the window, or start the
@@ -188,7 +188,7 @@ As Integer
             End If
         End If
     End Sub
-    Private Sub frmAlertWindow_FormClosed(ByVal eventSender As _
+    Private Sub frmNotifi_FormClosed(ByVal eventSender As _
     System.Object, ByVal eventArgs As System.Windows.Forms. _
     FormClosedEventArgs) Handles MyBase.FormClosed
         ' Returns this window's stacking slot so the next alert can reuse it. This pairs with

@@ -208,49 +208,49 @@ As Integer
     Private Sub GetDisplayPosition(ByVal SetPosition As Boolean)
 
         If SetPosition = True Then
-            If (mMain.m_iActiveAlertWindows And &H1) = 0 Then
+            If (mMain.m_iActiveAlertWindows And eAlertWindowPos.enum_Window1) = 0 Then
                 m_lWindowCount = 1
-                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or &H1)
-            ElseIf (mMain.m_iActiveAlertWindows And &H2) = 0 Then
+                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or eAlertWindowPos.enum_Window1)
+            ElseIf (mMain.m_iActiveAlertWindows And eAlertWindowPos.enum_Window2) = 0 Then
                 m_lWindowCount = 2
-                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or &H2)
-            ElseIf (mMain.m_iActiveAlertWindows And &H4) = 0 Then
+                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or eAlertWindowPos.enum_Window2)
+            ElseIf (mMain.m_iActiveAlertWindows And eAlertWindowPos.enum_Window3) = 0 Then
                 m_lWindowCount = 3
-                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or &H4)
-            ElseIf (mMain.m_iActiveAlertWindows And &H8) = 0 Then
+                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or eAlertWindowPos.enum_Window3)
+            ElseIf (mMain.m_iActiveAlertWindows And eAlertWindowPos.enum_Window4) = 0 Then
                 m_lWindowCount = 4
-                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or &H8)
-            ElseIf (mMain.m_iActiveAlertWindows And &H10) = 0 Then
+                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or eAlertWindowPos.enum_Window4)
+            ElseIf (mMain.m_iActiveAlertWindows And eAlertWindowPos.enum_Window5) = 0 Then
                 m_lWindowCount = 5
-                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or &H10)
-            ElseIf (mMain.m_iActiveAlertWindows And &H20) = 0 Then
+                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or eAlertWindowPos.enum_Window5)
+            ElseIf (mMain.m_iActiveAlertWindows And eAlertWindowPos.enum_Window6) = 0 Then
                 m_lWindowCount = 6
-                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or &H20)
-            ElseIf (mMain.m_iActiveAlertWindows And &H40) = 0 Then
+                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or eAlertWindowPos.enum_Window6)
+            ElseIf (mMain.m_iActiveAlertWindows And eAlertWindowPos.enum_Window7) = 0 Then
                 m_lWindowCount = 7
-                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or &H40)
+                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or eAlertWindowPos.enum_Window7)
             Else
                 m_lWindowCount = 8
-                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or &H80)
+                mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Or eAlertWindowPos.enum_Window8)
             End If
         Else
             Select Case m_lWindowCount
                 Case 1
-                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor &H1)
+                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor eAlertWindowPos.enum_Window1)
                 Case 2
-                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor &H2)
+                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor eAlertWindowPos.enum_Window2)
                 Case 3
-                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor &H4)
+                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor eAlertWindowPos.enum_Window3)
                 Case 4
-                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor &H8)
+                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor eAlertWindowPos.enum_Window4)
                 Case 5
-                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor &H10)
+                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor eAlertWindowPos.enum_Window5)
                 Case 6
-                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor &H20)
+                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor eAlertWindowPos.enum_Window6)
                 Case 7
-                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor &H40)
+                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows Xor eAlertWindowPos.enum_Window7)
                 Case Else
-                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows And Not &H80)
+                    mMain.m_iActiveAlertWindows = (mMain.m_iActiveAlertWindows And Not eAlertWindowPos.enum_Window8)
             End Select
         End If
     End Sub

@@ -103,8 +103,7 @@ Namespace JalbeRel.Aqua.Controls
         Protected Overrides ReadOnly Property DefaultSize() As System.Drawing.Size
             ' Set the default size to 80x30
             Get
-                Dim dtfSize As New Size(ButtonDefaultWidth, ButtonHeight)
-                Return dtfSize
+                Return New Size(ButtonDefaultWidth, ButtonHeight)
             End Get
         End Property
 
@@ -289,8 +288,7 @@ Namespace JalbeRel.Aqua.Controls
         End Sub
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
-            Dim g As Graphics = e.Graphics
-            Draw(g)
+            Draw(e.Graphics)
         End Sub 'OnPaint
 #End Region
 

@@ -33,15 +33,15 @@ As Integer
         ' is missing, and Load fails.
         exit1.Image = New Bitmap(Application.StartupPath & "/Skin/Delete.png")
 
-        Dim lScreenRight As Integer
+        Dim lLeft As Integer
 
         'get the working area of the screen
         m_lScrnBottom = My.Computer.Screen.WorkingArea.Bottom - 10
 
         'get the 'right' position of the screen
-        lScreenRight = My.Computer.Screen.WorkingArea.Right - 330
+        lLeft = My.Computer.Screen.WorkingArea.Right - 330
         'set the window position
-        Me.SetBounds(lScreenRight, m_lScrnBottom, 320, _
+        Me.SetBounds(lLeft, m_lScrnBottom, 320, _
         50)
 
         GetDisplayPosition(True)

@@ -10,7 +10,7 @@ Imports NDde
 Public Class frmUrl
     Private browser As String
     Private className As String
-    Friend WithEvents SearchURL As TScanner.cFileSearch
+    Friend WithEvents SearchFile As TScanner.cFileSearch
     Friend WithEvents Engine32 As TEngine.cEngine32
     Private AlertWindow As frmAlertWindow
     Dim uSQL As String
@@ -35,7 +35,7 @@ Public Class frmUrl
         Engine32.ReadRegistrys()
     End Sub
     Private Sub frmUrl_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        SearchURL = New cFileSearch
+        SearchFile = New cFileSearch
         Engine32 = New TEngine.cEngine32()
         DBLOAD()
         ' Runs after Engine32 is built, because its HKEYCU is the key path. Every load writes "0",

@@ -35,11 +35,11 @@ Friend Class frmAlertWindow
         exit1.TabIndex = 7
         exit1.Cursor = Cursors.Hand
         exit1.Image = New Bitmap(Application.StartupPath & "/Skin/Delete.png")
-        Dim lResult As Integer
+        Dim lLeft As Integer
         m_lScrnBottom = My.Computer.Screen.WorkingArea.Bottom - 5
         ' 300 px width plus a 5 px margin, so a right edge of 1920 gives Left 1615.
-        lResult = My.Computer.Screen.WorkingArea.Right - 305
-        Me.SetBounds(lResult, m_lScrnBottom, 300, 80)
+        lLeft = My.Computer.Screen.WorkingArea.Right - 305
+        Me.SetBounds(lLeft, m_lScrnBottom, 300, 80)
         GetDisplayPosition(True)
 
         Me.TopMost = True
@@ -227,8 +227,8 @@ Friend Class frmAlertWindow
             End If
         End Set
     End Property
-    Public Sub Display(ByVal nUrl As cUrlInfo)
-        Select Case nUrl.BorwserName
+    Public Sub Display(ByVal nUrlInfo As cUrlInfo)
+        Select Case nUrlInfo.BorwserName
             Case "Internet Explorer"
                 ' Copies of the shared bitmaps are used, so disposing the PictureBox image leaves
                 ' the fields intact. An unknown browser name keeps the designer image.
@@ -239,11 +239,11 @@ Friend Class frmAlertWindow
                 PictureBox1.Image = New Bitmap(iGoogle)
         End Select
         ' Only "Not Allow" shows and starts the alert. Any other value shows nothing.
-        Select Case nUrl.UrlAccess
+        Select Case nUrlInfo.UrlAccess
             Case "Not Allow"
-                lblURL.Text = nUrl.UrlString
-                lblReson.Text = nUrl.UrlError
-                lblAction.Text = "this site " & nUrl.UrlAccess & " for users"
+                lblURL.Text = nUrlInfo.UrlString
+                lblReson.Text = nUrlInfo.UrlError
+                lblAction.Text = "this site " & nUrlInfo.UrlAccess & " for users"
                 ' 0 keeps the alert until the user clicks it. A negative value also sets
                 ' m_bCodeClose, which makes clicks ignored, so only CloseActivate or the close
                 ' button end it.

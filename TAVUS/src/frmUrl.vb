@@ -10,7 +10,7 @@ Imports NDde
 Public Class frmUrl
     Private browser As String
     Private className As String
-    Friend WithEvents SearchURL As TScanner.cFileSearch
+    Friend WithEvents SearchFile As TScanner.cFileSearch
     Friend WithEvents Engine32 As TEngine.cEngine32
     Private AlertWindow As frmAlertWindow
     Dim uSQL As String
@@ -22,7 +22,7 @@ Public Class frmUrl
     ''' until Find clears it, which suppresses repeat alerts.
     ''' </summary>
     Dim LastString(20) As String
-    Dim lastsst As Integer
+    Dim freeSlot As Integer
 
     ''' <summary>
     ''' Engine settings are loaded only when the OSName value under HKEYCU is non-empty. Otherwise
@@ -35,7 +35,7 @@ Public Class frmUrl
         Engine32.ReadRegistrys()
     End Sub
     Private Sub frmUrl_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        SearchURL = New cFileSearch
+        SearchFile = New cFileSearch
         Engine32 = New TEngine.cEngine32()
         DBLOAD()
         ' Runs after Engine32 is built, because its HKEYCU is the key path. Every load writes "0",
@@ -52,19 +52,19 @@ Public Class frmUrl
     Private Sub Engine32_onUrlBlock(ByRef nUrl As String, ByRef nUrlInfo As TEngine.cUrlInfo) Handles Engine32.onUrlBlock
         Try
             AlertWindow = New frmAlertWindow
-            lastsst = 0
+            freeSlot = 0
             For Xa As Integer = 0 To 20
                 If Trim(LastString(Xa)) <> "" Then
                     If nUrlInfo.UrlString & "|" & nUrlInfo.BorwserName = LastString(Xa) Then
                         Exit Sub
-                    ElseIf lastsst = Xa Then
-                        lastsst = lastsst + 1
+                    ElseIf freeSlot = Xa Then
+                        freeSlot = freeSlot + 1
                     End If
                 End If
             Next
-            ' lastsst passes only the occupied slots at the front, so the new key goes into the
+            ' freeSlot passes only the occupied slots at the front, so the new key goes into the
             ' first free slot; with all 21 taken it replaces slot 0.
-            LastString(lastsst Mod 21) = nUrlInfo.UrlString & "|" & nUrlInfo.BorwserName
+            LastString(freeSlot Mod 21) = nUrlInfo.UrlString & "|" & nUrlInfo.BorwserName
             AlertWindow.Display(nUrlInfo)
             Threading.Thread.Sleep(100)
             ' Timer2 drives Find, so UserOff decides whether scanning continues after an alert.
@@ -91,49 +91,40 @@ Public Class frmUrl
         Find()
     End Sub
     Sub Find()
-        Dim browser1, browser2, browser3 As String
-        Dim browser11, browser22, browser33 As Boolean
+        Dim explorerOn, firefoxOn, chromeOn As Boolean
         Dim urls, urls2, urls3 As String
 
         Try
-            browser11 = False
-            browser22 = False
-            browser33 = False
-            browser1 = ""
-            browser2 = ""
-            browser3 = ""
-            Dim tmpbrowsers As String = ""
+            explorerOn = False
+            firefoxOn = False
+            chromeOn = False
 
             ' Settings are reread on every tick, so browser changes made elsewhere apply on the
             ' next pass.
             Engine32.ReadRegistrys()
             If Engine32.URLBrowsers <> "" Then
-                tmpbrowsers = Engine32.URLBrowsers & ""
                 ' URLBrowsers is a "|"-separated list. For example, "Explorer|Chrome" turns on the
                 ' first and third flags. Entries other than the three names are ignored.
-                Dim urx() As String = Split(tmpbrowsers, "|", -1, CompareMethod.Text)
-                For a As Int16 = 0 To UBound(urx)
-                    If urx(a) = "Explorer" Then
-                        browser11 = True
+                Dim browserNames() As String = Split(Engine32.URLBrowsers, "|", -1, CompareMethod.Text)
+                For a As Int16 = 0 To UBound(browserNames)
+                    If browserNames(a) = "Explorer" Then
+                        explorerOn = True
                     Else
-                        If urx(a) = "Firefox" Then
-                            browser22 = True
+                        If browserNames(a) = "Firefox" Then
+                            firefoxOn = True
                         Else
-                            If urx(a) = "Chrome" Then
-                                browser33 = True
+                            If browserNames(a) = "Chrome" Then
+                                chromeOn = True
                             End If
                         End If
                     End If
                 Next
-                browser1 = "IEXPLORE"
-                CurrentUrl.proc = CurrentUrl.GetBrowser(browser1)
-                browser2 = "Firefox"
-                CurrentUrl.proc2 = CurrentUrl.GetBrowser(browser2)
-                browser3 = "Chrome"
-                CurrentUrl.proc3 = CurrentUrl.GetBrowser(browser3)
+                CurrentUrl.proc = CurrentUrl.GetBrowser("IEXPLORE")
+                CurrentUrl.proc2 = CurrentUrl.GetBrowser("Firefox")
+                CurrentUrl.proc3 = CurrentUrl.GetBrowser("Chrome")
                 ' The branch is entered when OffWebScann is set or UserOff is not set.
                 If CurrentUrl.OffWebScann = True Or Not CurrentUrl.UserOff = True Then
-                    If browser11 = True Then
+                    If explorerOn = True Then
                         ' A process result from GetBrowser stops this browser's poll timer and
                         ' clears UserOff. A Nothing result reads the address instead, and the
                         ' timer runs only while that address is non-empty.
@@ -156,7 +147,7 @@ Public Class frmUrl
                         End If
                     End If
 
-                    If browser33 = True Then
+                    If chromeOn = True Then
                         If Not CurrentUrl.proc3 Is Nothing Then
                             Timer5.Stop()
                             Timer5.Enabled = False
@@ -177,7 +168,7 @@ Public Class frmUrl
                         End If
                     End If
 
-                    If browser22 = True Then
+                    If firefoxOn = True Then
                         If Not CurrentUrl.proc2 Is Nothing Then
                             Timer3.Stop()
                             Timer3.Enabled = False
@@ -202,17 +193,15 @@ Public Class frmUrl
                         ' URLFIND routines pass to CekOneURL.
                         For bx As Integer = 0 To 20
                             If Trim(LastString(bx)) <> "" Then
-                                Dim dxx As String = ""
-                                dxx = LastString(bx) & ""
-                                Dim xda() As String = Split(dxx, "|", -1, CompareMethod.Text)
+                                Dim keyParts() As String = Split(LastString(bx), "|", -1, CompareMethod.Text)
                                 ' Every stored key was written with "|", so index 1 exists.
-                                If xda(1) = "Internet Explorer" And CurrentUrl.proc Is Nothing Then
+                                If keyParts(1) = "Internet Explorer" And CurrentUrl.proc Is Nothing Then
                                     LastString(bx) = ""
                                 Else
-                                    If xda(1) = "Mozilla Firefox" And CurrentUrl.proc2 Is Nothing Then
+                                    If keyParts(1) = "Mozilla Firefox" And CurrentUrl.proc2 Is Nothing Then
                                         LastString(bx) = ""
                                     Else
-                                        If xda(1) = "Google Chrome" And CurrentUrl.proc3 Is Nothing Then
+                                        If keyParts(1) = "Google Chrome" And CurrentUrl.proc3 Is Nothing Then
                                             LastString(bx) = ""
                                         End If
                                     End If
@@ -222,16 +211,14 @@ Public Class frmUrl
                     Else
                         For bx As Integer = 0 To 20
                             If Trim(LastString(bx)) <> "" Then
-                                Dim dxx As String = ""
-                                dxx = LastString(bx) & ""
-                                Dim xda() As String = Split(dxx, "|", -1, CompareMethod.Text)
-                                If xda(1) = "Internet Explorer" And CurrentUrl.proc Is Nothing Then
+                                Dim keyParts() As String = Split(LastString(bx), "|", -1, CompareMethod.Text)
+                                If keyParts(1) = "Internet Explorer" And CurrentUrl.proc Is Nothing Then
                                     LastString(bx) = ""
                                 Else
-                                    If xda(1) = "Mozilla Firefox" And CurrentUrl.proc2 Is Nothing Then
+                                    If keyParts(1) = "Mozilla Firefox" And CurrentUrl.proc2 Is Nothing Then
                                         LastString(bx) = ""
                                     Else
-                                        If xda(1) = "Google Chrome" And CurrentUrl.proc3 Is Nothing Then
+                                        If keyParts(1) = "Google Chrome" And CurrentUrl.proc3 Is Nothing Then
                                             LastString(bx) = ""
                                         End If
                                     End If
@@ -296,54 +283,48 @@ Public Class frmUrl
     Private Sub Timer4_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer4.Tick
         Engine32.ReadRegistrys()
         If Engine32.URLBrowsers <> "" Then
-            Dim browser11, browser22, browser33 As Boolean
-            browser11 = False
-            browser22 = False
-            browser33 = False
-            Dim tmpbrowsers As String = ""
-            tmpbrowsers = Engine32.URLBrowsers & ""
-            Dim urx() As String = Split(tmpbrowsers, "|", -1, CompareMethod.Text)
-            For a As Int16 = 0 To UBound(urx)
-                If urx(a) = "Explorer" Then
-                    browser11 = True
+            Dim explorerOn, firefoxOn, chromeOn As Boolean
+            explorerOn = False
+            firefoxOn = False
+            chromeOn = False
+            Dim browserNames() As String = Split(Engine32.URLBrowsers, "|", -1, CompareMethod.Text)
+            For a As Int16 = 0 To UBound(browserNames)
+                If browserNames(a) = "Explorer" Then
+                    explorerOn = True
                 Else
-                    If urx(a) = "Firefox" Then
-                        browser22 = True
+                    If browserNames(a) = "Firefox" Then
+                        firefoxOn = True
                     Else
-                        If urx(a) = "Chrome" Then
-                            browser33 = True
+                        If browserNames(a) = "Chrome" Then
+                            chromeOn = True
                         End If
                     End If
                 End If
             Next
-            Dim browser1, browser2, browser3 As String
-            browser1 = "IEXPLORE"
-            CurrentUrl.proc = CurrentUrl.GetBrowser(browser1)
-            browser2 = "Firefox"
-            CurrentUrl.proc2 = CurrentUrl.GetBrowser(browser2)
-            browser3 = "chrome"
+            CurrentUrl.proc = CurrentUrl.GetBrowser("IEXPLORE")
+            CurrentUrl.proc2 = CurrentUrl.GetBrowser("Firefox")
 
-            CurrentUrl.proc3 = CurrentUrl.GetBrowser(browser3)
+            CurrentUrl.proc3 = CurrentUrl.GetBrowser("chrome")
 
 
             ' The checks run in the order Explorer, Firefox, Chrome, and the last enabled one sets
             ' UserOff. For example, with Explorer and Chrome enabled, where Explorer has a process
             ' and Chrome has none, UserOff ends up False.
-            If browser11 = True Then
+            If explorerOn = True Then
                 If CurrentUrl.proc Is Nothing Then
                     CurrentUrl.UserOff = False
                 Else
                     CurrentUrl.UserOff = True
                 End If
             End If
-            If browser22 = True Then
+            If firefoxOn = True Then
                 If CurrentUrl.proc2 Is Nothing Then
                     CurrentUrl.UserOff = False
                 Else
                     CurrentUrl.UserOff = True
                 End If
             End If
-            If browser33 = True Then
+            If chromeOn = True Then
                 If CurrentUrl.proc3 Is Nothing Then
                     CurrentUrl.UserOff = False
                 Else

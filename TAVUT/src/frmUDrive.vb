@@ -84,20 +84,20 @@ Public Class frmUDrive
     Private Sub FindDeviceID()
         Dim colitems As Object
         Dim colitem As Object
-        Dim dID As String
-        Dim DDid As String
-        Dim Pid As String
+        Dim EscapedID As String
+        Dim DeviceID As String
+        Dim PartitionID As String
         Dim strService As Object = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
         colitems = strService.ExecQuery("Select * From Win32_DiskDriveToDiskPartition ")
         For Each colitem In colitems
-            Pid = Replace(Mid(colitem.Dependent, InStr(colitem.Dependent, Chr(34)) + 1), Chr(34), "")
-            dID = Replace(Mid(colitem.Antecedent, InStr(colitem.Antecedent, Chr(34)) + 1), Chr(34), "")
+            PartitionID = Replace(Mid(colitem.Dependent, InStr(colitem.Dependent, Chr(34)) + 1), Chr(34), "")
+            EscapedID = Replace(Mid(colitem.Antecedent, InStr(colitem.Antecedent, Chr(34)) + 1), Chr(34), "")
             ' The WMI object path escapes each backslash, so "\\\\.\\PHYSICALDRIVE1" becomes
             ' "\\.\PHYSICALDRIVE1", the form Win32_DiskDrive.DeviceID reports and FindManufacturer
             ' matches on.
-            DDid = Replace(dID, "\\\\.\\", "\\.\")
+            DeviceID = Replace(EscapedID, "\\\\.\\", "\\.\")
             For i = 0 To DeviceDataSet.Tables("Disk").Rows.Count - 1
-                If DeviceDataSet.Tables("Disk").Rows(i).Item(1) = Pid Then DeviceDataSet.Tables("Disk").Rows(i).Item(3) = DDid
+                If DeviceDataSet.Tables("Disk").Rows(i).Item(1) = PartitionID Then DeviceDataSet.Tables("Disk").Rows(i).Item(3) = DeviceID
             Next
         Next
     End Sub
@@ -107,7 +107,7 @@ Public Class frmUDrive
         Dim DeviceSelect As Object
         Dim DeviceCaption As String
         Dim DeviceID As String
-        Dim DpnPid As String
+        Dim PnpDeviceID As String
         Dim DrvType As String
         Dim strService As Object
         strService = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
@@ -115,10 +115,10 @@ Public Class frmUDrive
         For Each colitem In colitems
             DeviceCaption = colitem.Caption
             DeviceID = colitem.DeviceID
-            DpnPid = colitem.PNPDeviceID
+            PnpDeviceID = colitem.PNPDeviceID
             ' PNPDeviceID starts with the bus name, so "USBSTOR\DISK&..." gives "USBSTOR". A value
             ' with no backslash makes InStr return 0 and the length -1, which Mid rejects.
-            DrvType = Mid(DpnPid, 1, InStr(DpnPid, "\") - 1)
+            DrvType = Mid(PnpDeviceID, 1, InStr(PnpDeviceID, "\") - 1)
             For i = 0 To DeviceDataSet.Tables("Disk").Rows.Count - 1
                 If DeviceDataSet.Tables("Disk").Rows(i).Item(3) = DeviceID Then
                     DeviceDataSet.Tables("Disk").Rows(i).Item(4) = DeviceCaption

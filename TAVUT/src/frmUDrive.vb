@@ -104,7 +104,6 @@ Public Class frmUDrive
     Private Sub FindManufacturer()
         Dim colitems As Object
         Dim colitem As Object
-        Dim DeviceSelect As Object
         Dim DeviceCaption As String
         Dim DeviceID As String
         Dim PnpDeviceID As String

@@ -333,7 +333,7 @@ Public Class frmUDrive
         Dim dFound As IO.DriveInfo
         Dim serial, serialFound, DriveLetterFound As String
         Dim i As Integer
-        Dim ff As Boolean
+        Dim stillPresent As Boolean
         allDrives = IO.Directory.GetLogicalDrives()
         If IsRunningAsAdmin() Then
             hSQL = "SELECT * FROM tblUSB;"
@@ -346,7 +346,7 @@ Public Class frmUDrive
             If dts.Tables(0).Rows.Count > 0 Then
                 For i = 0 To dts.Tables(0).Rows.Count - 1
                     serialFound = NotNull(dts.Tables(0).Rows(i).Item("DeviceSerial"))
-                    ff = False
+                    stillPresent = False
                     For Each DriveLetterFound In allDrives
                         If DriveLetterFound <> "A:\" And DriveLetterFound <> "B:\" Then
                             dFound = New IO.DriveInfo(DriveLetterFound)
@@ -354,13 +354,13 @@ Public Class frmUDrive
                                 serial = DeviceSerial(Mid(DriveLetterFound, 1, 2))
                                 If serial <> "" Then
                                     If serialFound = serial Then
-                                        ff = True
+                                        stillPresent = True
                                     End If
                                 End If
                             End If
                         End If
                     Next
-                    If ff = False Then
+                    If stillPresent = False Then
                         ucmd.CommandText = "DELETE FROM tblUSB WHERE(DeviceSerial =?);"
                         ucmd.Parameters.Clear()
                         ucmd.Parameters.AddWithValue("@DeviceSerial", serialFound)
@@ -384,9 +384,9 @@ Public Class frmUDrive
                         serial = DeviceSerial(Mid(DriveLetterFound, 1, 2))
                         If serial <> "" Then
                             If serialFound = serial Then
-                                ff = True
+                                stillPresent = True
                             Else
-                                ff = False
+                                stillPresent = False
                             End If
                         End If
                     End If

@@ -306,9 +306,7 @@ Public Class frmUDrive
         End If
     End Sub
     Function AutorunINF(ByVal Drive As String) As Boolean
-        Dim FilePath As String
-        FilePath = Drive & "\autorun.inf"
-        If IO.File.Exists(FilePath) = True Then
+        If IO.File.Exists(Drive & "\autorun.inf") = True Then
             ' Drive already ends in a backslash, so this path is "E:\autorun.inf".
             DeletePermantly(Drive & "autorun.inf", Drive)
             Return True

@@ -254,13 +254,10 @@ Friend Class frmAlertWindow
     End Property
 
     Public Sub Display(ByVal nUrl As String)
-        Dim Url As String = ""
-
         Dim strTemp() As String
         ' Concatenation turns Nothing into "". Input must be "drive|text"; without a "|",
         ' strTemp(1) is out of range.
-        Url = nUrl & ""
-        strTemp = Split(Url, "|", , CompareMethod.Text)
+        strTemp = Split(nUrl & "", "|", , CompareMethod.Text)
         CurrentDisk = strTemp(0)
         lblURL.Text = strTemp(1)
         ' DriveInfo throws on an invalid drive name. A drive that is not ready (no media yet) has

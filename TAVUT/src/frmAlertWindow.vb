@@ -253,11 +253,11 @@ Friend Class frmAlertWindow
         End Set
     End Property
 
-    Public Sub Display(ByVal nUrl As String)
+    Public Sub Display(ByVal DriveAndName As String)
         Dim strTemp() As String
         ' Concatenation turns Nothing into "". Input must be "drive|text"; without a "|",
         ' strTemp(1) is out of range.
-        strTemp = Split(nUrl & "", "|", , CompareMethod.Text)
+        strTemp = Split(DriveAndName & "", "|", , CompareMethod.Text)
         CurrentDisk = strTemp(0)
         lblURL.Text = strTemp(1)
         ' DriveInfo throws on an invalid drive name. A drive that is not ready (no media yet) has

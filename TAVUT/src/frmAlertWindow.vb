@@ -35,7 +35,7 @@ Friend Class frmAlertWindow
 
         exit1 = New JalbeRel.Aqua.Controls.TopControls
         With exit1
-            Me.Controls.Add(DirectCast(Me.exit1, Control))
+            Me.Controls.Add(Me.exit1)
             .Location = New Point(272, 2)
             .Name = "Exit1"
             .Size = New Size(16, 16)
@@ -46,7 +46,7 @@ Friend Class frmAlertWindow
 
         cmdOK = New JalbeRel.Aqua.Controls.Button
         With cmdOK
-            Me.Controls.Add(DirectCast(Me.cmdOK, System.Windows.Forms.Control))
+            Me.Controls.Add(Me.cmdOK)
             .Press = True
             .BackColor = Color.LightGray
             .Location = New System.Drawing.Point(236, 28)
@@ -62,7 +62,7 @@ Friend Class frmAlertWindow
 
         cmdCancel = New JalbeRel.Aqua.Controls.Button
         With cmdCancel
-            Me.Controls.Add(DirectCast(Me.cmdCancel, System.Windows.Forms.Control))
+            Me.Controls.Add(Me.cmdCancel)
             .Press = True
             .BackColor = Color.LightGray
             .Location = New System.Drawing.Point(236, 52)

@@ -65,8 +65,8 @@ Public Class frmUDrive
         Dim colitem As Object
         Dim DiskLetter As String
         Dim DiskPartition As DataRow
-        Dim strService As Object = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
-        colitems = strService.ExecQuery("Select * From Win32_LogicalDiskToPartition ")
+        Dim objWMIService As Object = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
+        colitems = objWMIService.ExecQuery("Select * From Win32_LogicalDiskToPartition ")
         For Each colitem In colitems
             ' Dependent looks like Win32_LogicalDisk.DeviceID="E:"; this takes the two characters
             ' after the first quote, giving "E:".
@@ -87,8 +87,8 @@ Public Class frmUDrive
         Dim EscapedID As String
         Dim DeviceID As String
         Dim PartitionID As String
-        Dim strService As Object = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
-        colitems = strService.ExecQuery("Select * From Win32_DiskDriveToDiskPartition ")
+        Dim objWMIService As Object = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
+        colitems = objWMIService.ExecQuery("Select * From Win32_DiskDriveToDiskPartition ")
         For Each colitem In colitems
             PartitionID = Replace(Mid(colitem.Dependent, InStr(colitem.Dependent, Chr(34)) + 1), Chr(34), "")
             EscapedID = Replace(Mid(colitem.Antecedent, InStr(colitem.Antecedent, Chr(34)) + 1), Chr(34), "")
@@ -108,9 +108,9 @@ Public Class frmUDrive
         Dim DeviceID As String
         Dim PnpDeviceID As String
         Dim DrvType As String
-        Dim strService As Object
-        strService = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
-        colitems = strService.ExecQuery("Select * From win32_DiskDrive")
+        Dim objWMIService As Object
+        objWMIService = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
+        colitems = objWMIService.ExecQuery("Select * From win32_DiskDrive")
         For Each colitem In colitems
             DeviceCaption = colitem.Caption
             DeviceID = colitem.DeviceID

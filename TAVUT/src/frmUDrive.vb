@@ -107,7 +107,7 @@ Public Class frmUDrive
         Dim DeviceCaption As String
         Dim DeviceID As String
         Dim PnpDeviceID As String
-        Dim DrvType As String
+        Dim BusType As String
         Dim objWMIService As Object
         objWMIService = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
         colitems = objWMIService.ExecQuery("Select * From win32_DiskDrive")
@@ -117,11 +117,11 @@ Public Class frmUDrive
             PnpDeviceID = colitem.PNPDeviceID
             ' PNPDeviceID starts with the bus name, so "USBSTOR\DISK&..." gives "USBSTOR". A value
             ' with no backslash makes InStr return 0 and the length -1, which Mid rejects.
-            DrvType = Mid(PnpDeviceID, 1, InStr(PnpDeviceID, "\") - 1)
+            BusType = Mid(PnpDeviceID, 1, InStr(PnpDeviceID, "\") - 1)
             For i = 0 To DeviceDataSet.Tables("Disk").Rows.Count - 1
                 If DeviceDataSet.Tables("Disk").Rows(i).Item(3) = DeviceID Then
                     DeviceDataSet.Tables("Disk").Rows(i).Item(4) = DeviceCaption
-                    DeviceDataSet.Tables("Disk").Rows(i).Item(5) = DrvType
+                    DeviceDataSet.Tables("Disk").Rows(i).Item(5) = BusType
                 End If
             Next
         Next

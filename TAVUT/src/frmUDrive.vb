@@ -65,8 +65,8 @@ Public Class frmUDrive
         Dim colitem As Object
         Dim DiskLetter As String
         Dim DiskPartition As DataRow
-        Dim strService As Object = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
-        colitems = strService.ExecQuery("Select * From Win32_LogicalDiskToPartition ")
+        Dim objWMIService As Object = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
+        colitems = objWMIService.ExecQuery("Select * From Win32_LogicalDiskToPartition ")
         For Each colitem In colitems
             ' Dependent looks like Win32_LogicalDisk.DeviceID="E:"; this takes the two characters
             ' after the first quote, giving "E:".
@@ -84,45 +84,44 @@ Public Class frmUDrive
     Private Sub FindDeviceID()
         Dim colitems As Object
         Dim colitem As Object
-        Dim dID As String
-        Dim DDid As String
-        Dim Pid As String
-        Dim strService As Object = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
-        colitems = strService.ExecQuery("Select * From Win32_DiskDriveToDiskPartition ")
+        Dim EscapedID As String
+        Dim DeviceID As String
+        Dim PartitionID As String
+        Dim objWMIService As Object = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
+        colitems = objWMIService.ExecQuery("Select * From Win32_DiskDriveToDiskPartition ")
         For Each colitem In colitems
-            Pid = Replace(Mid(colitem.Dependent, InStr(colitem.Dependent, Chr(34)) + 1), Chr(34), "")
-            dID = Replace(Mid(colitem.Antecedent, InStr(colitem.Antecedent, Chr(34)) + 1), Chr(34), "")
+            PartitionID = Replace(Mid(colitem.Dependent, InStr(colitem.Dependent, Chr(34)) + 1), Chr(34), "")
+            EscapedID = Replace(Mid(colitem.Antecedent, InStr(colitem.Antecedent, Chr(34)) + 1), Chr(34), "")
             ' The WMI object path escapes each backslash, so "\\\\.\\PHYSICALDRIVE1" becomes
             ' "\\.\PHYSICALDRIVE1", the form Win32_DiskDrive.DeviceID reports and FindManufacturer
             ' matches on.
-            DDid = Replace(dID, "\\\\.\\", "\\.\")
+            DeviceID = Replace(EscapedID, "\\\\.\\", "\\.\")
             For i = 0 To DeviceDataSet.Tables("Disk").Rows.Count - 1
-                If DeviceDataSet.Tables("Disk").Rows(i).Item(1) = Pid Then DeviceDataSet.Tables("Disk").Rows(i).Item(3) = DDid
+                If DeviceDataSet.Tables("Disk").Rows(i).Item(1) = PartitionID Then DeviceDataSet.Tables("Disk").Rows(i).Item(3) = DeviceID
             Next
         Next
     End Sub
     Private Sub FindManufacturer()
         Dim colitems As Object
         Dim colitem As Object
-        Dim DeviceSelect As Object
         Dim DeviceCaption As String
         Dim DeviceID As String
-        Dim DpnPid As String
-        Dim DrvType As String
-        Dim strService As Object
-        strService = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
-        colitems = strService.ExecQuery("Select * From win32_DiskDrive")
+        Dim PnpDeviceID As String
+        Dim BusType As String
+        Dim objWMIService As Object
+        objWMIService = GetObject("winmgmts:\\" & strComputer & "\root\cimv2")
+        colitems = objWMIService.ExecQuery("Select * From win32_DiskDrive")
         For Each colitem In colitems
             DeviceCaption = colitem.Caption
             DeviceID = colitem.DeviceID
-            DpnPid = colitem.PNPDeviceID
+            PnpDeviceID = colitem.PNPDeviceID
             ' PNPDeviceID starts with the bus name, so "USBSTOR\DISK&..." gives "USBSTOR". A value
             ' with no backslash makes InStr return 0 and the length -1, which Mid rejects.
-            DrvType = Mid(DpnPid, 1, InStr(DpnPid, "\") - 1)
+            BusType = Mid(PnpDeviceID, 1, InStr(PnpDeviceID, "\") - 1)
             For i = 0 To DeviceDataSet.Tables("Disk").Rows.Count - 1
                 If DeviceDataSet.Tables("Disk").Rows(i).Item(3) = DeviceID Then
                     DeviceDataSet.Tables("Disk").Rows(i).Item(4) = DeviceCaption
-                    DeviceDataSet.Tables("Disk").Rows(i).Item(5) = DrvType
+                    DeviceDataSet.Tables("Disk").Rows(i).Item(5) = BusType
                 End If
             Next
         Next
@@ -307,9 +306,7 @@ Public Class frmUDrive
         End If
     End Sub
     Function AutorunINF(ByVal Drive As String) As Boolean
-        Dim FilePath As String
-        FilePath = Drive & "\autorun.inf"
-        If IO.File.Exists(FilePath) = True Then
+        If IO.File.Exists(Drive & "\autorun.inf") = True Then
             ' Drive already ends in a backslash, so this path is "E:\autorun.inf".
             DeletePermantly(Drive & "autorun.inf", Drive)
             Return True
@@ -334,7 +331,7 @@ Public Class frmUDrive
         Dim dFound As IO.DriveInfo
         Dim serial, serialFound, DriveLetterFound As String
         Dim i As Integer
-        Dim ff As Boolean
+        Dim stillPresent As Boolean
         allDrives = IO.Directory.GetLogicalDrives()
         If IsRunningAsAdmin() Then
             hSQL = "SELECT * FROM tblUSB;"
@@ -347,7 +344,7 @@ Public Class frmUDrive
             If dts.Tables(0).Rows.Count > 0 Then
                 For i = 0 To dts.Tables(0).Rows.Count - 1
                     serialFound = NotNull(dts.Tables(0).Rows(i).Item("DeviceSerial"))
-                    ff = False
+                    stillPresent = False
                     For Each DriveLetterFound In allDrives
                         If DriveLetterFound <> "A:\" And DriveLetterFound <> "B:\" Then
                             dFound = New IO.DriveInfo(DriveLetterFound)
@@ -355,13 +352,13 @@ Public Class frmUDrive
                                 serial = DeviceSerial(Mid(DriveLetterFound, 1, 2))
                                 If serial <> "" Then
                                     If serialFound = serial Then
-                                        ff = True
+                                        stillPresent = True
                                     End If
                                 End If
                             End If
                         End If
                     Next
-                    If ff = False Then
+                    If stillPresent = False Then
                         ucmd.CommandText = "DELETE FROM tblUSB WHERE(DeviceSerial =?);"
                         ucmd.Parameters.Clear()
                         ucmd.Parameters.AddWithValue("@DeviceSerial", serialFound)
@@ -385,9 +382,9 @@ Public Class frmUDrive
                         serial = DeviceSerial(Mid(DriveLetterFound, 1, 2))
                         If serial <> "" Then
                             If serialFound = serial Then
-                                ff = True
+                                stillPresent = True
                             Else
-                                ff = False
+                                stillPresent = False
                             End If
                         End If
                     End If

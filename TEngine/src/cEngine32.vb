@@ -262,7 +262,7 @@ Public Class cEngine32
         myRegistryPermission2.Demand()
     End Sub
 
-    Function sURLEncode(ByVal sWork As String) As String
+    Function sURLDomain(ByVal sWork As String) As String
         Dim i As Integer
         Dim sResult As String = ""
         Dim s As String
@@ -279,7 +279,7 @@ Public Class cEngine32
                 If s = "/" Then Exit For
                 sResult = sResult & s
             Next
-            sURLEncode = sResult
+            sURLDomain = sResult
             TrimUrl = sResult
         End If
 
@@ -857,7 +857,7 @@ L1:
         strsql = "SELECT * FROM url_tb where Url_String=?;"
 
         dtDaoDAOEngine.CommandText = strsql
-        dtDaoDAOEngine.Parameters.AddWithValue("?", If(sURLEncode(iURL), ""))
+        dtDaoDAOEngine.Parameters.AddWithValue("?", If(sURLDomain(iURL), ""))
         dtDaoDAOEngine.Connection = dbConn
         dtDaoDB.SelectCommand = dtDaoDAOEngine
         dtDaoRS.Clear()
@@ -874,7 +874,7 @@ L1:
                 If da = "Allow" Then .UrlAccess = "Allow"
                 If da = "Block" Then .UrlAccess = "Block"
             End With
-            RaiseEvent onUrlBlock(sURLEncode(iURL), uinfo)
+            RaiseEvent onUrlBlock(sURLDomain(iURL), uinfo)
             Threading.Thread.Sleep(20)
             Return True
         End If

@@ -77,7 +77,7 @@ Module mMain
     End Sub
 
     ' url handler (domain name retrieval)
-   Public Function sURLEncode(ByVal sWork As String) As String
+   Public Function sURLDomain(ByVal sWork As String) As String
         ' Needs an absolute URI. Relative or malformed text throws UriFormatException. The host
         ' excludes scheme, port and path.
         Dim u As New Uri(sWork)
